@@ -1,0 +1,63 @@
+Public Class IconChangeDialog
+
+    Sub New()
+        InitializeComponent()
+    End Sub
+
+    Private Sub IconChangeDialog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' Only OK sets Tag to 1; any other close leaves 0.
+        Me.Tag = 0
+        FolderBeforeCombo.SelectedIndex = TreeSearchEngine.ColumnOffset  '変更前
+        FolderAfterCombo.SelectedIndex = TreeSearchEngine.ItemBlockSize  '変更後
+        FileBeforeCombo.SelectedIndex = TreeSearchEngine.ScrollPosition  '変更前
+        FileAfterCombo.SelectedIndex = TreeSearchEngine.PageSize  '変更後
+        ' Sets the initial OK state after all four indexes are assigned.
+        IconCombo_SelectedIndexChanged(Nothing, Nothing)
+    End Sub
+
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
+        Me.Tag = 1
+        SetIconFileReg()
+        Me.Close()
+    End Sub
+
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
+        Me.Tag = 0
+        Me.Close()
+    End Sub
+
+    Private Sub SetIconFileReg()
+        TreeSearchEngine.ColumnOffset = FolderBeforeCombo.SelectedIndex  '変更前
+        TreeSearchEngine.ItemBlockSize = FolderAfterCombo.SelectedIndex  '変更後
+        TreeSearchEngine.ScrollPosition = FileBeforeCombo.SelectedIndex  '変更前
+        TreeSearchEngine.PageSize = FileAfterCombo.SelectedIndex  '変更後
+    End Sub
+
+    Private Sub IconCombo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+    Handles FolderBeforeCombo.SelectedIndexChanged, FolderAfterCombo.SelectedIndexChanged, FileBeforeCombo.SelectedIndexChanged, FileAfterCombo.SelectedIndexChanged
+        ' OK is never enabled while UseExtendedRanges is False.
+        If NorveRaFormat.UseExtendedRanges = False Then Me.OkButton.Enabled = False : Exit Sub
+
+        Dim f0 As Boolean
+        ' f0 True means no folder change: after is 16 (no change) or 14 (excluded E), or before is
+        ' 14.
+        If (FolderAfterCombo.SelectedIndex = 16) OrElse (FolderBeforeCombo.SelectedIndex = 14) Then
+            f0 = True
+        ElseIf (FolderAfterCombo.SelectedIndex <> 14) Then
+            f0 = False
+        Else
+            f0 = True
+        End If
+        Dim f1 As Boolean = (FileAfterCombo.SelectedIndex = 16)
+        ' Equal before and after indexes also count as no change.
+        If (FolderBeforeCombo.SelectedIndex = FolderAfterCombo.SelectedIndex) Then f0 = True
+        If (FileBeforeCombo.SelectedIndex = FileAfterCombo.SelectedIndex) Then f1 = True
+        ' OK needs a real change on at least one side.
+        If (f0 = True) AndAlso (f1 = True) Then
+            Me.OkButton.Enabled = False
+        Else
+            Me.OkButton.Enabled = True
+        End If
+    End Sub
+
+End Class
