@@ -466,10 +466,10 @@ Public Class FolderRebuildDialog
                 e.Graphics.DrawIcon(ExIcn, New Rectangle(e.Bounds.X + 1, e.Bounds.Y + 1, 16, 16))
                 ExIcn.Dispose()
             Else
-                Utilities.Workspace.ImageList1.Draw(e.Graphics, e.Bounds.X + 1, e.Bounds.Y + 1, DrawImgListN)
+                Utilities.Workspace.IconList.Draw(e.Graphics, e.Bounds.X + 1, e.Bounds.Y + 1, DrawImgListN)
             End If
         Else
-            Utilities.Workspace.ImageList1.Draw(e.Graphics, e.Bounds.X + 1, e.Bounds.Y + 1, LtrbfIq(DrawItemN))
+            Utilities.Workspace.IconList.Draw(e.Graphics, e.Bounds.X + 1, e.Bounds.Y + 1, LtrbfIq(DrawItemN))
         End If
         ' The red stroke marks entries whose LtrbfTA has bit 0 clear.
         If ((LtrbfTA(DrawItemN) And 1) = 0) Then e.Graphics.DrawLine(New Pen(Color.Red, 2), 17, e.Bounds.Y, 10, e.Bounds.Y + 17)

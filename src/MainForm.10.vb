@@ -27,7 +27,7 @@ Partial Public Class MainForm
         If ((_tabFlags(TreeSearchEngine.ActivePageIndex) And 1) = 1) Then
             Select Case _activeControlName(2)
                 Case "o"c
-                    If (TreeSearchEngine.ViewState.CrossMode = 0) Then
+                    If (TreeSearchEngine.ViewState.ActiveSide = 0) Then
                         If (_activeControlName(7) = "1"c) Then
                             cc_temp = 1
                         Else
@@ -209,7 +209,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Opens the renew dialog and starts the chosen job on a worker thread.
     ''' </summary>
-    Private Sub ShowRegisterDialog(ByVal sender As Object, ByVal e As System.EventArgs) Handles RenewMenuItem.Click
+    Private Sub ShowRegisterDialog(ByVal sender As Object, ByVal e As System.EventArgs) Handles SearchItem.Click
         RefreshSelection()
         TreeSearchEngine.FolderTree.Select()
         LastRootPath = ResolveSelectionText()
@@ -882,7 +882,7 @@ Partial Public Class MainForm
     ''' first, then CaptureSnapshot stores the present state in their place, so pressing Back again
     ''' returns to where it started.
     ''' </summary>
-    Private Sub OnRefreshRequested(ByVal sender As Object, ByVal e As System.EventArgs) Handles BackMenuItem.Click
+    Private Sub OnRefreshRequested(ByVal sender As Object, ByVal e As System.EventArgs) Handles PasteItem.Click
         Dim i_pending As Integer
         Dim c_header As Char
         Dim s_text As String

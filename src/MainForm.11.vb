@@ -35,7 +35,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub SynchronizeFiles(ByVal sender As System.Object, _
                                  ByVal e As System.EventArgs) _
-                                 Handles dig.Click
+                                 Handles OptionsItem.Click
         Dim aprItms() As Integer
         Dim sAppr() As Integer
         Dim objItms() As IO.FileInfo
@@ -241,7 +241,7 @@ Fnds:
         ' DataLength is the last valid index of DataText.
         NorveRaFormat.DataLength = NorveRaFormat.DataText.Length - 1
         Utilities.PendingIndex = 1
-        AJSS_FormStrng(nPos, nFls)
+        ShiftItemOffsets(nPos, nFls)
         nFls = CInt(TreeSearchEngine.ItemList.Tag)
         nSlct = 0
         ' Leading rows selected before the rebuild are saved by index and reselected afterwards.
@@ -367,7 +367,7 @@ Fnds:
     ''' catalog with the directories on disk and rebuilds the tree after the dialog.
     ''' </summary>
     Private Sub SynchronizeDirectories(ByVal sender As System.Object, _
-                                       ByVal e As System.EventArgs) Handles dif.Click
+                                       ByVal e As System.EventArgs) Handles SettingsItem.Click
         Dim aprItms() As Integer
         Dim observeApprd() As Integer
         Dim objItms() As IO.DirectoryInfo

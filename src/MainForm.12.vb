@@ -13,7 +13,7 @@ Partial Public Class MainForm
 #Region "メニュー、ボタン＆ツールチップ＆アップダウンキー"
 
 
-    Private Sub addfbtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ADFビュー.Click
+    Private Sub addfbtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SenaryMenuItem.Click
         If ToolButton24.Enabled = False Then Exit Sub
         Call RefreshSelection()
         Call TreeSearchEngine.FolderTree.Select()
@@ -183,7 +183,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub adfilebtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles DAFビュー.Click, DAFフォルダビュー.Click
+    Private Sub adfilebtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles DenaryMenuItem.Click, NonaryMenuItem.Click
         Dim ast As String = DirectCast(sender, ToolStripItem).Text
         Dim ai As Integer = 0
         ' A menu text starting with "フォルダ" selects folder mode 1, and anything else selects file
@@ -192,7 +192,7 @@ Partial Public Class MainForm
         Call AddNewEntry(ai)
     End Sub
 
-    Private Sub adsbtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles 新規フォルダ追加.Click
+    Private Sub adsbtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles UndenaryMenuItem.Click
         If TreeSearchEngine.ActivePageIndex >= 3 Then Exit Sub
         If GetActiveControl() IsNot TreeSearchEngine.FolderTree OrElse TreeSearchEngine.FolderTree.SelectedNode Is Nothing Then Exit Sub
         ' The new folder goes into the parent of the selected node, so the root, which has no
@@ -326,7 +326,7 @@ Partial Public Class MainForm
 
     End Function
 
-    Private Sub adbtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ADB.Click
+    Private Sub adbtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SeptenaryMenuItem.Click
         '選択項目の下に追加
         If TreeSearchEngine.ActivePageIndex >= 3 Then Exit Sub
         Dim amode As Integer
@@ -436,7 +436,7 @@ Partial Public Class MainForm
         TreeExporter.ErrorCount = 0
     End Sub
 
-    Private Sub adeditbtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem_EditREN.Click
+    Private Sub adeditbtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OctonaryMenuItem.Click
         Dim chsp, sp, ep, chel, chan As Integer
         Dim aname, aosg, aukt As String
         Dim adrs As DialogResult
@@ -654,9 +654,9 @@ Partial Public Class MainForm
         End If
 
         If achan = 0 Then
-            Call UpdateItemEntry(chsp, acrc, chan, acmt, 1, aukt)
+            Call UpdateListItems(chsp, acrc, chan, acmt, 1, aukt)
         Else
-            Call UpdateItemEntry(chsp, acrc, chan, acmt, 0, aukt)
+            Call UpdateListItems(chsp, acrc, chan, acmt, 0, aukt)
         End If
         ' The name sits at chsp + 2, after the marker and the character following it. Exactly
         ' aname.Length characters are replaced, so the rest of the text shifts by acrc.

@@ -181,7 +181,7 @@ Partial Public Class MainForm
     End Function
 
 
-    Private Sub ShowDocumentPathDialog(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OpenRootMenuItem.Click
+    Private Sub ShowDocumentPathDialog(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ZoomInItem.Click
         '概要:オープン時のルートパス設定
         '
         Dim frmOpenPath As OpenPathForm
@@ -292,7 +292,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub SetSelectedAsRoot(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles SetRootMenuItem.Click
+    Private Sub SetSelectedAsRoot(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ToolbarItem.Click
         '概要:選択フォルダをルートノードに変更
         '
         Dim nStart As Integer
@@ -334,7 +334,7 @@ Partial Public Class MainForm
         RestoreSelection()
     End Sub
 
-    Private Sub ChangeRootPath(ByVal sender As Object, ByVal e As EventArgs) Handles ChangeRootMenuItem.Click
+    Private Sub ChangeRootPath(ByVal sender As Object, ByVal e As EventArgs) Handles ZoomOutItem.Click
         '概要:ルートパスの変更
         '
         Dim nItemIndex As Integer
@@ -621,7 +621,7 @@ Partial Public Class MainForm
         End If
     End Function
 
-    Public Sub GoToParentFolder(ByVal sender As Object, ByVal e As EventArgs) Handles ParentFolderMenuItem.Click
+    Public Sub GoToParentFolder(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem052.Click
         '概要:親フォルダへ移動
         Dim nFocus As Integer
         Dim tnNode As TreeNode
@@ -699,7 +699,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub CollapseChildNodes(ByVal eventSender As Object, ByVal eventArg As System.Windows.Forms.TreeViewEventArgs) Handles FolderTree0.AfterCollapse, FolderTree1.AfterCollapse, FolderTree2.AfterCollapse
+    Private Sub CollapseChildNodes(ByVal eventSender As Object, ByVal eventArg As System.Windows.Forms.TreeViewEventArgs) Handles FolderTree.AfterCollapse, ItemTree.AfterCollapse, FolderTree2.AfterCollapse
         'リスト項目折りたたみ後の処理
         Dim tnNodeChild As TreeNode
         If _mapFileCount = 1 Then Exit Sub
@@ -715,7 +715,7 @@ Partial Public Class MainForm
 
     Private Sub ExpandSingleChildChain(ByVal eventSender As Object, _
                               ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs) _
-                          Handles FolderTree0.AfterExpand, FolderTree1.AfterExpand, FolderTree2.AfterExpand
+                          Handles FolderTree.AfterExpand, ItemTree.AfterExpand, FolderTree2.AfterExpand
         '子ノードが1つだけの間、続けて展開する
 
         Dim nodeExpand As TreeNode

@@ -43,7 +43,7 @@ Partial Public Class MainForm
             Call MapFolderIconsBackward(child) '再帰
         Next
     End Sub
-    Private Sub CheckSubfoldersExist(ByVal sender As Object, ByVal e As System.EventArgs) Handles checkSubfoldersMenuItem.Click
+    Private Sub CheckSubfoldersExist(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem28.Click
         Dim node As System.Windows.Forms.TreeNode = TreeSearchEngine.FolderTree.SelectedNode
         'ノードを特定できるかチェック
         If node Is Nothing Then
@@ -85,7 +85,7 @@ Partial Public Class MainForm
             End If
         End With
     End Sub
-    Private Sub ApplyForwardIconsToTree(ByVal sender As Object, ByVal e As System.EventArgs) Handles applyIconsMenuItem.Click
+    Private Sub ApplyForwardIconsToTree(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem29.Click
         If TreeSearchEngine.FolderTree.GetNodeCount(False) > 0 Then
             Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
             ' Only the first root node and its subtree are remapped.
@@ -93,7 +93,7 @@ Partial Public Class MainForm
             Me.Cursor = System.Windows.Forms.Cursors.Default
         End If
     End Sub
-    Private Sub CheckFilesExist(ByVal sender As Object, ByVal e As System.EventArgs) Handles checkFilesMenuItem.Click
+    Private Sub CheckFilesExist(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem30.Click
         Dim node As System.Windows.Forms.TreeNode = TreeSearchEngine.FolderTree.SelectedNode
         'ノードを特定できるかチェック
         If node Is Nothing Then
@@ -132,7 +132,7 @@ Partial Public Class MainForm
             End If
         End With
     End Sub
-    Private Sub ChangeDelimiterCode(ByVal sender As Object, ByVal e As System.EventArgs) Handles changeDelimiterMenuItem.Click
+    Private Sub ChangeDelimiterCode(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContentsItem.Click
         If FolderTree2.GetNodeCount(False) = 0 Then
             Exit Sub
         End If
@@ -241,11 +241,11 @@ Partial Public Class MainForm
             End If
         End If
     End Sub
-    Private Sub HandleDefaultAction(ByVal sender As Object, ByVal e As System.EventArgs) Handles renameTitleMenuItem.Click
+    Private Sub HandleDefaultAction(ByVal sender As Object, ByVal e As System.EventArgs) Handles IndexItem.Click
         Call RenameWindowTitle()
     End Sub
 
-    Private Sub CopySelectedItems(ByVal sender As Object, ByVal e As System.EventArgs) Handles copyItemsMenuItem1.Click, copyItemsMenuItem2.Click, copyItemsMenuItem3.Click, copyItemsMenuItem4.Click
+    Private Sub CopySelectedItems(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem31.Click, MenuItem32.Click, MenuItem36.Click, MenuItem37.Click
         Dim selectedIndices As System.Windows.Forms.ListView.SelectedIndexCollection = TreeSearchEngine.ItemList.SelectedIndices
         If selectedIndices.Count = 0 Then
             Exit Sub
@@ -289,7 +289,7 @@ Partial Public Class MainForm
         ' True keeps the text on the clipboard after the program exits.
         System.Windows.Forms.Clipboard.SetDataObject(CType(builder.ToString(), System.Object), True)
     End Sub
-    Private Sub CopyFolderPath(ByVal sender As Object, ByVal e As System.EventArgs) Handles copyFolderMenuItem1.Click, copyFolderMenuItem2.Click, copyFolderMenuItem3.Click, copyFolderMenuItem4.Click
+    Private Sub CopyFolderPath(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem33.Click, MenuItem34.Click, MenuItem38.Click, MenuItem39.Click
         '選択項目のパスではなくフォルダ項目の表示内容のパスを使用
         Dim target As String = GetCurrentPath()
         If target.Length = 0 Then
@@ -320,7 +320,7 @@ Partial Public Class MainForm
         End If
         System.Windows.Forms.Clipboard.SetDataObject(CType(target, System.Object), True)
     End Sub
-    Private Sub CopySelectionFromMenu(ByVal sender As Object, ByVal e As System.EventArgs) Handles copySelectionMenuItem1.Click, copySelectionMenuItem2.Click
+    Private Sub CopySelectionFromMenu(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem35.Click, MenuItem40.Click
         Dim caption As String = sender.ToString()
         ' The list handles the copy when it is the active control; otherwise the current folder
         ' path is copied.
@@ -338,9 +338,9 @@ Partial Public Class MainForm
             Call CopyFolderPath(caption, Nothing)
         End If
     End Sub
-    Private Sub AdjustCopyFormat(ByVal sender As Object, ByVal e As System.EventArgs) Handles copyFormatMenuItem1.Click, copyFormatMenuItem2.Click, copyFormatMenuItem3.Click, copyFormatMenuItem4.Click _
-            , copyFormatMenuItem5.Click, copyFormatMenuItem6.Click, copyFormatMenuItem7.Click, copyFormatMenuItem8.Click _
-            , copyFormatMenuItem9.Click, copyFormatMenuItem10.Click, copyFormatMenuItem11.Click, copyFormatMenuItem12.Click
+    Private Sub AdjustCopyFormat(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem41.Click, MenuItem42.Click, MenuItem43.Click, MenuItem44.Click _
+            , MenuItem45.Click, MenuItem46.Click, MenuItem47.Click, MenuItem48.Click _
+            , MenuItem012.Click, MenuItem022.Click, MenuItem032.Click, MenuItem042.Click
         ' The Tag loses one for every full five, e.g. 7 gives 6 and 13 gives 11.
         _copyDepth = CInt(CType(sender, System.Windows.Forms.ToolStripMenuItem).Tag)
         _copyDepth = _copyDepth - (_copyDepth \ 5)
@@ -520,10 +520,10 @@ Partial Public Class MainForm
         ToolStripContainer.LeftToolStripPanel.BackColor = panelColor
     End Sub
     Private Sub ToggleHighlightColor()
-        If TreeSearchEngine.ViewState.Indicator.BackColor = Color.Red Then
-            TreeSearchEngine.ViewState.Indicator.BackColor = Color.Blue
+        If TreeSearchEngine.ViewState.SideSplitter.BackColor = Color.Red Then
+            TreeSearchEngine.ViewState.SideSplitter.BackColor = Color.Blue
         Else
-            TreeSearchEngine.ViewState.Indicator.BackColor = Color.Red
+            TreeSearchEngine.ViewState.SideSplitter.BackColor = Color.Red
         End If
     End Sub
 
@@ -607,14 +607,14 @@ Partial Public Class MainForm
         Next
         Return result.Trim
     End Function
-    Private Sub RefreshRecentFilesMenu(ByVal sender As Object, ByVal e As System.EventArgs) Handles fileMenuItem.DropDownOpening
+    Private Sub RefreshRecentFilesMenu(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileMenu.DropDownOpening
         ' An empty tree sets PendingIndex to -1, which disables ExitItem below.
         If FolderTree2.GetNodeCount(False) = 0 Then
             Utilities.PendingIndex = -1
         End If
-        PrintItem.Visible = (NorveRaFormat.DataText.Length > 0) OrElse (Utilities.Options.EditMode = 1)
+        PrintItem.Visible = (NorveRaFormat.DataText.Length > 0) OrElse (Utilities.Options.IsDirty = 1)
         PrintPreviewItem.Text = If(NorveRaFormat.DataText.Length = 0, "ツリーの新規作成(&T)...", "閉じてツリーの新規作成(&T)...")
-        SaveItem.Text = If(Utilities.LoadState <> 0 OrElse Utilities.PendingIndex = 1 OrElse Utilities.Options.EditMode <> 0, "閉じて開く(&P)...", "開く(&P)...")
+        SaveItem.Text = If(Utilities.LoadState <> 0 OrElse Utilities.PendingIndex = 1 OrElse Utilities.Options.IsDirty <> 0, "閉じて開く(&P)...", "開く(&P)...")
         SaveAsItem.Enabled = True
         CloseItem.Enabled = True
         ExitItem.Enabled = (Utilities.PendingIndex <> -1)

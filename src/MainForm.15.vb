@@ -10,7 +10,7 @@ Partial Public Class MainForm
 
     'イベントハンドラ-----------------------------------------------------------------------
 
-    Private Sub UpdateToolbarState(ByVal sender As Object, ByVal e As System.EventArgs) Handles OperationMenu.DropDownOpening
+    Private Sub UpdateToolbarState(ByVal sender As Object, ByVal e As System.EventArgs) Handles SelectionMenu.DropDownOpening
         'ファイル・ディレクトリ操作メニューのアイテムの使用可否を更新
 
         Dim nodeSelected As Boolean
@@ -434,7 +434,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub UpdateEditMenus(ByVal sender As Object, ByVal e As System.EventArgs) _
-     Handles EditMenu.DropDownOpening
+     Handles DropDownMenuItem01.DropDownOpening
 
         Dim canPaste As Boolean = False
         Dim listFocused As Boolean = False
@@ -574,7 +574,7 @@ Partial Public Class MainForm
     ''' it closes.
     ''' </summary>
     Private Sub EnableCommandItems(ByVal sender As Object, ByVal e As System.EventArgs) _
-     Handles EditMenu.DropDownClosed
+     Handles DropDownMenuItem01.DropDownClosed
 
         MenuItem24.Enabled = True
         MenuItem052.Enabled = True
@@ -620,7 +620,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub UpdateZoomChecks(ByVal sender As Object, ByVal e As System.EventArgs) _
-     Handles CopyDepthMenu.DropDownOpening
+     Handles DropDownMenuItem04.DropDownOpening
 
         Dim item As System.Windows.Forms.ToolStripItem
         Dim isMenuItem As Boolean
@@ -641,7 +641,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub UpdateViewMenus(ByVal sender As Object, ByVal e As System.EventArgs) _
-     Handles DisplayMenu.DropDownOpening
+     Handles MenuItem262.DropDownOpening
 
         Dim singlePane As Boolean
 
@@ -659,11 +659,11 @@ Partial Public Class MainForm
             MenuItem272.Checked = (TreeSearchEngine.ItemList.View = System.Windows.Forms.View.Details)
 
             ' Only bit 0 of each pane state is shown as the check mark.
-            MenuItem282.Checked = ((TreeSearchEngine.ViewState.TreePaneState And 1) = 1)
+            MenuItem282.Checked = ((TreeSearchEngine.ViewState.FirstPaneState And 1) = 1)
 
-            MenuItem292.Checked = ((TreeSearchEngine.ViewState.ListPaneState And 1) = 1)
+            MenuItem292.Checked = ((TreeSearchEngine.ViewState.SecondPaneState And 1) = 1)
 
-            MenuItem302.Checked = (TreeSearchEngine.ViewState.SwapFlag = 1)
+            MenuItem302.Checked = (TreeSearchEngine.ViewState.ActiveSide = 1)
 
         End If
 
@@ -739,13 +739,13 @@ Partial Public Class MainForm
             End If
 
             ' SwapFlag must be toggled before HandleTabChanged so the handler sees the new layout.
-            If TreeSearchEngine.ViewState.SwapFlag = 0 Then
+            If TreeSearchEngine.ViewState.ActiveSide = 0 Then
 
-                TreeSearchEngine.ViewState.SwapFlag = 1
+                TreeSearchEngine.ViewState.ActiveSide = 1
 
             Else
 
-                TreeSearchEngine.ViewState.SwapFlag = 0
+                TreeSearchEngine.ViewState.ActiveSide = 0
 
             End If
 
@@ -855,7 +855,7 @@ Partial Public Class MainForm
             TreeSearchEngine.DetailBox.ResumeLayout()
 
             'タブ順序を更新
-            If TreeSearchEngine.ViewState.SwapFlag = 0 Then
+            If TreeSearchEngine.ViewState.ActiveSide = 0 Then
 
                 TreeSearchEngine.FolderTree.TabIndex = 0
                 TreeSearchEngine.ContentBox.TabIndex = 1
@@ -876,7 +876,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub InsertTabCharacter(ByVal sender As Object, ByVal e As System.EventArgs) _
-     Handles InsertTabMenuItem.Click
+     Handles MenuItem332.Click
 
         Dim box As System.Windows.Forms.TextBox
 
@@ -918,7 +918,7 @@ Partial Public Class MainForm
     Public Sub OnToggleTreePane(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem282.Click
 
         ' Xor 1 flips bit 0 of the pane state.
-        SyncScrollLeft(TreeSearchEngine.ViewState.TreePaneState Xor 1)
+        SyncScrollLeft(TreeSearchEngine.ViewState.FirstPaneState Xor 1)
 
         If TreeSearchEngine.FolderTree.SelectedNode IsNot Nothing Then
 
@@ -930,7 +930,7 @@ Partial Public Class MainForm
 
     Public Sub OnToggleListPane(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem292.Click
 
-        SyncScrollRight(TreeSearchEngine.ViewState.ListPaneState Xor 1)
+        SyncScrollRight(TreeSearchEngine.ViewState.SecondPaneState Xor 1)
 
         EnsureListItemVisible()
 
@@ -943,14 +943,14 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnMainSplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles _
-     CenterSplitter.SplitterMoved, LeftSplitter.SplitterMoved, RightSplitter.SplitterMoved
+     MainSplitter.SplitterMoved, LeftSplitter.SplitterMoved, RightSplitter.SplitterMoved
 
         ScrollSelectionsIntoView()
 
     End Sub
 
     Private Sub OnTreeMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _
-     CenterSplitter.MouseClick, LeftSplitter.MouseClick, RightSplitter.MouseClick
+     MainSplitter.MouseClick, LeftSplitter.MouseClick, RightSplitter.MouseClick
 
         '右ボタンならば
         If Not (e.Button = System.Windows.Forms.MouseButtons.Right) Then
@@ -968,7 +968,7 @@ Partial Public Class MainForm
     ''' modes 7 and 1.
     ''' </summary>
     Private Sub OnToggleDetailsPanel(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
-     CenterSplitter.DoubleClick, LeftSplitter.DoubleClick, RightSplitter.DoubleClick
+     MainSplitter.DoubleClick, LeftSplitter.DoubleClick, RightSplitter.DoubleClick
 
         If MainMenu.Visible = True Then
 
@@ -991,8 +991,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnPaneLayoutChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
-     TopSplitter.DoubleClick, TopSplitter2.DoubleClick, TopSplitter3.DoubleClick, _
-     BottomSplitter1.DoubleClick, BottomSplitter2.DoubleClick, BottomSplitter3.DoubleClick
+     TopSplitter.DoubleClick, MiddleSplitter.DoubleClick, BottomSplitter.DoubleClick, _
+     InnerSplitter.DoubleClick, OuterSplitter.DoubleClick, EdgeSplitter.DoubleClick
 
         Dim paneChar As Char
         Dim canSplit As Boolean = True
@@ -1003,7 +1003,7 @@ Partial Public Class MainForm
 
         Dim upperTop As Integer, lowerTop As Integer, sideLeft As Integer
 
-        If TreeSearchEngine.ViewState.SwapFlag = 1 Then
+        If TreeSearchEngine.ViewState.ActiveSide = 1 Then
 
             canSplit = False
 
@@ -1011,7 +1011,7 @@ Partial Public Class MainForm
 
         ' No split happens in the swapped layout, when PaneFlags(0) is set, or when the target
         ' text box is disabled.
-        If canSplit = True AndAlso TreeSearchEngine.ViewState.PaneFlags(0) <> 0 Then
+        If canSplit = True AndAlso TreeSearchEngine.ViewState.HitTestSplitter(0) <> 0 Then
 
             canSplit = False
 
@@ -1033,11 +1033,11 @@ Partial Public Class MainForm
 
         ' Panel positions are recorded before the layout is reset. The pane is split only if the
         ' reset moved nothing, meaning the layout was already in its default state.
-        upperTop = TreeSearchEngine.ViewState.TopPanel.Top
+        upperTop = TreeSearchEngine.ViewState.TopSplitter.Top
 
-        lowerTop = TreeSearchEngine.ViewState.BottomPanel.Top
+        lowerTop = TreeSearchEngine.ViewState.BottomSplitter.Top
 
-        sideLeft = TreeSearchEngine.ViewState.SidePanel.Left
+        sideLeft = TreeSearchEngine.ViewState.SideSplitter.Left
 
         If ViewMode = 1 Then
 
@@ -1052,7 +1052,7 @@ Partial Public Class MainForm
         End If
 
         ' Swapping back restores the unswapped pairing before the pane sizes are reset.
-        If TreeSearchEngine.ViewState.SwapFlag = 1 Then
+        If TreeSearchEngine.ViewState.ActiveSide = 1 Then
 
             SwapPanes()
 
@@ -1065,9 +1065,9 @@ Partial Public Class MainForm
         SetPaneWidth(1)
 
         canSplit = (canSplit _
-         AndAlso TreeSearchEngine.ViewState.TopPanel.Top = upperTop _
-         AndAlso TreeSearchEngine.ViewState.BottomPanel.Top = lowerTop _
-         AndAlso TreeSearchEngine.ViewState.SidePanel.Left = sideLeft)
+         AndAlso TreeSearchEngine.ViewState.TopSplitter.Top = upperTop _
+         AndAlso TreeSearchEngine.ViewState.BottomSplitter.Top = lowerTop _
+         AndAlso TreeSearchEngine.ViewState.SideSplitter.Left = sideLeft)
 
         If Not canSplit Then
 
@@ -1078,14 +1078,14 @@ Partial Public Class MainForm
             If paneChar = "1"c Then
 
                 SetPaneWidth(2)
-                TreeSearchEngine.ViewState.TopTextHeight = 0
-                TreeSearchEngine.ViewState.ApplyLayout()
+                TreeSearchEngine.ViewState.FirstPaneHeight = 0
+                TreeSearchEngine.ViewState.RecalculateLayout()
 
             Else
 
                 SetPaneWidth(0)
-                TreeSearchEngine.ViewState.BottomTextHeight = 0
-                TreeSearchEngine.ViewState.ApplyLayout()
+                TreeSearchEngine.ViewState.SecondPaneHeight = 0
+                TreeSearchEngine.ViewState.RecalculateLayout()
 
             End If
 
@@ -1096,17 +1096,17 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnTreeSplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles _
-     TopSplitter.SplitterMoved, TopSplitter2.SplitterMoved, TopSplitter3.SplitterMoved
+     TopSplitter.SplitterMoved, MiddleSplitter.SplitterMoved, BottomSplitter.SplitterMoved
 
         Dim bEnterFlag As Boolean
 
         'プレビューテキストボックスの高さが変わっていれば
-        If TreeSearchEngine.ViewState.TopTextHeight <> TreeSearchEngine.ViewState.TopTextBox.Height Then
+        If TreeSearchEngine.ViewState.FirstPaneHeight <> TreeSearchEngine.ViewState.PathBox.Height Then
 
             'プレビュー表示テキストボックスの高さを記録
-            TreeSearchEngine.ViewState.TopTextHeight = TreeSearchEngine.ViewState.TopTextBox.Height
+            TreeSearchEngine.ViewState.FirstPaneHeight = TreeSearchEngine.ViewState.PathBox.Height
 
-            TreeSearchEngine.ViewState.ApplyLayout()
+            TreeSearchEngine.ViewState.RecalculateLayout()
 
             If TreeSearchEngine.FolderTree.SelectedNode Is Nothing = False Then
 
@@ -1114,7 +1114,7 @@ Partial Public Class MainForm
 
             End If
 
-            TreeSearchEngine.ViewState.TopTextBox.ScrollToCaret()
+            TreeSearchEngine.ViewState.PathBox.ScrollToCaret()
 
         Else
 
@@ -1122,12 +1122,12 @@ Partial Public Class MainForm
 
             ' A green panel or a disabled text box keeps focus off the text box and sends it to
             ' the tree or list instead.
-            If TreeSearchEngine.ViewState.TopPanel.BackColor <> System.Drawing.Color.Green Then
+            If TreeSearchEngine.ViewState.TopSplitter.BackColor <> System.Drawing.Color.Green Then
 
-                If TreeSearchEngine.ViewState.TopTextBox.Enabled = True Then
+                If TreeSearchEngine.ViewState.PathBox.Enabled = True Then
 
                     'プレビュー表示テキストボックスにフォーカスを移動
-                    TreeSearchEngine.ViewState.TopTextBox.Select()
+                    TreeSearchEngine.ViewState.PathBox.Select()
 
                     bEnterFlag = False
 
@@ -1136,7 +1136,7 @@ Partial Public Class MainForm
             End If
 
             ' When swapped, the top pane belongs to the list rather than the tree.
-            If TreeSearchEngine.ViewState.SwapFlag = 0 Then
+            If TreeSearchEngine.ViewState.ActiveSide = 0 Then
 
                 '選択ノードがNothingでない場合
                 If TreeSearchEngine.FolderTree.SelectedNode Is Nothing = False Then
@@ -1168,31 +1168,31 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnListSplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles _
-     BottomSplitter1.SplitterMoved, BottomSplitter2.SplitterMoved, BottomSplitter3.SplitterMoved
+     InnerSplitter.SplitterMoved, OuterSplitter.SplitterMoved, EdgeSplitter.SplitterMoved
 
         Dim bEnterFlag As Boolean
 
-        If TreeSearchEngine.ViewState.BottomTextHeight <> TreeSearchEngine.ViewState.BottomTextBox.Height Then
+        If TreeSearchEngine.ViewState.SecondPaneHeight <> TreeSearchEngine.ViewState.NameBox.Height Then
 
             'プレビュー表示テキストボックスの高さを記録
-            TreeSearchEngine.ViewState.BottomTextHeight = TreeSearchEngine.ViewState.BottomTextBox.Height
+            TreeSearchEngine.ViewState.SecondPaneHeight = TreeSearchEngine.ViewState.NameBox.Height
 
-            TreeSearchEngine.ViewState.ApplyLayout()
+            TreeSearchEngine.ViewState.RecalculateLayout()
 
             EnsureListItemVisible()
 
-            TreeSearchEngine.ViewState.BottomTextBox.ScrollToCaret()
+            TreeSearchEngine.ViewState.NameBox.ScrollToCaret()
 
         Else
 
             bEnterFlag = True
 
-            If TreeSearchEngine.ViewState.BottomPanel.BackColor <> System.Drawing.Color.Green Then
+            If TreeSearchEngine.ViewState.BottomSplitter.BackColor <> System.Drawing.Color.Green Then
 
-                If TreeSearchEngine.ViewState.BottomTextBox.Enabled = True Then
+                If TreeSearchEngine.ViewState.NameBox.Enabled = True Then
 
                     'プレビュー表示テキストボックスにフォーカスを移動
-                    TreeSearchEngine.ViewState.BottomTextBox.Select()
+                    TreeSearchEngine.ViewState.NameBox.Select()
 
                     bEnterFlag = False
 
@@ -1200,7 +1200,7 @@ Partial Public Class MainForm
 
             End If
 
-            If TreeSearchEngine.ViewState.SwapFlag = 0 Then
+            If TreeSearchEngine.ViewState.ActiveSide = 0 Then
 
                 EnsureListItemVisible()
 
@@ -1232,7 +1232,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnListMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _
-     TopSplitter.MouseClick, TopSplitter2.MouseClick, TopSplitter3.MouseClick
+     TopSplitter.MouseClick, MiddleSplitter.MouseClick, BottomSplitter.MouseClick
 
         '右ボタンならば
         If Not (e.Button = System.Windows.Forms.MouseButtons.Right) Then
@@ -1257,18 +1257,18 @@ Partial Public Class MainForm
 
         ' The top text is treated as maximized when its panel sits at 0 and the container fills
         ' the page apart from the side panel.
-        isMaximized = (TreeSearchEngine.ViewState.TopPanel.Top = 0 _
-         AndAlso TreeSearchEngine.ViewState.TextContainer.Width = MainTabs.TabPages.Item(TreeSearchEngine.ActivePageIndex).Width - TreeSearchEngine.ViewState.SidePanel.Width)
+        isMaximized = (TreeSearchEngine.ViewState.TopSplitter.Top = 0 _
+         AndAlso TreeSearchEngine.ViewState.DetailPanel.Width = MainTabs.TabPages.Item(TreeSearchEngine.ActivePageIndex).Width - TreeSearchEngine.ViewState.SideSplitter.Width)
 
         If isMaximized = True Then
 
             ' The restored height is clamped to the range from 0 to the container height minus the
             ' panel height.
-            flag = (i > TreeSearchEngine.ViewState.TextContainer.Height - TreeSearchEngine.ViewState.TopPanel.Height)
+            flag = (i > TreeSearchEngine.ViewState.DetailPanel.Height - TreeSearchEngine.ViewState.TopSplitter.Height)
 
             If flag = True Then
 
-                i = TreeSearchEngine.ViewState.TextContainer.Height - TreeSearchEngine.ViewState.TopPanel.Height
+                i = TreeSearchEngine.ViewState.DetailPanel.Height - TreeSearchEngine.ViewState.TopSplitter.Height
 
             End If
 
@@ -1280,15 +1280,15 @@ Partial Public Class MainForm
 
             End If
 
-            TreeSearchEngine.ViewState.TextContainer.Width = j
+            TreeSearchEngine.ViewState.DetailPanel.Width = j
 
-            TreeSearchEngine.ViewState.TopTextHeight = i
+            TreeSearchEngine.ViewState.FirstPaneHeight = i
 
-            TreeSearchEngine.ViewState.ApplyLayout()
+            TreeSearchEngine.ViewState.RecalculateLayout()
 
             ScrollSelectionsIntoView()
 
-            flag = (TreeSearchEngine.ViewState.SwapFlag = 0)
+            flag = (TreeSearchEngine.ViewState.ActiveSide = 0)
 
             If flag = True Then
 
@@ -1305,12 +1305,12 @@ Partial Public Class MainForm
             ' When this text pane's tree or list is not the current view, it is focused first so a
             ' selection exists.
             flag = (ViewMode = 0 _
-             OrElse (TreeSearchEngine.ViewState.SwapFlag = 1 AndAlso ViewMode = 1) _
-             OrElse (TreeSearchEngine.ViewState.SwapFlag = 0 AndAlso ViewMode = 2))
+             OrElse (TreeSearchEngine.ViewState.ActiveSide = 1 AndAlso ViewMode = 1) _
+             OrElse (TreeSearchEngine.ViewState.ActiveSide = 0 AndAlso ViewMode = 2))
 
             If flag = True Then
 
-                If TreeSearchEngine.ViewState.SwapFlag = 0 Then
+                If TreeSearchEngine.ViewState.ActiveSide = 0 Then
 
                     FocusCurrentItem(1)
 
@@ -1331,17 +1331,17 @@ Partial Public Class MainForm
 
             ' The current size is saved as a ratio before maximizing, so a later right-click can
             ' restore it.
-            _pathFlags(TreeSearchEngine.ActivePageIndex * 2) = CInt(TreeSearchEngine.ViewState.TopTextHeight * 10000 / (MainTabs.TabPages.Item(TreeSearchEngine.ActivePageIndex).Height - TopSplitter.Height))
+            _pathFlags(TreeSearchEngine.ActivePageIndex * 2) = CInt(TreeSearchEngine.ViewState.FirstPaneHeight * 10000 / (MainTabs.TabPages.Item(TreeSearchEngine.ActivePageIndex).Height - TopSplitter.Height))
 
-            _pathFlags(TreeSearchEngine.ActivePageIndex * 2 + 1) = CInt(TreeSearchEngine.ViewState.TextContainer.Width * 10000 / (MainTabs.TabPages.Item(TreeSearchEngine.ActivePageIndex).Width - LeftSplitter.Width))
+            _pathFlags(TreeSearchEngine.ActivePageIndex * 2 + 1) = CInt(TreeSearchEngine.ViewState.DetailPanel.Width * 10000 / (MainTabs.TabPages.Item(TreeSearchEngine.ActivePageIndex).Width - LeftSplitter.Width))
 
             TreeSearchEngine.ItemList.BeginUpdate()
 
             SetPaneWidth(2)
 
-            TreeSearchEngine.ViewState.TopTextHeight = TreeSearchEngine.ViewState.TextContainer.Height - TreeSearchEngine.ViewState.TopPanel.Height
+            TreeSearchEngine.ViewState.FirstPaneHeight = TreeSearchEngine.ViewState.DetailPanel.Height - TreeSearchEngine.ViewState.TopSplitter.Height
 
-            TreeSearchEngine.ViewState.ApplyLayout()
+            TreeSearchEngine.ViewState.RecalculateLayout()
 
             TreeSearchEngine.ItemList.EndUpdate()
 
@@ -1353,7 +1353,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnTextMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _
-     BottomSplitter1.MouseClick, BottomSplitter2.MouseClick, BottomSplitter3.MouseClick
+     InnerSplitter.MouseClick, OuterSplitter.MouseClick, EdgeSplitter.MouseClick
 
         '右ボタンならば
         If Not (e.Button = System.Windows.Forms.MouseButtons.Right) Then
@@ -1376,15 +1376,15 @@ Partial Public Class MainForm
 
         ' The bottom text is treated as maximized when its panel sits at 0 and the container width
         ' is 0.
-        isMaximized = (TreeSearchEngine.ViewState.BottomPanel.Top = 0 AndAlso TreeSearchEngine.ViewState.TextContainer.Width = 0)
+        isMaximized = (TreeSearchEngine.ViewState.BottomSplitter.Top = 0 AndAlso TreeSearchEngine.ViewState.DetailPanel.Width = 0)
 
         If isMaximized = True Then
 
-            flag = (i > TreeSearchEngine.ViewState.TextContainer.Height - TreeSearchEngine.ViewState.BottomPanel.Height)
+            flag = (i > TreeSearchEngine.ViewState.DetailPanel.Height - TreeSearchEngine.ViewState.BottomSplitter.Height)
 
             If flag = True Then
 
-                i = TreeSearchEngine.ViewState.TextContainer.Height - TreeSearchEngine.ViewState.BottomPanel.Height
+                i = TreeSearchEngine.ViewState.DetailPanel.Height - TreeSearchEngine.ViewState.BottomSplitter.Height
 
             End If
 
@@ -1396,15 +1396,15 @@ Partial Public Class MainForm
 
             End If
 
-            TreeSearchEngine.ViewState.TextContainer.Width = j
+            TreeSearchEngine.ViewState.DetailPanel.Width = j
 
-            TreeSearchEngine.ViewState.BottomTextHeight = i
+            TreeSearchEngine.ViewState.SecondPaneHeight = i
 
-            TreeSearchEngine.ViewState.ApplyLayout()
+            TreeSearchEngine.ViewState.RecalculateLayout()
 
             ScrollSelectionsIntoView()
 
-            flag = (TreeSearchEngine.ViewState.SwapFlag = 0)
+            flag = (TreeSearchEngine.ViewState.ActiveSide = 0)
 
             If flag = True Then
 
@@ -1419,12 +1419,12 @@ Partial Public Class MainForm
         Else
 
             flag = (ViewMode = 0 _
-             OrElse (TreeSearchEngine.ViewState.SwapFlag = 1 AndAlso ViewMode = 2) _
-             OrElse (TreeSearchEngine.ViewState.SwapFlag = 0 AndAlso ViewMode = 1))
+             OrElse (TreeSearchEngine.ViewState.ActiveSide = 1 AndAlso ViewMode = 2) _
+             OrElse (TreeSearchEngine.ViewState.ActiveSide = 0 AndAlso ViewMode = 1))
 
             If flag = True Then
 
-                If TreeSearchEngine.ViewState.SwapFlag = 0 Then
+                If TreeSearchEngine.ViewState.ActiveSide = 0 Then
 
                     FocusListItem(1)
 
@@ -1442,17 +1442,17 @@ Partial Public Class MainForm
 
             End If
 
-            _pathFlags(TreeSearchEngine.ActivePageIndex * 2) = CInt(TreeSearchEngine.ViewState.BottomTextHeight * 10000 / (MainTabs.TabPages.Item(TreeSearchEngine.ActivePageIndex).Height - TopSplitter.Height))
+            _pathFlags(TreeSearchEngine.ActivePageIndex * 2) = CInt(TreeSearchEngine.ViewState.SecondPaneHeight * 10000 / (MainTabs.TabPages.Item(TreeSearchEngine.ActivePageIndex).Height - TopSplitter.Height))
 
-            _pathFlags(TreeSearchEngine.ActivePageIndex * 2 + 1) = CInt(TreeSearchEngine.ViewState.TextContainer.Width * 10000 / (MainTabs.TabPages.Item(TreeSearchEngine.ActivePageIndex).Width - LeftSplitter.Width))
+            _pathFlags(TreeSearchEngine.ActivePageIndex * 2 + 1) = CInt(TreeSearchEngine.ViewState.DetailPanel.Width * 10000 / (MainTabs.TabPages.Item(TreeSearchEngine.ActivePageIndex).Width - LeftSplitter.Width))
 
             TreeSearchEngine.ItemList.BeginUpdate()
 
             SetPaneWidth(0)
 
-            TreeSearchEngine.ViewState.BottomTextHeight = TreeSearchEngine.ViewState.TextContainer.Height - TreeSearchEngine.ViewState.BottomPanel.Height
+            TreeSearchEngine.ViewState.SecondPaneHeight = TreeSearchEngine.ViewState.DetailPanel.Height - TreeSearchEngine.ViewState.BottomSplitter.Height
 
-            TreeSearchEngine.ViewState.ApplyLayout()
+            TreeSearchEngine.ViewState.RecalculateLayout()
 
             TreeSearchEngine.ItemList.EndUpdate()
 
@@ -1463,7 +1463,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnSwitchPaneClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
-     SwitchPaneMenuItem.Click
+     DuodenaryMenuItem.Click
 
         Dim pane As Integer
 
@@ -1507,7 +1507,7 @@ Partial Public Class MainForm
 
             ' In the swapped layout, 3 - pane exchanges 1 and 2, so the ratio applied is for the
             ' pane physically holding that view.
-            If TreeSearchEngine.ViewState.SwapFlag = 1 Then
+            If TreeSearchEngine.ViewState.ActiveSide = 1 Then
 
                 pane = 3 - pane
 

@@ -11,7 +11,7 @@ Partial Public Class MainForm
 	'　項目説明	：表示メニューの表示処理
 	'　備考		：
 	'========================================================================================
-	Private Sub UpdateMenuState(ByVal sender As Object, ByVal e As EventArgs) Handles OptionsMenu.DropDownOpening
+	Private Sub UpdateMenuState(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem362.DropDownOpening
 
 		Dim moveState As Integer
 
@@ -87,7 +87,7 @@ Partial Public Class MainForm
 	'　項目説明	：タブを切り替える
 	'　備考		：
 	'========================================================================================
-	Private Sub SelectNextTab(ByVal sender As Object, ByVal e As EventArgs) Handles NextTabMenuItem.Click
+	Private Sub SelectNextTab(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem392.Click
 
 		With MainTabs
 			' Moves past the last tab and wraps to the first one.
@@ -107,7 +107,7 @@ Partial Public Class MainForm
 	'　項目説明	：タブを逆に切り替える
 	'　備考		：
 	'========================================================================================
-	Private Sub SelectPreviousTab(ByVal sender As Object, ByVal e As EventArgs) Handles PreviousTabMenuItem.Click
+	Private Sub SelectPreviousTab(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem402.Click
 
 		With MainTabs
 			' Moves before the first tab and wraps to the last one.
@@ -127,7 +127,7 @@ Partial Public Class MainForm
 	'　項目説明	：ツリービューを選択する
 	'　備考		：
 	'========================================================================================
-	Private Sub FocusActiveViewHandler(ByVal sender As Object, ByVal e As EventArgs) Handles FocusTreeMenuItem.Click
+	Private Sub FocusActiveViewHandler(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem412.Click
 
 		FocusCurrentItem(0)
 
@@ -180,7 +180,7 @@ Partial Public Class MainForm
 	'　項目説明	：リストビューを選択する
 	'　備考		：
 	'========================================================================================
-	Private Sub FocusListItemHandler(ByVal sender As Object, ByVal e As EventArgs) Handles FocusListMenuItem.Click
+	Private Sub FocusListItemHandler(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem422.Click
 
 		FocusListItem(0)
 
@@ -235,7 +235,7 @@ Partial Public Class MainForm
 	'　項目説明	：開く場所を親フォルダに移動する
 	'　備考		：
 	'========================================================================================
-	Private Sub NavigateToParent(ByVal sender As Object, ByVal e As EventArgs) Handles ParentFolderMenuItem.Click
+	Private Sub NavigateToParent(ByVal sender As Object, ByVal e As EventArgs) Handles TertiaryMenuItem.Click
 
 		Dim mode As Integer
 
@@ -291,7 +291,7 @@ Partial Public Class MainForm
 	'　項目説明	：次のオブジェクトを選択する
 	'　備考		：
 	'========================================================================================
-	Private Sub SelectPreviousNode(ByVal sender As Object, ByVal e As EventArgs) Handles PreviousNodeMenuItem.Click
+	Private Sub SelectPreviousNode(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem263.Click
 
 		Dim skip As Integer
 
@@ -329,7 +329,7 @@ Partial Public Class MainForm
 	'　項目説明	：次のオブジェクトを選択する
 	'　備考		：
 	'========================================================================================
-	Private Sub SelectNextItem(ByVal sender As Object, ByVal e As EventArgs) Handles NextItemMenuItem.Click
+	Private Sub SelectNextItem(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem273.Click
 
 		Dim skip As Integer
 
@@ -382,7 +382,7 @@ Partial Public Class MainForm
 	'　出力		：なし
 	'　備考		：
 	'========================================================================================
-	Private Sub SelectNextNode(ByVal sender As Object, ByVal e As EventArgs) Handles NextNodeMenuItem.Click
+	Private Sub SelectNextNode(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem313.Click
 
 		Dim skip As Integer
 
@@ -421,7 +421,7 @@ Partial Public Class MainForm
 	'　項目説明	：1つ上のオブジェクトを選択する
 	'　備考		：
 	'========================================================================================
-	Private Sub SelectPreviousItem(ByVal sender As Object, ByVal e As EventArgs) Handles PreviousItemMenuItem.Click
+	Private Sub SelectPreviousItem(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem323.Click
 
 		Dim skip As Integer
 
@@ -588,12 +588,12 @@ Partial Public Class MainForm
 		parentItem = menu.Items.Add("挿入/追加/名前変更(&9)")
 		Dim subMenu As ContextMenuStrip
 		subMenu = New ContextMenuStrip()
-		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem(SenaryMenuItem.Text, SenaryMenuItem.Image, New EventHandler(AddressOf Me.HandleInsertClicked)))
-		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem(NonaryMenuItem.Text, NonaryMenuItem.Image, New EventHandler(AddressOf Me.HandleAddClicked)))
-		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem(DenaryMenuItem.Text, DenaryMenuItem.Image, New EventHandler(AddressOf Me.HandleAddClicked)))
-		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem(SeptenaryMenuItem.Text, SeptenaryMenuItem.Image, New EventHandler(AddressOf Me.HandleRenameClicked)))
-		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem(UndenaryMenuItem.Text, UndenaryMenuItem.Image, New EventHandler(AddressOf Me.HandleCreateClicked)))
-		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem(OctonaryMenuItem.Text, OctonaryMenuItem.Image, New EventHandler(AddressOf Me.HandleAppendClicked)))
+		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem(SenaryMenuItem.Text, SenaryMenuItem.Image, New EventHandler(AddressOf Me.addfbtn_Click)))
+		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem(NonaryMenuItem.Text, NonaryMenuItem.Image, New EventHandler(AddressOf Me.adfilebtn_Click)))
+		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem(DenaryMenuItem.Text, DenaryMenuItem.Image, New EventHandler(AddressOf Me.adfilebtn_Click)))
+		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem(SeptenaryMenuItem.Text, SeptenaryMenuItem.Image, New EventHandler(AddressOf Me.adbtn_Click)))
+		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem(UndenaryMenuItem.Text, UndenaryMenuItem.Image, New EventHandler(AddressOf Me.adsbtn_Click)))
+		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem(OctonaryMenuItem.Text, OctonaryMenuItem.Image, New EventHandler(AddressOf Me.adeditbtn_Click)))
 		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem("オブジェクトのフルパスのコピー(&1)", ToolButton5.Image, New EventHandler(AddressOf Me.CopySelectionFromMenu)))
 		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem("オブジェクトのフルパスの追加コピー(&2)", ToolButton6.Image, New EventHandler(AddressOf Me.CopySelectionFromMenu)))
 		subMenu.Items.Add(New System.Windows.Forms.ToolStripMenuItem("オブジェクトの名前のコピー(&3)", ToolButton7.Image, New EventHandler(AddressOf Me.CopySelectionFromContext)))

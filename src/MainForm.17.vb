@@ -66,7 +66,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ListItemDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemDragEventArgs) _
-                                    Handles ListPane1.ItemDrag, ListPane2.ItemDrag, ListPane3.ItemDrag
+                                    Handles FileListView.ItemDrag, DetailListView.ItemDrag, ItemsList.ItemDrag
 
         '======== < variables > ==================================================
         Dim pEff As System.Windows.Forms.DragDropEffects '操作属性
@@ -128,7 +128,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ListMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) _
-                    Handles ListPane1.MouseDown, ListPane2.MouseDown, ListPane3.MouseDown
+                    Handles FileListView.MouseDown, DetailListView.MouseDown, ItemsList.MouseDown
 
         If e.Button = System.Windows.Forms.MouseButtons.Right Then _insertMode = 1 Else _insertMode = 0
         Dim list As System.Windows.Forms.ListView = sender
@@ -212,7 +212,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ListMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) _
-                   Handles ListPane1.MouseUp, ListPane2.MouseUp, ListPane3.MouseUp
+                   Handles FileListView.MouseUp, DetailListView.MouseUp, ItemsList.MouseUp
         If _listClickState = -1 Then _listClickState = 1
         Dim list As System.Windows.Forms.ListView = sender
         If e.Button <> System.Windows.Forms.MouseButtons.Right Then

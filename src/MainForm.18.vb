@@ -5,7 +5,7 @@ Imports System.Text
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub SyncTree(ByVal sender As Object, ByVal e As System.EventArgs) Handles dsc.Click
+    Private Sub SyncTree(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileNewMenuItem.Click
         Dim commonIndex As Integer
         Dim insertIndex As Integer
         Dim childNode As System.Windows.Forms.TreeNode

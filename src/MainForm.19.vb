@@ -312,7 +312,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Keeps only the selected folders and rebuilds; does nothing when no folder is selected.
     ''' </summary>
-    Private Sub HandleFolderToggle(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dsd.Click
+    Private Sub HandleFolderToggle(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileOpenMenuItem.Click
         If IsFolderSelected = 0 Then
             Return
         End If
@@ -322,7 +322,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Keeps only the selected files and rebuilds; does nothing when no file is selected.
     ''' </summary>
-    Private Sub HandleFileToggle(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dse.Click
+    Private Sub HandleFileToggle(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileSaveMenuItem.Click
         If IsFileSelected = 0 Then
             Return
         End If
@@ -331,7 +331,7 @@ Partial Public Class MainForm
     End Sub
 
 
-    Private Sub LoadDirectory(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dsf.Click
+    Private Sub LoadDirectory(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileCloseMenuItem.Click
 
         Dim driveResult As Integer, folderPath As String, rootNode As TreeNode
         Dim rootInfo, parentInfo As IO.DirectoryInfo, parts() As String
@@ -399,21 +399,21 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub HandleFolderReload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dsg.Click
+    Private Sub HandleFolderReload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditUndoMenuItem.Click
         If IsFolderSelected = 0 Then
             Return
         End If
         IsFileSelected = 0
         LoadDirectory(sender, e)
     End Sub
-    Private Sub HandleFileReload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dsh.Click
+    Private Sub HandleFileReload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditCopyMenuItem.Click
         If IsFileSelected = 0 Then
             Return
         End If
         IsFolderSelected = 0
         LoadDirectory(sender, e)
     End Sub
-    Private Sub HandleViewModeClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dsj.Click
+    Private Sub HandleViewModeClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditDeleteMenuItem.Click
         If TreeSearchEngine.ActivePageIndex <> 0 Then
             MainTabs.SelectedIndex = 0
         End If
@@ -421,7 +421,7 @@ Partial Public Class MainForm
         ShowNewTreeDialog(2)
     End Sub
 
-    Private Sub HandleSearchClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dsi.Click
+    Private Sub HandleSearchClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditPasteMenuItem.Click
         If TreeSearchEngine.ActivePageIndex <> 0 Then
             MainTabs.SelectedIndex = 0
         End If
@@ -442,7 +442,7 @@ Partial Public Class MainForm
         Return TreeSearchEngine.FolderTree.SelectedNode
     End Function
 
-    Private Sub CopyNamesToClipboard(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dsl.Click
+    Private Sub CopyNamesToClipboard(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpAboutMenuItem.Click
 
         Dim started As Integer, quote As String, separator As String
         GetCopyDelimiters(_copyDepth, quote, separator)
@@ -477,7 +477,7 @@ Partial Public Class MainForm
         Clipboard.SetDataObject(text.ToString(), True)
 
     End Sub
-    Private Sub HandleMenuOpening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles dsb.Opening
+    Private Sub HandleMenuOpening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ListContextMenu.Opening
 
     End Sub
     ''' <summary>
@@ -512,7 +512,7 @@ Partial Public Class MainForm
 
         Return count
     End Function
-    Private Sub RenameSelectedNode(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles diy.Click
+    Private Sub RenameSelectedNode(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RecentItem.Click
 
         Dim termPos As Integer, endPos As Integer, padding As Integer
         Dim nodeIndex As Integer = CType(TreeExporter.SourceRoot.Tag, NodeTag).Index

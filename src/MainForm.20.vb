@@ -1,7 +1,7 @@
 Partial Public Class MainForm
     Inherits Form
 
-    Private Sub MergeWithParentClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MergeWithParentMenuItem.Click
+    Private Sub MergeWithParentClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HistoryItem.Click
 
         ' 一本道の下層ノードを一つのノードに結合する処理
 
@@ -156,7 +156,7 @@ Partial Public Class MainForm
         Return t_astr.Substring(t_aPosi + 1)
     End Function
 
-    Private Sub SplitNodeClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SplitNodeMenuItem.Click
+    Private Sub SplitNodeClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ThemeItem.Click
 
         ' 区切り文字を含むノードを下層のノードに分割する処理
 
@@ -275,12 +275,12 @@ Partial Public Class MainForm
 
     Private Sub SelectDropDownItem(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles _
-            StyleMark0MenuItem.Click, StyleMark1MenuItem.Click, StyleMark2MenuItem.Click, _
-            StyleMark3MenuItem.Click, StyleMark4MenuItem.Click, StyleMark5MenuItem.Click, _
-            StyleMark6MenuItem.Click, StyleMark7MenuItem.Click, StyleMark8MenuItem.Click, _
-            StyleMark9MenuItem.Click, StyleMark10MenuItem.Click, StyleMark11MenuItem.Click, _
-            StyleMark12MenuItem.Click, StyleMark13MenuItem.Click, StyleMark14MenuItem.Click, _
-            StyleMark15MenuItem.Click
+            EnglishItem.Click, FrenchItem.Click, GermanItem.Click, _
+            SpanishItem.Click, ItalianItem.Click, PortugueseItem.Click, _
+            MenuItem01.Click, MenuItem02.Click, MenuItem03.Click, _
+            MenuItem04.Click, MenuItem05.Click, MenuItem06.Click, _
+            MenuItem07.Click, MenuItem08.Click, MenuItem09.Click, _
+            MenuItem10.Click
 
 
         ' スタイルメニューを選択した時の処理
@@ -427,14 +427,14 @@ Partial Public Class MainForm
         ' [ノードへの記入]
         If t_MD >= ps_Old Then Exit Sub
         Dim t_hTree As TreeNode = FindNodeInView(FolderTree2, t_Posi)
-        If Not t_hTree Is Nothing Then SetNodeImage(t_hTree, old_NewImage)
+        If Not t_hTree Is Nothing Then ApplyNodeImage(t_hTree, old_NewImage)
         t_hTree = FindNodeInView(FolderTree, t_Posi)
-        If Not t_hTree Is Nothing Then SetNodeImage(t_hTree, old_NewImage)
+        If Not t_hTree Is Nothing Then ApplyNodeImage(t_hTree, old_NewImage)
         t_hTree = FindNodeInView(ItemTree, t_Posi)
-        If Not t_hTree Is Nothing Then SetNodeImage(t_hTree, old_NewImage)
+        If Not t_hTree Is Nothing Then ApplyNodeImage(t_hTree, old_NewImage)
     End Sub
 
-    Private Sub ShowHelpClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpMenuItem.Click
+    Private Sub ShowHelpClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EighthMenuItem.Click
 
         ' HTMLヘルプファイル に関する処理（メニュー用）
 
@@ -478,7 +478,7 @@ Partial Public Class MainForm
         Return ""
     End Function
 
-    Private Sub ShowSettingsDialog(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AboutMenuItem.Click
+    Private Sub ShowSettingsDialog(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NinthMenuItem.Click
 
         ' バージョン情報を表示するサブルーチン
 
@@ -490,7 +490,7 @@ Partial Public Class MainForm
         vrf.Dispose()
     End Sub
 
-    Private Sub LinkSubfoldersClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LinkSubfoldersMenuItem.Click
+    Private Sub LinkSubfoldersClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabItem.Click
 
         ' 下層のすべてのノードを連結する処理
         Dim c As Integer = LinkSubfolders(TreeExporter.SourceRoot)
@@ -664,7 +664,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub UnlinkSubfoldersClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UnlinkSubfoldersMenuItem.Click
+    Private Sub UnlinkSubfoldersClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PageItem.Click
 
         ' 下層のすべてのノードの連結を解除する処理
 

@@ -30,7 +30,7 @@ Partial Public Class MainForm
   End Function
 
 #Region "上部のタブの処理"
-  Public Sub OnTabMenuClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tabJumpItem1.Click, tabJumpItem2.Click, tabJumpItem3.Click, tabJumpItem4.Click, tabJumpItem5.Click, tabJumpItem6.Click
+  Public Sub OnTabMenuClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem072.Click, MenuItem082.Click, MenuItem092.Click, ZoomInMenuItem.Click, ZoomOutMenuItem.Click, ZoomResetMenuItem.Click
     Dim tabi As Integer
     Dim menuItem As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
     ' The first character of the menu text picks the tab, where "1" gives 0. The sixth character
@@ -39,7 +39,7 @@ Partial Public Class MainForm
     JumpToPath(tabi, 0, menuItem.Text.Substring(5, 1))
   End Sub
 
-  Private Sub OnTabNumberClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tabNumberItem1.Click, tabNumberItem2.Click, tabNumberItem3.Click, tabNumberItem4.Click, tabNumberItem5.Click, tabNumberItem6.Click, tabNumberItem7.Click, tabNumberItem8.Click, tabNumberItem9.Click, tabNumberItem10.Click
+  Private Sub OnTabNumberClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles NewFolderMenuItem.Click, RenameMenuItem.Click, MoveMenuItem.Click, CopyToMenuItem.Click, PropertiesMenuItem.Click, RefreshTreeMenuItem.Click, CheckUpdatesMenuItem.Click, ShowHiddenMenuItem.Click, ShowStatusBarMenuItem.Click, PrimaryMenuItem.Click
     Dim tabi As Integer
     Dim itemText As String = CType(sender, ToolStripMenuItem).Text
     ' The item "0" yields -1 and is mapped to the tenth tab. Text that is not a number throws.
@@ -57,20 +57,20 @@ Partial Public Class MainForm
   End Sub
 
   '親アイテムに移動
-  Public Sub OnNavigateClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles navigateMenuItem.Click
+  Public Sub OnNavigateClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem102.Click
     JumpToPath(6, 0, "")
   End Sub
-  Private Sub OnCopyClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles historyBackMenuItem.Click
+  Private Sub OnCopyClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem112.Click
     TreeSearchEngine.GoBackInHistory()
   End Sub
-  Private Sub OnPasteClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles historyForwardMenuItem.Click
+  Private Sub OnPasteClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem122.Click
     TreeSearchEngine.GoForwardInHistory()
   End Sub
-  Private Sub OnSetClipboardClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles historyPushMenuItem.Click
+  Private Sub OnSetClipboardClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem132.Click
     ' The current place is pushed as a new history entry.
     TreeSearchEngine.PushHistory(TreeSearchEngine.CurrentHistoryEntry())
   End Sub
-  Private Sub OnDeleteClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles historyClearMenuItem.Click
+  Private Sub OnDeleteClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem142.Click
     TreeSearchEngine.ClearHistory()
   End Sub
 
@@ -322,12 +322,12 @@ Partial Public Class MainForm
             ' A hidden pane is shown by flipping its visibility flag. Which side it is on depends
             ' on PaneOrder.
             If (work And 1) = 0 Then
-              If TreeSearchEngine.ViewState.PaneOrder = 0 Then SyncScrollLeft(TreeSearchEngine.ViewState.LeftPaneVisible Xor 1) Else SyncScrollRight(TreeSearchEngine.ViewState.RightPaneVisible Xor 1)
+              If TreeSearchEngine.ViewState.ActiveSide = 0 Then SyncScrollLeft(TreeSearchEngine.ViewState.FirstPaneState Xor 1) Else SyncScrollRight(TreeSearchEngine.ViewState.SecondPaneState Xor 1)
             End If
             TreeSearchEngine.NavigateToHistory(message, 1)
           ElseIf textLen = -2 Then
             If (work And 2) = 0 Then
-              If TreeSearchEngine.ViewState.PaneOrder = 0 Then SyncScrollRight(TreeSearchEngine.ViewState.RightPaneVisible Xor 1) Else SyncScrollLeft(TreeSearchEngine.ViewState.LeftPaneVisible Xor 1)
+              If TreeSearchEngine.ViewState.ActiveSide = 0 Then SyncScrollRight(TreeSearchEngine.ViewState.SecondPaneState Xor 1) Else SyncScrollLeft(TreeSearchEngine.ViewState.FirstPaneState Xor 1)
             End If
             TreeSearchEngine.NavigateToHistory(message, 1)
           ElseIf work = 1 Then
@@ -336,10 +336,10 @@ Partial Public Class MainForm
             TreeSearchEngine.NavigateToHistory(savedPath, 1)
           Else
             If work = 0 Then
-              If (textLen = 1 AndAlso TreeSearchEngine.ViewState.PaneOrder = 0) OrElse (textLen = 2 AndAlso TreeSearchEngine.ViewState.PaneOrder <> 0) Then
-                SyncScrollLeft(TreeSearchEngine.ViewState.LeftPaneVisible Xor 1)
+              If (textLen = 1 AndAlso TreeSearchEngine.ViewState.ActiveSide = 0) OrElse (textLen = 2 AndAlso TreeSearchEngine.ViewState.ActiveSide <> 0) Then
+                SyncScrollLeft(TreeSearchEngine.ViewState.FirstPaneState Xor 1)
               Else
-                SyncScrollRight(TreeSearchEngine.ViewState.RightPaneVisible Xor 1)
+                SyncScrollRight(TreeSearchEngine.ViewState.SecondPaneState Xor 1)
               End If
             End If
             If textLen = 1 Then TreeSearchEngine.NavigateToHistory(message, 1) Else TreeSearchEngine.NavigateToHistory(savedPath, 1)
@@ -601,7 +601,7 @@ JumpInTree:
         ' With no file name, the list gets focus only in the conditions below. Otherwise the
         ' result stays on the folder.
         If (DisplayMode <> 1 AndAlso CompareNodeWithRoot(TreeSearchEngine.FolderTree.SelectedNode) = 0) AndAlso _
-           ((Not TreeSearchEngine.ContentBox.Visible AndAlso TreeSearchEngine.DetailBox.Visible) OrElse TreeSearchEngine.ViewState.FocusIndicator.BackColor = Color.Blue) Then
+           ((Not TreeSearchEngine.ContentBox.Visible AndAlso TreeSearchEngine.DetailBox.Visible) OrElse TreeSearchEngine.ViewState.SideSplitter.BackColor = Color.Blue) Then
           GoToParentFolder(Nothing, Nothing)
           TreeSearchEngine.ItemList.Select()
           work = 2

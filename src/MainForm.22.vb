@@ -293,7 +293,7 @@ Partial Public Class MainForm
 
     'cellメニューのお気に入りを登録
     Public Sub BuildJumpCommand(ByVal sender As Object, ByVal e As System.EventArgs) _
-     Handles CellRegisterMenuItem.Click
+     Handles MenuItem152.Click
         Dim box As TextBox
         Dim path As String
         Dim builder As System.Text.StringBuilder
@@ -331,13 +331,13 @@ Partial Public Class MainForm
 
     'タグタイプのcellをコピー
     Public Sub RunTextAction(ByVal sender As Object, ByVal e As System.EventArgs) _
-     Handles CellCopyMenuItem.Click
+     Handles MenuItem162.Click
         TreeSearchEngine.InsertNodeReference(GetActiveTextBox(), 1)
     End Sub
 
     'cellメニューに保存されているcellを貼りつける
     Public Sub InsertCommandText(ByVal sender As Object, ByVal e As System.EventArgs) _
-     Handles CellPasteMenuItem.Click
+     Handles MenuItem172.Click
         Dim index As Integer
         Dim lineStart As Integer
         Dim command As String
@@ -491,7 +491,7 @@ Partial Public Class MainForm
         If chn <> 3 Then RefreshSelection()
 
         tnn = GetActiveNode()
-        If JumpToEntry(command, tnn, jtm) <> 0 Then Exit Function
+        If InsertNewEntry(command, tnn, jtm) <> 0 Then Exit Function
 
         If chn <> 1 Then TreeSearchEngine.PushHistory(entry)
 
@@ -536,8 +536,8 @@ Eme:
         Next dac
         TreeSearchEngine.RecordHistory()
         If idx = -1 Then
-            Utilities.Options.AddPage(-1, "0" & name, "", "")
-            Utilities.PendingIndex = 1 : Utilities.Options.RecordFlag = 1 '記録ＯＮ
+            Utilities.Options.InsertPage(-1, "0" & name, "", "")
+            Utilities.PendingIndex = 1 : Utilities.Options.IsDirty = 1 '記録ＯＮ
         Else
             drl.SelectedIndex = idx
             CType(drl.SelectedTab.Controls.Item(0), TextBox).Select()
@@ -649,7 +649,7 @@ Eme:
 #End Region
 
     Private Sub OnListViewUpdate(ByVal sender As Object, ByVal e As System.EventArgs) _
-     Handles FileListView.FontChanged, DetailListView.FontChanged, ResourceListView.FontChanged
+     Handles FileListView.FontChanged, DetailListView.FontChanged, ItemsList.FontChanged
         'フォントが変わった場合などリストを作り直す
         RefreshListView(CType(sender, ListView))
     End Sub
@@ -711,12 +711,12 @@ Eme:
 
     Private Sub ClearPendingFlags()
         Utilities.PendingIndex = 0
-        Utilities.Options.RecordFlag = 0
+        Utilities.Options.IsDirty = 0
     End Sub
 
     Private Function HasPendingState() As Boolean
         If Utilities.SaveState <> 0 OrElse _
-         (Utilities.PendingIndex <> 1 AndAlso Utilities.Options.RecordFlag <> 1) Then Return False
+         (Utilities.PendingIndex <> 1 AndAlso Utilities.Options.IsDirty <> 1) Then Return False
         Return True
     End Function
 

@@ -189,11 +189,11 @@ Partial Public Class MainForm
         oldCtrl.SuspendLayout()
 
         'タイトル文字列 書き込み
-        Utilities.Options.SetTitle(layName(4))
+        Utilities.Options.RestoreTextPages(layName(4))
 
         'パス文字列 確認
         If readMode = 0 Then
-            Call Utilities.Options.SetPath(layName(3))
+            Call Utilities.Options.RestorePageProperties(layName(3))
         End If
 
         oldCtrl.ResumeLayout()
@@ -299,7 +299,7 @@ Err_Renamed:
     End Sub
 #End Region
 
-    Private Sub OnSendClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tltLayImports.Click
+    Private Sub OnSendClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem14.Click
         ToolButton9.Enabled = False
         Dim ret As Integer
         ' Mode 0 with send mode 1 writes the branch with its children to shared memory. A result
@@ -313,7 +313,7 @@ Err_Renamed:
         OpenInNewWindow("-" & ret.ToString("X8") & Me.Handle.ToInt32.ToString("X8"))
     End Sub
 
-    Private Sub OnTreeToggleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tltHie1Import.Click, tltAllHieExport.Click
+    Private Sub OnTreeToggleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem13.Click, MenuItem15.Click
         ' Items whose text starts with "ツリーの" copy with child levels (mode 0); the other copies
         ' only the selected entries.
         If CType(sender, ToolStripMenuItem).Text.IndexOf("ツリーの") = 0 Then
@@ -323,7 +323,7 @@ Err_Renamed:
         End If
     End Sub
 
-    Private Sub OnPasteMenuClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tltPasteExport.Click
+    Private Sub OnPasteMenuClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
         ' -1 marks a paste from the menu; the directory paste sets the active page index instead
         ' before calling the same routine.
         TreeExporter.LastExitCode = -1
@@ -363,7 +363,7 @@ Err_Renamed:
         End If
         Utilities.PendingIndex = 1
         TreeExporter.NoteText = ""
-        Utilities.Options.DeselectRun = 0
+        Utilities.Options.IsDirty = 0
         Call SetDirtyState(False)
     End Sub
     '**********************************************************************
@@ -373,7 +373,7 @@ Err_Renamed:
     '  引数           :  なし
     '* 戻り値         :   なし
     '**********************************************************************
-    Private Sub OnCopyDirectoryClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tltPasteExportNode.Click
+    Private Sub OnCopyDirectoryClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles QuaternaryMenuItem.Click
         Dim dirInfo As IO.DirectoryInfo
         Dim iofiles() As IO.FileInfo
         Dim wInt As Integer
@@ -727,14 +727,14 @@ ProcEnd:
         Return sendStr.Length
     End Function
 
-    Private Sub OnRefreshClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tltRefresh.Click
+    Private Sub OnRefreshClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewRefreshMenuItem.Click
         ' The selection goes back to the root before the rebuild.
         _selectedPath = _rootPath
         BeginBusy(0)
     End Sub
 
     '並び替えの切り換え
-    Private Sub OnSortMenuClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tltSort0.Click, tltSort1.Click, tltSort2.Click, tltSort3.Click, tltSort4.Click, tltSort5.Click, tltSort6.Click, tltSort7.Click, tltSort8.Click, tltSort9.Click
+    Private Sub OnSortMenuClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles FontItem.Click, ColorItem.Click, LineItem.Click, BoldItem.Click, ItalicItem.Click, UnderlineItem.Click, ImageItem.Click, TableItem.Click, LinkItem.Click, CommentItem.Click
         Dim wInt As Integer
         Dim wstr As String
 

@@ -281,7 +281,7 @@ Partial Public Class MainForm
 			Loop While False
 			NorveRaFormat.DetectTemplateFlags()
 			
-			If NorveRaFormat.MarkerFlags + NorveRaFormat.ExtraFlags + NorveRaFormat.MatchFlags = 0 Then
+			If NorveRaFormat.DelimiterFlags + NorveRaFormat.ExtraFlags + NorveRaFormat.MatchFlags = 0 Then
 			Else
 			End If
 			
@@ -304,7 +304,7 @@ Partial Public Class MainForm
 		' picks one.
 		mergeData = mergeData & NorveRaFormat.SeparatorChar & NorveRaFormat.DashMarkerChar & DirectCast(IIf(NorveRaFormat.UseExtendedRanges, ChrW(AscW(NorveRaFormat.RangeEndChar) + NorveRaFormat.LowNibbleMask - 1), NorveRaFormat.RangeEndChar), Char) & selectedText & NorveRaFormat.SeparatorChar
 		NorveRaFormat.SaveTemplateToBackup(0, False)
-		NorveRaFormat.MarkerFlags = 0
+		NorveRaFormat.DelimiterFlags = 0
 		NorveRaFormat.MatchFlags = 0
 		
 		' The merge root is the selected path, which is everything before the first separator.
@@ -357,7 +357,7 @@ ReadyToGo:
 			GoTo RejectMerge
 		End If
 		
-		If NorveRaFormat.MarkerFlags = 0 And NorveRaFormat.MatchFlags = 0 Then
+		If NorveRaFormat.DelimiterFlags = 0 And NorveRaFormat.MatchFlags = 0 Then
 			
 			TreeExporter.TargetText = NorveRaFormat.DataText
 		Else
@@ -378,7 +378,7 @@ ReadyToGo:
 				TreeExporter.OutputBuilder.Append(NorveRaFormat.DataText)
 				TreeExporter.OutputBuilder(nodeIndex - 1) = NorveRaFormat.HeaderBuffer(11)
 				NorveRaFormat.TraversalStatus = 0
-				If NorveRaFormat.MarkerFlags >= 1 Then
+				If NorveRaFormat.DelimiterFlags >= 1 Then
 					NorveRaFormat.ReplaceMarkersInTree(node, result)
 				Else
 					NorveRaFormat.RestoreMarkersInTree(node)
@@ -794,7 +794,7 @@ EndOfMerging:
 		FinishMerge = result
 	End Function
 	
-	Private Sub ScrollToFocusedItem(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToggleLayoutMenuItem.Click
+	Private Sub ScrollToFocusedItem(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem272.Click
 		' Only pages 0-2 have a list to re-lay.
 		If TreeSearchEngine.ActivePageIndex >= 3 Then
 			Exit Sub
@@ -854,7 +854,7 @@ EndOfMerging:
 		End If
 	End Sub
 	
-	Private Sub OnMenuCommand(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReorderMenuItem.Click
+	Private Sub OnMenuCommand(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem322.Click
 		ReorderSelectedItems()
 	End Sub
 End Class

@@ -198,11 +198,11 @@ Partial Public Class MainForm
 
     End Function
 
-    Private Sub HandleCopyClick(ByVal sender As Object, ByVal e As EventArgs) Handles copyDescriptionMenuItem.Click
+    Private Sub HandleCopyClick(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem353.Click
         CopyDescriptionToClipboard()
     End Sub
 
-    Private Sub HandlePasteClick(ByVal sender As Object, ByVal e As EventArgs) Handles pasteDescriptionMenuItem.Click
+    Private Sub HandlePasteClick(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem363.Click
         PasteDescriptionFromClipboard()
     End Sub
 
@@ -271,7 +271,7 @@ Partial Public Class MainForm
                 'ファイルの場合
                 TXT = TreeSearchEngine.DetailBox
                 If Not TXT.Visible Then
-                    If TreeSearchEngine.ViewState.PaneMode = 0 Then
+                    If TreeSearchEngine.ViewState.ActiveSide = 0 Then
                         ListErr = 2
                     Else
                         ListErr = 1
@@ -282,7 +282,7 @@ Partial Public Class MainForm
                 TXT = TreeSearchEngine.ContentBox
                 If Not TXT.Visible Then
                     If Not (TreeSearchEngine.DetailBox.Visible AndAlso TreeSearchEngine.FolderTree.Nodes(0) IsNot TreeSearchEngine.FolderTree.SelectedNode) Then
-                        If TreeSearchEngine.ViewState.PaneMode = 0 Then
+                        If TreeSearchEngine.ViewState.ActiveSide = 0 Then
                             ListErr = 1
                         Else
                             ListErr = 2
@@ -392,7 +392,7 @@ Partial Public Class MainForm
                 MainTabs.Select()
             End If
 
-            WriteDescription(EntryIndex, Length1, ImageIndex, strl, Length, "")
+            UpdateListItems(EntryIndex, Length1, ImageIndex, strl, Length, "")
             TreeSearchEngine.ActivePageIndex = Delimita
 
             TreeExporter.LastText = ""

@@ -1,7 +1,7 @@
 Partial Public Class MainForm
 	Inherits Form
 
-	Private Sub OnMainToolbarItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles CommandToolStrip.ItemClicked
+	Private Sub OnMainToolbarItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles SecondToolStrip.ItemClicked
 
 		Dim itemName As String
 		If e.ClickedItem Is SplitToolButton Then Exit Sub
@@ -33,15 +33,15 @@ Partial Public Class MainForm
             ScrollToFocusedItem(Nothing, Nothing)
 		ElseIf itemName = "Tbb_4Sp" Then
             If TreeSearchEngine.ActivePageIndex >= 3 Then MainTabs.SelectedIndex = 0 : Exit Sub
-            If TreeSearchEngine.ViewState.GetPaneState(0) Then OnNavigateForward(Nothing, Nothing) : Exit Sub
+            If TreeSearchEngine.ViewState.HitTestSplitter(0) Then OnNavigateForward(Nothing, Nothing) : Exit Sub
             OnNavigateBack(Nothing, Nothing)
 		ElseIf itemName = "Tbb_2DSp" Then
             If TreeSearchEngine.ActivePageIndex >= 3 Then MainTabs.SelectedIndex = 0 : Exit Sub
-            If TreeSearchEngine.ViewState.GetPaneState(1) Then OnCollapseToTree(Nothing, Nothing) : Exit Sub
+            If TreeSearchEngine.ViewState.HitTestSplitter(1) Then OnCollapseToTree(Nothing, Nothing) : Exit Sub
             OnShowTextPane(Nothing, Nothing)
 		ElseIf itemName = "Tbb_2FSp" Then
             If TreeSearchEngine.ActivePageIndex >= 3 Then MainTabs.SelectedIndex = 0 : Exit Sub
-            If TreeSearchEngine.ViewState.GetPaneState(2) Then OnCollapseToList(Nothing, Nothing) : Exit Sub
+            If TreeSearchEngine.ViewState.HitTestSplitter(2) Then OnCollapseToList(Nothing, Nothing) : Exit Sub
             OnShowListPane(Nothing, Nothing)
 		ElseIf itemName = "Tbb_WMn" Then
             OnOpenArranger(Nothing, Nothing)
@@ -109,7 +109,7 @@ Partial Public Class MainForm
             _contextMenuD.Show(MainToolStrip, _contextPointX, _contextPointY)
 		End If
 	End Sub
-	Private Sub OnEditToolbarItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles EditToolStrip.ItemClicked
+	Private Sub OnEditToolbarItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles MainToolStrip2.ItemClicked
 		Dim previousMode As Integer, previousLength As Integer
 		Dim itemName As String
 
@@ -118,33 +118,33 @@ Partial Public Class MainForm
 		If itemName = "Tbb_Expand" Then
             OnSwitchPaneClick(Nothing, Nothing)
 		ElseIf itemName = "Tbb_Append" Then
-            AppendItem(Nothing, Nothing)
+            addfbtn_Click(Nothing, Nothing)
 		ElseIf itemName = "Tbb_AppendFolder" Then
-            AppendEntry(1, 0)
+            AddNewEntry(1, 0)
 		ElseIf itemName = "Tbb_AppendFile" Then
-            AppendEntry(0, 0)
+            AddNewEntry(0, 0)
 		ElseIf itemName = "Tbb_Insert" Then
-            InsertItem(Nothing, Nothing)
+            adbtn_Click(Nothing, Nothing)
 		ElseIf itemName = "Tbb_AppendNode" Then
-            AppendNode(Nothing, Nothing)
+            adsbtn_Click(Nothing, Nothing)
 		ElseIf itemName = "Tbb_MoveUp" Then
-            If Utilities.Options.ButtonFlags And 1 Then Utilities.Options.OnMoveUpClick(Nothing, Nothing) : Exit Sub
-            MoveItemUp(Nothing, Nothing)
+            If Utilities.Options.MoveMask And 1 Then Utilities.Options.MovePagePrevious(Nothing, Nothing) : Exit Sub
+            MoveUpButton_Click(Nothing, Nothing)
 		ElseIf itemName = "Tbb_MoveDown" Then
-            If Utilities.Options.ButtonFlags And 2 Then Utilities.Options.OnMoveDownClick(Nothing, Nothing) : Exit Sub
-            MoveItemDown(Nothing, Nothing)
+            If Utilities.Options.MoveMask And 2 Then Utilities.Options.MovePageNext(Nothing, Nothing) : Exit Sub
+            MoveDownButton_Click(Nothing, Nothing)
 		ElseIf itemName = "Tbb_Rename" Then
-            If ViewMode = 1 Then TreeSearchEngine.FolderTree.Select() : RenameItem(Nothing, Nothing) : TreeSearchEngine.ContentBox.Select() : Exit Sub
-            If ViewMode = 2 Then TreeSearchEngine.ItemList.Select() : RenameItem(Nothing, Nothing) : TreeSearchEngine.DetailBox.Select() : Exit Sub
-            If TreeSearchEngine.ActivePageIndex >= 3 Then Utilities.Options.OnRenameClick(Nothing, Nothing) : Exit Sub
-            RenameItem(Nothing, Nothing)
+            If ViewMode = 1 Then TreeSearchEngine.FolderTree.Select() : adeditbtn_Click(Nothing, Nothing) : TreeSearchEngine.ContentBox.Select() : Exit Sub
+            If ViewMode = 2 Then TreeSearchEngine.ItemList.Select() : adeditbtn_Click(Nothing, Nothing) : TreeSearchEngine.DetailBox.Select() : Exit Sub
+            If TreeSearchEngine.ActivePageIndex >= 3 Then Utilities.Options.RenamePage(Nothing, Nothing) : Exit Sub
+            adeditbtn_Click(Nothing, Nothing)
 		ElseIf itemName = "Tbb_Delete" Then
-            If TreeSearchEngine.ActivePageIndex >= 3 Then Utilities.Options.OnDeleteClick(Nothing, Nothing) : Exit Sub
+            If TreeSearchEngine.ActivePageIndex >= 3 Then Utilities.Options.DeletePage(Nothing, Nothing) : Exit Sub
             previousMode = ViewMode
             previousLength = NorveRaFormat.DataText.Length
             If GetActiveControl() Is TreeSearchEngine.FolderTree OrElse ViewMode = 1 Then
                 TreeSearchEngine.FolderTree.Select()
-                DeleteTreeItem()
+                DeleteFolderNode()
                 If previousMode = 1 AndAlso NorveRaFormat.DataText.Length = previousLength Then TreeSearchEngine.ContentBox.Select()
             ElseIf GetActiveControl() Is TreeSearchEngine.ItemList OrElse ViewMode = 2 Then
                 TreeSearchEngine.ItemList.Select()
@@ -153,7 +153,7 @@ Partial Public Class MainForm
             End If
 		End If
 	End Sub
-	Private Sub OnToolbarMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MainToolStrip.MouseClick, CommandToolStrip.MouseClick
+	Private Sub OnToolbarMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MainToolStrip.MouseClick, SecondToolStrip.MouseClick
 		Dim itemName As String, clickedItem As ToolStripItem, dataLength As Integer, textLength As Integer
 		_contextPointX = e.X : _contextPointY = e.Y
 		If e.Button <> MouseButtons.Right Then Exit Sub

@@ -325,7 +325,7 @@ Partial Public Class MainForm
         MenuItem332.Enabled = Not (activeTextBox Is Nothing)      '折り返し
 
         '２４．IME切り替え
-        If Utilities.PendingIndex = 1 OrElse Utilities.Options.cfk = 1 OrElse Me.EditState = 2 Then
+        If Utilities.PendingIndex = 1 OrElse Utilities.Options.IsDirty = 1 OrElse Me.EditState = 2 Then
             imeMode = 1
         Else
             imeMode = 0
@@ -353,8 +353,8 @@ Partial Public Class MainForm
         ToolbarButton6.Enabled = UndenaryMenuItem.Enabled  '文章編集
 
         '上へ移動、下へ移動、リスト更新系（ディスク編集系＝アイコンつき）
-        ToolbarButton7.Enabled = (MenuItem19.Enabled OrElse (Utilities.Options.cga And 1) = 1)
-        ToolbarButton8.Enabled = (MenuItem20.Enabled OrElse (Utilities.Options.cga And 2) = 2)
+        ToolbarButton7.Enabled = (MenuItem19.Enabled OrElse (Utilities.Options.MoveMask And 1) = 1)
+        ToolbarButton8.Enabled = (MenuItem20.Enabled OrElse (Utilities.Options.MoveMask And 2) = 2)
         ToolbarButton9.Enabled = (OctonaryMenuItem.Enabled OrElse Me.ViewMode >= 1 OrElse TreeSearchEngine.ActivePageIndex >= 3)
 
         isChildNode = True     'ルートノード操作中でなければ True
@@ -431,7 +431,7 @@ Partial Public Class MainForm
                         Me._clickTimer.Reset()
 
                         'クリックイベント
-                        Me.aus(Nothing, Nothing)
+                        Me.adeditbtn_Click(Nothing, Nothing)
                     End If
                 End If
 
@@ -496,7 +496,7 @@ Partial Public Class MainForm
 
                         'クリック地点とクリックの時のマウスの場所が同じ時に実行できる
                         If TreeSearchEngine.FolderTree.SelectedNode Is TreeSearchEngine.FolderTree.GetNodeAt(Me._mouseDownLocation.X, Me._mouseDownLocation.Y) Then
-                            Me.aus(Nothing, Nothing)
+                            Me.adeditbtn_Click(Nothing, Nothing)
                         End If
                     End If
                 End If
@@ -548,7 +548,7 @@ Partial Public Class MainForm
     End Sub
 
 #Region "ボタン動作"
-    Private Sub OnPageDropDownItemClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolMenuItem1.Click, dpt.Click, dpu.Click, dpv.Click, dpw.Click, dpx.Click, dpy.Click, dpz.Click, dqa.Click, dqb.Click, dqc.Click, dqd.Click, dqe.Click, dqf.Click, dqg.Click, dqh.Click
+    Private Sub OnPageDropDownItemClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolMenuItem1.Click, ToolMenuItem2.Click, ToolMenuItem3.Click, ToolMenuItem4.Click, ToolMenuItem5.Click, ToolMenuItem6.Click, ToolMenuItem7.Click, ToolMenuItem8.Click, ToolMenuItem9.Click, ToolMenuItem10.Click, ToolMenuItem11.Click, ToolMenuItem12.Click, ToolMenuItem13.Click, ToolMenuItem14.Click, ToolMenuItem15.Click, ToolMenuItem16.Click
         ' Tag holds the Integer mark. The split button keeps the last choice so a plain button
         ' click reapplies it.
         Dim mark As Integer = CType(sender, ToolStripMenuItem).Tag
@@ -677,7 +677,7 @@ Partial Public Class MainForm
 #Region "フォーカス"
 
 #Region "イベント"
-    Private Sub OnTreeViewMouseDown(ByVal sender As Object, ByVal e As System.EventArgs) Handles dro.Click, drt.Click, drw.Click
+    Private Sub OnTreeViewMouseDown(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileListView.Click, DetailListView.Click, ItemsList.Click
         ' Only the first click of a sequence restarts the shared stopwatch. Later clicks leave the
         ' running time alone.
         Dim isFirstClick As Boolean = (Me._listClickCount = 0)
@@ -705,13 +705,13 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub OnTreeMouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles drr.DoubleClick, drs.DoubleClick, dsr.DoubleClick
+    Private Sub OnTreeMouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles FolderTree.DoubleClick, ItemTree.DoubleClick, FolderTree2.DoubleClick
         ' 1 tells the next tree check to cancel its pending slow click, because a real double
         ' click happened.
         Me._pendingDropAction = 1
     End Sub
 
-    Private Sub OnTreeBeforeSelectCancel(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles drr.BeforeExpand, drr.BeforeCollapse, drs.BeforeExpand, drs.BeforeCollapse, dsr.BeforeExpand, dsr.BeforeCollapse
+    Private Sub OnTreeBeforeSelectCancel(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles FolderTree.BeforeExpand, FolderTree.BeforeCollapse, ItemTree.BeforeExpand, ItemTree.BeforeCollapse, FolderTree2.BeforeExpand, FolderTree2.BeforeCollapse
         Me._clickState = -2
     End Sub
 
@@ -738,10 +738,10 @@ Partial Public Class MainForm
                     If TreeSearchEngine.FolderTree.SelectedNode Is Nothing Then Exit Sub
                     '選択ノードあり
 
-                    If TreeSearchEngine.ViewState.ccb = 0 Then
-                        If TreeSearchEngine.ViewState.ccc = 0 Then SyncScrollLeft(1)
+                    If TreeSearchEngine.ViewState.ActiveSide = 0 Then
+                        If TreeSearchEngine.ViewState.FirstPaneState = 0 Then SyncScrollLeft(1)
                     Else
-                        If TreeSearchEngine.ViewState.ccd = 0 Then SyncScrollRight(1)
+                        If TreeSearchEngine.ViewState.SecondPaneState = 0 Then SyncScrollRight(1)
                     End If
 
                     box = TreeSearchEngine.ContentBox
@@ -749,10 +749,10 @@ Partial Public Class MainForm
                 Else
                     matched = (GetActiveControl() Is TreeSearchEngine.ItemList)           'リストにフォーカスがある
                     If matched = True Then
-                        If TreeSearchEngine.ViewState.ccb = 1 Then
-                            If TreeSearchEngine.ViewState.ccc = 0 Then SyncScrollLeft(1)
+                        If TreeSearchEngine.ViewState.ActiveSide = 1 Then
+                            If TreeSearchEngine.ViewState.FirstPaneState = 0 Then SyncScrollLeft(1)
                         Else
-                            If TreeSearchEngine.ViewState.ccd = 0 Then SyncScrollRight(1)
+                            If TreeSearchEngine.ViewState.SecondPaneState = 0 Then SyncScrollRight(1)
                         End If
 
                         box = TreeSearchEngine.DetailBox

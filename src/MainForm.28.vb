@@ -549,7 +549,7 @@ NamSubExit:
     End Sub
 
     'インポート前処理のエントリポイント
-    Private Sub OnImportClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles importMenuItem.Click
+    Private Sub OnImportClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem383.Click
 
         If TreeSearchEngine.ActivePageIndex < 3 AndAlso TreeSearchEngine.FolderTree.SelectedNode IsNot Nothing Then
             Dim tmpint0 As Integer, idx As Integer, i As Integer, k As Integer, strmm As String, f0 As TextImportForm
@@ -611,7 +611,7 @@ NamSubExit:
 
     End Function
 
-    Private Sub OnImportFileClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles exportMenuItem.Click
+    Private Sub OnImportFileClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem393.Click
 
         TreeExporter.OutputText = "" : ShowImportDialog(0)
 
@@ -668,7 +668,7 @@ NamSubExit:
         Select Case num
             Case 2
                 '新規ページを追加
-                Utilities.Options.AddPage(-1, "0", TreeExporter.OutputText.Substring(2), "")
+                Utilities.Options.InsertPage(-1, "0", TreeExporter.OutputText.Substring(2), "")
                 rm = MainTabs.TabPages.Count - 1 : tbx = CType(MainTabs.TabPages(rm).Controls(0), TextBox)
                 tbx.SelectionStart = 0 : tbx.SelectionLength = 0 : tbx.ScrollToCaret() : tbx.SelectionLength = TreeExporter.OutputText.Length - 2
             Case 3

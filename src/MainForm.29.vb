@@ -4,7 +4,6 @@ Imports System.Web
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents fileExistMenuItem As System.Windows.Forms.ToolStripMenuItem
 
     ''' <summary>
     ''' Returns 0 when the file is written, -1 when the dialog is cancelled and -10 when writing

@@ -9,12 +9,17 @@ Partial Class MainForm
     Friend WithEvents NewItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents OpenItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SaveItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SecondaryMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FirstSeparator2 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents SaveAsItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents CloseItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FileSeparator As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents PrintItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PrintPreviewItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ExitItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FourthSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MenuItem383 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItem393 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ExitSeparator As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents UndoItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents RedoItem As System.Windows.Forms.ToolStripMenuItem
@@ -33,6 +38,13 @@ Partial Class MainForm
     Friend WithEvents SearchItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SettingsItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents OptionsItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents QuinaryMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SenaryMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NonaryMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DenaryMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SeptenaryMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents UndenaryMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OctonaryMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolsSeparator As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FontItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ColorItem As System.Windows.Forms.ToolStripMenuItem

@@ -54,7 +54,7 @@ Partial Public Class MainForm
         Next
     End Sub
     Private Sub RefreshEmptyState(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-            Handles EditDataItem.Click
+            Handles PrintItem.Click
         ' The edit dialog opens only when there is tree data or changed pages.
         If NorveRaFormat.DataText.Length > 0 OrElse Utilities.Options.IsDirty = 1 Then
             ShowEditDialog()
@@ -84,16 +84,16 @@ Partial Public Class MainForm
         OpenDocumentDialog(2, "") 'ファイルを開く,ファイル名なし
     End Sub
     Private Sub CreateNewTree(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-            Handles NewTreeItem.Click
+            Handles PrintPreviewItem.Click
         RefreshSelection()
         ShowNewTreeDialog(0)
     End Sub
     Private Sub OverwriteTree(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-            Handles OverwriteTreeItem.Click, OverwriteTreeItem2.Click
+            Handles ExitItem.Click, AboutItem.Click
         ShowNewTreeDialog(1)
     End Sub
     Private Sub OpenDocument(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-            Handles ReopenItem.Click
+            Handles SaveItem.Click
         RefreshSelection()
         OpenDocumentDialog(0, "")
     End Sub
@@ -127,7 +127,7 @@ Partial Public Class MainForm
         Save(0)     '上書き保存
     End Sub
     Private Sub FocusTextOrTree(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-            Handles SaveTextItem.Click
+            Handles CloseItem.Click
         ' While a text page is being edited, the save runs with the tree focused and focus then
         ' returns to the same text box.
         If EditState = 2 Then
@@ -140,13 +140,13 @@ Partial Public Class MainForm
         End If
     End Sub
     Private Sub ExitApplication(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-            Handles QuitItem.Click
+            Handles UndoItem.Click
         RefreshSelection()
         Me.Close()
     End Sub
     '
     Private Sub ShowContextMenuForFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-            Handles ContextMenuItem.Click
+            Handles ViewDetailsMenuItem.Click
         Dim c As Control = GetActiveControl()
         If TypeOf c Is TextBox Then
             Utilities.Options.ShowContextMenuAt(CType(c, TextBox))
@@ -184,13 +184,13 @@ Partial Public Class MainForm
         End If
     End Sub
     Private Sub ShowTabContextMenu(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-            Handles TabsMenuItem.Click
+            Handles ViewListMenuItem.Click
         _contextPointX = 0
         _contextPointY = 0
         _contextMenuA.Show(MainTabs, New Point(0, 0))
     End Sub
     Private Sub RunDefaultAction(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-            Handles ArrangeItem.Click, ArrangeItem2.Click
+            Handles ExpandAllMenuItem.Click, CollapseAllMenuItem.Click
         OnOpenArranger(Nothing, Nothing)
     End Sub
     '
@@ -231,8 +231,8 @@ Partial Public Class MainForm
                 .IsDirty = 1
             Else
                 .ClearAllPages()
-                .AddPage(-1, "0無題", "", "")
-                .AddPage(-1, "0無題", "", "")
+                .InsertPage(-1, "0無題", "", "")
+                .InsertPage(-1, "0無題", "", "")
                 Utilities.PendingIndex = -1
                 .IsDirty = 0
                 MainTabs.SelectedIndex = 0
@@ -679,8 +679,8 @@ Partial Public Class MainForm
             MainTabs.SuspendLayout()
             If (flags And 1) = 1 Then
                 .ClearAllPages()
-                .AddPage(-1, "0無題", "", "")
-                .AddPage(-1, "0無題", "", "")
+                .InsertPage(-1, "0無題", "", "")
+                .InsertPage(-1, "0無題", "", "")
                 .IsDirty = 0
             End If
             If (flags And 2) = 2 Then

@@ -74,9 +74,9 @@ End Try
 Return nPos1
 End Function
 
-Private Sub EnumerateChildWindows(ByVal nwinHdl As Integer, ByVal nDepth As Integer, ByRef r1 As WindowInfo)
+Private Sub EnumerateChildWindows(ByVal nwinHdl As Integer, ByVal nDepth As Integer, ByRef r1 As WindowApi.WindowInfo)
 Dim nwini As Integer
-Dim cls As TextBuffer, txtB As String = Nothing
+Dim cls As WindowApi.TextBuffer, txtB As String = Nothing
 Dim txtAdd As String
 Dim indent As String = New String("."c, nDepth)
 
@@ -87,7 +87,7 @@ Dim nCharCount2 As Integer
 Dim nwin1 As Integer = nwinHdl
 nwini = nwinHdl
 
-Dim PE As New WindowInfo
+Dim PE As New WindowApi.WindowInfo
 
 PE.Size = Marshal.SizeOf(PE)
 
@@ -182,7 +182,7 @@ End Sub
 Private Sub CopyIeUrl()
 Dim nMax, nwini As Integer, ti As String
 Dim title As String = " - Windows Internet Explorer"
-Dim pli As Integer, PE As WindowInfo
+Dim pli As Integer, PE As WindowApi.WindowInfo
 Dim A As New ArrayList()
 WindowApi.CollectWindows(A)
 
@@ -198,7 +198,7 @@ For nMax = 0 To A.Count \ 3 - 1
           ti = CStr(A.Item(nMax * 3))
 
           If ti.EndsWith(title) Then
-             PE = New WindowInfo : PE.Size = Marshal.SizeOf(PE) 'Size にセットしないとぜんぶ０返し
+             PE = New WindowApi.WindowInfo : PE.Size = Marshal.SizeOf(PE) 'Size にセットしないとぜんぶ０返し
              EnumerateChildWindows(nwini, 1, PE)
              ' The result has the form "page title || address".
              _copiedUrls = ti.Substring(0, ti.Length - title.Length) & " || " & _copiedUrls

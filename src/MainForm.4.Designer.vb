@@ -18,6 +18,7 @@ Partial Class MainForm
     Friend WithEvents MenuItem14 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem15 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem16 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents QuaternaryMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem17 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem18 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuSeparator02 As System.Windows.Forms.ToolStripSeparator

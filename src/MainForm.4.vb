@@ -55,7 +55,7 @@ Partial Public Class MainForm
             TreeSearchEngine.SearchFlags = 0
             TreeSearchEngine.InitialPageIndex = 0
             TreeSearchEngine.TraversalPhase = 0
-            Utilities.Options.ChangedFlag = 0
+            Utilities.Options.IsDirty = 0
             Utilities.PendingIndex = 0
             TreeExporter.NoteText = ""
             ResetView()
@@ -262,7 +262,7 @@ Partial Public Class MainForm
         Else
             If RootPath.Length > 0 Then suffix = " [" & RootPath & "]"
             If dirty = -1 Then
-                If Utilities.PendingIndex = 1 OrElse Utilities.Options.ChangedFlag = 1 OrElse EditState = 2 Then
+                If Utilities.PendingIndex = 1 OrElse Utilities.Options.IsDirty = 1 OrElse EditState = 2 Then
                     dirty = 1
                 Else
                     dirty = 0
@@ -501,13 +501,13 @@ Partial Public Class MainForm
             status = 1
             body = BuildHeaderText(output)
             startLength = body.Length
-            body &= Utilities.Options.SerializePanes(FirstPaneSettings.ActiveSide, ListSplit.ActiveSide, TextSplit.ActiveSide)
+            body &= Utilities.Options.BuildClipboardData(FirstPaneSettings.ActiveSide, ListSplit.ActiveSide, TextSplit.ActiveSide)
             If startLength = body.Length Then Return -2
             ' Only the length each serializer adds is recorded, so the text BuildHeaderText
             ' returned is not counted in either length.
             output &= (body.Length - startLength).ToString("X8")
             startLength = body.Length
-            body &= Utilities.Options.SerializeOptions()
+            body &= Utilities.Options.BuildPageProperties()
             If startLength = body.Length Then Return -3
             output &= (body.Length - startLength).ToString("X8")
             NorveRaFormat.RebuildHeader()
@@ -533,7 +533,7 @@ Partial Public Class MainForm
         If writer IsNot Nothing Then
             writer.Close()
             Utilities.PendingIndex = 0
-            Utilities.Options.ChangedFlag = 0
+            Utilities.Options.IsDirty = 0
             TreeExporter.NoteText = ""
             SetDirtyState(True)
         End If
@@ -792,19 +792,19 @@ Partial Public Class MainForm
         Me.OnWindowStateChanged(Nothing, Nothing)
     End Sub
 
-    Private Sub ToggleFirstFlag(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToggleFirstFlagMenuItem.Click
+    Private Sub ToggleFirstFlag(ByVal sender As Object, ByVal e As System.EventArgs) Handles SortByNameMenuItem.Click
         If TreeSearchEngine.ActivePageIndex < 3 Then
             _tabFlags(TreeSearchEngine.ActivePageIndex) = _tabFlags(TreeSearchEngine.ActivePageIndex) Xor 1
         End If
     End Sub
 
-    Private Sub ToggleSecondFlag(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToggleSecondFlagMenuItem.Click
+    Private Sub ToggleSecondFlag(ByVal sender As Object, ByVal e As System.EventArgs) Handles SortBySizeMenuItem.Click
         If TreeSearchEngine.ActivePageIndex < 3 Then
             _tabFlags(TreeSearchEngine.ActivePageIndex) = _tabFlags(TreeSearchEngine.ActivePageIndex) Xor 2
         End If
     End Sub
 
-    Private Sub TogglePageLock(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageLockMenuItem.Click
+    Private Sub TogglePageLock(ByVal sender As Object, ByVal e As System.EventArgs) Handles LanguageMenuItem.Click
         If TreeSearchEngine.ActivePageIndex >= 3 Then Return
         ' _historyA holds two entries per page (left pin, bottom-right pin), so page p uses
         ' index p * 2. A value of -2 marks the page as locked, and unlocking sets it to -1.
@@ -842,7 +842,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub ToggleTreeBlock(ByVal sender As Object, ByVal e As System.EventArgs) Handles TreeBlockMenuItem.Click
+    Private Sub ToggleTreeBlock(ByVal sender As Object, ByVal e As System.EventArgs) Handles SortByDateMenuItem.Click
         _globalFlags = _globalFlags Xor 1
         ' The counters are reset only when bit 0 is turned back on and no other bit is set.
         If _globalFlags = 1 Then
@@ -852,7 +852,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub ResetAllPages(ByVal sender As Object, ByVal e As System.EventArgs) Handles ResetPagesMenuItem.Click
+    Private Sub ResetAllPages(ByVal sender As Object, ByVal e As System.EventArgs) Handles SortDescendingMenuItem.Click
         _globalFlags = 1
         For index As Integer = 0 To 2
             If _historyA(index) = -2 Then
@@ -862,7 +862,7 @@ Partial Public Class MainForm
         Next
     End Sub
 
-    Private Sub CycleThroughPages(ByVal sender As Object, ByVal e As System.EventArgs) Handles CyclePagesMenuItem.Click
+    Private Sub CycleThroughPages(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem372.Click
         ' Pages run 2, 1, 0, so the first tab is the one selected when ReloadDocument runs.
         For index As Integer = 2 To 0 Step -1
             Me.MainTabs.SelectedIndex = index
@@ -871,7 +871,7 @@ Partial Public Class MainForm
         Me.ReloadDocument()
     End Sub
 
-    Public Sub RefreshTreeSelection(ByVal sender As Object, ByVal e As System.EventArgs) Handles RefreshTreeMenuItem.Click
+    Public Sub RefreshTreeSelection(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem382.Click
         Dim tree As System.Windows.Forms.TreeView = TreeSearchEngine.FolderTree
         Dim node As TreeNode
         node = tree.SelectedNode
@@ -893,7 +893,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub ToggleFirstExpand(ByVal sender As Object, ByVal e As System.EventArgs) Handles FirstExpandMenuItem.Click
+    Private Sub ToggleFirstExpand(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem452.Click
         If (Me._expandFlags And 1) <> 1 Then
             Me.RefreshSelection()
             ' Adding 1 sets bit 0, which the If has shown to be clear.
@@ -910,7 +910,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub ToggleSecondExpand(ByVal sender As Object, ByVal e As System.EventArgs) Handles SecondExpandMenuItem.Click
+    Private Sub ToggleSecondExpand(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem462.Click
         If (Me._expandFlags And 2) <> 2 Then
             Me.RefreshSelection()
             Me._expandFlags = Me._expandFlags + 2
@@ -923,7 +923,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub ExpandNodeOnPageTwo(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExpandToPageTwoMenuItem.Click
+    Private Sub ExpandNodeOnPageTwo(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem432.Click
         Dim node As TreeNode
         node = Me.FindTargetNode("2ページにノードを展開する")
         If node Is Nothing Then Return
@@ -965,7 +965,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub ExpandNodeOnPageThree(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExpandToPageThreeMenuItem.Click
+    Private Sub ExpandNodeOnPageThree(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem442.Click
         Dim node As TreeNode
         node = Me.FindTargetNode("3ページにノードを展開する")
         If node Is Nothing Then Return
@@ -976,13 +976,13 @@ Partial Public Class MainForm
         TreeSearchEngine.FolderTree.SelectedNode.EnsureVisible()
     End Sub
 
-    Private Sub ApplyPageOneFilter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageOneFilterMenuItem.Click
+    Private Sub ApplyPageOneFilter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem472.Click
 
         Me.ClearTabs(1)
         Me.SetSlotState(2, 0, _tabFlags(1))
     End Sub
 
-    Private Sub ApplyPageTwoFilter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageTwoFilterMenuItem.Click
+    Private Sub ApplyPageTwoFilter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem482.Click
         Me.ClearTabs(2)
 
         Me.SetSlotState(4, 0, _tabFlags(2))

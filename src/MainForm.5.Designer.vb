@@ -37,11 +37,19 @@ Partial Class MainForm
     Friend WithEvents MenuItem282 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem292 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem302 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DuodenaryMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Separator07 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents MenuItem312 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem322 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Separator08 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents MenuItem332 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItem263 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItem273 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItem313 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItem323 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ThirdSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MenuItem353 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItem363 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem342 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem352 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem362 As System.Windows.Forms.ToolStripMenuItem
@@ -52,6 +60,7 @@ Partial Class MainForm
     Friend WithEvents MenuItem402 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem412 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem422 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TertiaryMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Separator10 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents MenuItem432 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem442 As System.Windows.Forms.ToolStripMenuItem

@@ -43,7 +43,7 @@ Partial Public Class MainForm
         GC.Collect()
     End Sub
 
-    Private Sub OnNavigateForward(ByVal sender As Object, ByVal e As System.EventArgs) Handles NavigateForwardButton.Click
+    Private Sub OnNavigateForward(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem50.Click
 
         If TryCommitTab() = False Then
             Exit Sub
@@ -138,7 +138,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub OnNavigateBack(ByVal sender As Object, ByVal e As System.EventArgs) Handles NavigateBackButton.Click
+    Private Sub OnNavigateBack(ByVal sender As Object, ByVal e As System.EventArgs) Handles FirstMenuItem.Click
         If TryCommitTab() = False Then
             Exit Sub
         End If
@@ -160,7 +160,7 @@ Partial Public Class MainForm
         RestoreTabCaret()
     End Sub
 
-    Private Sub OnCollapseToTree(ByVal sender As Object, ByVal e As System.EventArgs) Handles CollapseToTreeButton.Click
+    Private Sub OnCollapseToTree(ByVal sender As Object, ByVal e As System.EventArgs) Handles SecondMenuItem.Click
         If TryCommitTab() = False Then
 
             Exit Sub
@@ -179,7 +179,7 @@ Partial Public Class MainForm
         RestoreTabCaret()
     End Sub
 
-    Private Sub OnCollapseToList(ByVal sender As Object, ByVal e As System.EventArgs) Handles CollapseToListButton.Click
+    Private Sub OnCollapseToList(ByVal sender As Object, ByVal e As System.EventArgs) Handles FourthMenuItem.Click
         ' These two steps come before the commit check, so they also run on pages 3 and up, where
         ' the rest is skipped.
         TreeSearchEngine.ViewState.DetailPanel.Width = 0
@@ -202,7 +202,7 @@ Partial Public Class MainForm
         RestoreTabCaret()
     End Sub
 
-    Private Sub OnShowTextPane(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowTextPaneButton.Click
+    Private Sub OnShowTextPane(ByVal sender As Object, ByVal e As System.EventArgs) Handles ThirdMenuItem.Click
         If TryCommitTab() = False Then
             Exit Sub
         End If
@@ -217,7 +217,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub OnShowListPane(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowListPaneButton.Click
+    Private Sub OnShowListPane(ByVal sender As Object, ByVal e As System.EventArgs) Handles FifthMenuItem.Click
         If TryCommitTab() = False Then
             Exit Sub
         End If
@@ -232,11 +232,11 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub OnToggleTreeClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowListPaneButton.Click, ToggleTreeMenuItem.Click
+    Private Sub OnToggleTreeClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem293.Click
         ToggleTopPane()
     End Sub
 
-    Private Sub OnToggleListClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowListPaneButton.Click, ToggleListMenuItem.Click
+    Private Sub OnToggleListClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem303.Click
         ToggleBottomPane()
     End Sub
     Private Sub ToggleTopPane()
@@ -375,7 +375,7 @@ Partial Public Class MainForm
         ScrollSelectionsIntoView()
     End Sub
 
-    Private Sub OnToolbarToggle(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolbarToggleMenuItem.Click
+    Private Sub OnToolbarToggle(ByVal sender As Object, ByVal e As System.EventArgs) Handles WindowArrangeMenuItem.Click
 
         MainMenu.Visible = True
 
@@ -401,12 +401,12 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub OnShowTopToolbar(ByVal sender As Object, ByVal e As System.EventArgs) Handles TopToolbarMenuItem.Click
+    Private Sub OnShowTopToolbar(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem243.Click
         MainMenu.Visible = True
         LayoutToolbars(0)
     End Sub
 
-    Private Sub OnShowSideToolbar(ByVal sender As Object, ByVal e As System.EventArgs) Handles SideToolbarMenuItem.Click
+    Private Sub OnShowSideToolbar(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem253.Click
         MainMenu.Visible = True
         LayoutToolbars(1)
     End Sub
@@ -458,24 +458,24 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Public Sub OnToggleModeOne(ByVal sender As Object, ByVal e As System.EventArgs) Handles ModeOneMenuItem.Click
+    Public Sub OnToggleModeOne(ByVal sender As Object, ByVal e As System.EventArgs) Handles RecentFilesMenuItem.Click
         SetViewMode(_viewMode Xor 1)
     End Sub
 
-    Public Sub OnToggleModeTwo(ByVal sender As Object, ByVal e As System.EventArgs) Handles ModeTwoMenuItem.Click
+    Public Sub OnToggleModeTwo(ByVal sender As Object, ByVal e As System.EventArgs) Handles WindowCascadeMenuItem.Click
         SetViewMode(_viewMode Xor 2)
     End Sub
 
-    Public Sub OnToggleModeFour(ByVal sender As Object, ByVal e As System.EventArgs) Handles ModeFourMenuItem.Click
+    Public Sub OnToggleModeFour(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem133.Click
         SetViewMode(_viewMode Xor 4)
     End Sub
 
-    Private Sub OnToggleLeftMode(ByVal sender As Object, ByVal e As System.EventArgs) Handles LeftModeMenuItem.Click
+    Private Sub OnToggleLeftMode(ByVal sender As Object, ByVal e As System.EventArgs) Handles WindowTileMenuItem.Click
         SetDetailPane(_detailPaneFlag Xor 1)
     End Sub
 
     'ランチャー
-    Private Sub OnOpenArranger(ByVal sender As Object, ByVal e As System.EventArgs) Handles ArrangerButton.Click
+    Private Sub OnOpenArranger(ByVal sender As Object, ByVal e As System.EventArgs) Handles SixthMenuItem.Click
         Dim windows As New ArrayList()
         WindowApi.CollectWindowsByTitleStrict(windows, "WinSelectArranger")
 

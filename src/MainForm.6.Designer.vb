@@ -8,6 +8,9 @@ Partial Class MainForm
     Friend WithEvents SecondSeparator As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents FourthMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FifthMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SecondSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MenuItem293 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItem303 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SixthMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ThirdSeparator As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents SeventhMenuItem As System.Windows.Forms.ToolStripMenuItem
@@ -42,6 +45,7 @@ Partial Class MainForm
     Friend WithEvents FourthSeparator As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents ToolButton22 As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolButton23 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolbarButton11 As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolButton24 As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolButton25 As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolButton26 As System.Windows.Forms.ToolStripButton

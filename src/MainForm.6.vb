@@ -24,7 +24,7 @@ Partial Public Class MainForm
                 '
             End If
             '
-            Call FindEntry(path, entryStart, entryLength, TreeSearchEngine.ActivePageIndex)
+            entryStart = FindEntry(path, entryLength, TreeSearchEngine.ActivePageIndex)
 
             '表示開始位置と文末
             lineStart = entryStart
@@ -789,7 +789,7 @@ Partial Public Class MainForm
 
         ' UpdateEntryLine gets the entry's start. ReplaceEntryText gets entryOffset, which
         ' ParseEntryBounds moved to the terminator or separator.
-        Call UpdateEntryLine(startOffset, delta, imageNo, summary, 0, "")
+        Call UpdateListItems(startOffset, delta, imageNo, summary, 0, "")
         Call ReplaceEntryText(box.Text, entryOffset, textLength, endOffset)
         box = Nothing
     End Sub
@@ -915,9 +915,9 @@ Partial Public Class MainForm
         _layoutRow = imageBase + imageExtra  '
         '
         If imageExtra = 6 OrElse imageExtra = 2 Then
-            Call UpdateEntryLine(startOffset, delta, _layoutRow, summary, 1, "")
+            Call UpdateListItems(startOffset, delta, _layoutRow, summary, 1, "")
         Else
-            Call UpdateEntryLine(startOffset, delta, _layoutRow, summary, 0, "")
+            Call UpdateListItems(startOffset, delta, _layoutRow, summary, 0, "")
         End If
         '
         Call ReplaceEntryText(box.Text, entryOffset, textLength, endOffset)

@@ -19,6 +19,17 @@ Partial Class MainForm
     Friend WithEvents PathTextBox As System.Windows.Forms.TextBox
     Friend WithEvents SizeTextBox As System.Windows.Forms.TextBox
     Friend WithEvents DateTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents MainToolStrip2 As System.Windows.Forms.ToolStrip
+    Friend WithEvents ToolbarButton1 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolbarButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolbarButton3 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolbarButton4 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolbarButton5 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolbarButton6 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolbarButton7 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolbarButton8 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolbarButton9 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolbarButton10 As System.Windows.Forms.ToolStripButton
     Friend WithEvents CommentTextBox As System.Windows.Forms.TextBox
     Friend WithEvents TopSplitter As System.Windows.Forms.Splitter
     Friend WithEvents MiddleSplitter As System.Windows.Forms.Splitter

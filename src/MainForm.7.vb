@@ -350,7 +350,7 @@ Partial Public Class MainForm
 #Region " ノード操作処理  "
 
 #Region " ノード削除処理 "
-    Private Sub DeleteFolderNode()
+    Private Sub DeleteFolderNode() Handles MenuItem18.Click
         Dim sb_NodeBuilder As Text.StringBuilder    '編集を行うテキスト
 
         Dim i_NodePos As Integer                    '削除後に選択するノードの位置関係
@@ -1032,12 +1032,12 @@ Partial Public Class MainForm
 
 
 
-    Private Sub MoveUpButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MoveUpButton.Click
+    Private Sub MoveUpButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem19.Click
         ' 0 moves up and 1 moves down.
         Call Me.MoveItem(0)
     End Sub
 
-    Private Sub MoveDownButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MoveDownButton.Click
+    Private Sub MoveDownButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem20.Click
         Call Me.MoveItem(1)
     End Sub
 #End Region

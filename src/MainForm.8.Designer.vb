@@ -27,8 +27,11 @@ Partial Class MainForm
     Friend WithEvents ToolsSettingsMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents RecentFilesMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents WindowCascadeMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItem133 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents WindowTileMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents WindowArrangeMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItem243 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItem253 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents WindowListMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents LanguageMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SortByNameMenuItem As System.Windows.Forms.ToolStripMenuItem
@@ -55,4 +58,5 @@ Partial Class MainForm
     Friend WithEvents CheckUpdatesMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ShowHiddenMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ShowStatusBarMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PrimaryMenuItem As System.Windows.Forms.ToolStripMenuItem
 End Class

@@ -5,7 +5,7 @@ Partial Public Class MainForm
 
 #Region " メニュー制御２ "
 
-    Private Sub HandleOpenClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles OpenFolderButton.Click
+    Private Sub HandleOpenClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
         Dim nForm As New FolderPickerForm
         Dim retValue As Integer
         Dim retName As String
@@ -55,7 +55,7 @@ Partial Public Class MainForm
 #Region " メニュー制御３ "
 
     ' アイコンと説明書式の適用
-    Private Sub HandleReplaceIconClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles ReplaceIconButton.Click
+    Private Sub HandleReplaceIconClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem11.Click
         Dim pSlt As Integer
         Dim dc As Integer
         Dim dummy As Integer
@@ -187,7 +187,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub HandleApplyIconClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles ApplyIconButton.Click
+    Private Sub HandleApplyIconClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem12.Click
         Dim changed As Boolean
         Dim lSltn, startPos, dummy As Integer
         Dim nForm As ResetDialog
@@ -359,27 +359,23 @@ Partial Public Class MainForm
 
 #End Region
 
-    Private Sub HandleRefreshClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles RefreshButton.Click
-        RefreshView()
+    Private Sub HandleFirstViewModeClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem21.Click
+        DeleteListItems(0)
     End Sub
 
-    Private Sub HandleFirstViewModeClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles ViewMode1Button.Click
-        ChangeViewMode(0)
+    Private Sub HandleSecondViewModeClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem22.Click
+        DeleteListItems(1)
     End Sub
 
-    Private Sub HandleSecondViewModeClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles ViewMode2Button.Click
-        ChangeViewMode(1)
+    Private Sub HandleThirdViewModeClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem23.Click
+        DeleteListItems(2)
     End Sub
 
-    Private Sub HandleThirdViewModeClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles ViewMode3Button.Click
-        ChangeViewMode(2)
-    End Sub
-
-    Public Sub HandleNavigateBackClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles BackButton.Click
+    Public Sub HandleNavigateBackClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem24.Click
         JumpToPath(-1, 0, "")
     End Sub
 
-    Public Sub HandleNavigateHomeClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles HomeButton.Click
+    Public Sub HandleNavigateHomeClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem25.Click
         JumpToPath(-3, 0, "")
     End Sub
 
@@ -431,7 +427,7 @@ Partial Public Class MainForm
         End Try
     End Sub
 
-    Private Sub OpenInNotepadClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles NotepadButton.Click
+    Private Sub OpenInNotepadClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem26.Click
         Dim ret As Integer
         Dim msg, exeName, workDir As String
         Dim target As String = ResolveSelectionText()
@@ -459,11 +455,11 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Public Sub HandleNavigateForwardClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles ForwardButton.Click
+    Public Sub HandleNavigateForwardClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem27.Click
         JumpToPath(-2, 0, "")
     End Sub
 
-    Public Sub ShowOptionsClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles OptionsButton.Click, OptionsMenuItem.Click
+    Public Sub ShowOptionsClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem182.Click
         Dim onMain As Boolean
         Dim nForm As SearchForm
         Dim ret, dotPos As Integer
@@ -587,19 +583,19 @@ Partial Public Class MainForm
         TreeSearchEngine.RunSearch(ret)
     End Sub
 
-    Private Sub HandleDisplayMode4Clicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles DisplayMode4Button.Click
+    Private Sub HandleDisplayMode4Clicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem192.Click
         TreeSearchEngine.RunSearch(4)
     End Sub
 
-    Private Sub HandleDisplayMode3Clicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles DisplayMode3Button.Click
+    Private Sub HandleDisplayMode3Clicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem202.Click
         TreeSearchEngine.RunSearch(3)
     End Sub
 
-    Private Sub HandleDisplayMode1Clicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles DisplayMode1Button.Click
+    Private Sub HandleDisplayMode1Clicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem212.Click
         If CanRunCommand(0) Then TreeSearchEngine.RunSearch(1)
     End Sub
 
-    Private Sub HandleDisplayMode2Clicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles DisplayMode2Button.Click
+    Private Sub HandleDisplayMode2Clicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem222.Click
         If CanRunCommand(1) Then TreeSearchEngine.RunSearch(2)
     End Sub
 
@@ -628,7 +624,7 @@ Partial Public Class MainForm
         End If
     End Function
 
-    Private Sub HandleFindClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles FindButton.Click
+    Private Sub HandleFindClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem232.Click
         Dim ret As Integer
         Dim nForm As ExtractForm
         Dim dummy As Integer
@@ -675,7 +671,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub HandleSortSettingsClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles SortSettingsButton.Click
+    Private Sub HandleSortSettingsClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem242.Click
         Dim ret, savedKeep As Integer
         Dim nForm As SpecialExtractDialog
         Dim dummy As Integer
@@ -721,7 +717,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub HandleFilterSettingsClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles FilterSettingsButton.Click
+    Private Sub HandleFilterSettingsClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem252.Click
         Dim ret, savedKeep As Integer
         Dim nForm As ExtractLikeForm
         Dim dummy As Integer

@@ -754,24 +754,19 @@ LABEL_SEARCH_TREE_NODE:
 #End Region
 
     Private Sub OnTextBoxMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) _
-        Handles SecondaryTextBox1.MouseDown, SecondaryTextBox2.MouseDown, _
-                PrimaryTextBox1.MouseDown, PrimaryTextBox2.MouseDown, _
-                SecondaryTextBox3.MouseDown, PrimaryTextBox3.MouseDown
+        Handles NameTextBox.MouseDown, PathTextBox.MouseDown, SearchTextBox.MouseDown, SizeTextBox.MouseDown, CommentTextBox.MouseDown, DateTextBox.MouseDown
 
         DirectCast(sender, TextBox).Select()
         TreeSearchEngine.SaveCaretPosition(DirectCast(sender, TextBox))
     End Sub
 
     Private Sub OnTextBoxValidated(ByVal sender As Object, ByVal e As EventArgs) _
-        Handles SecondaryTextBox1.DoubleClick, SecondaryTextBox2.DoubleClick, _
-                PrimaryTextBox1.DoubleClick, PrimaryTextBox2.DoubleClick, _
-                SecondaryTextBox3.DoubleClick, PrimaryTextBox3.DoubleClick
+        Handles NameTextBox.DoubleClick, PathTextBox.DoubleClick, SearchTextBox.DoubleClick, SizeTextBox.DoubleClick, CommentTextBox.DoubleClick, DateTextBox.DoubleClick
         TreeSearchEngine.SelectWordAt(DirectCast(sender, TextBox), TreeSearchEngine.PreviousCaretPosition)
     End Sub
 
     Public Sub OnHotkeyTick(ByVal sender As Object, ByVal e As EventArgs) _
-        Handles SecondaryTextBox1.Click, SecondaryTextBox2.Click, PrimaryTextBox1.Click, PrimaryTextBox2.Click, _
-                SecondaryTextBox3.Click, PrimaryTextBox3.Click
+        Handles NameTextBox.Click, PathTextBox.Click, SearchTextBox.Click, SizeTextBox.Click, CommentTextBox.Click, DateTextBox.Click
 
         ' Windows virtual-key codes 16, 18 and 17 are Shift, Alt and Ctrl, and bit &H8000 is set
         ' while the key is down. A click jumps only with Alt held and Shift up, and Ctrl picks the
@@ -787,7 +782,7 @@ LABEL_SEARCH_TREE_NODE:
     End Sub
 
     Private Sub OnSearchTextEdited(ByVal sender As Object, ByVal e As EventArgs) _
-        Handles PrimaryTextBox1.TextChanged, PrimaryTextBox2.TextChanged, PrimaryTextBox3.TextChanged
+        Handles SearchTextBox.TextChanged, SizeTextBox.TextChanged, DateTextBox.TextChanged
         ' Only a box that has entered edit state 1 becomes modified (2). Shift+Esc restores the
         ' saved text and sets it back to 1.
         If EditState = 1 Then EditState = 2
@@ -795,10 +790,10 @@ LABEL_SEARCH_TREE_NODE:
 
 #Region " フォーカス取得 "
     Private Sub OnTextBoxSelectionChanged(ByVal sender As Object, ByVal e As EventArgs) _
-        Handles PrimaryTextBox1.Enter, PrimaryTextBox2.Enter, PrimaryTextBox3.Enter
+        Handles SearchTextBox.Enter, SizeTextBox.Enter, DateTextBox.Enter
         Dim target_txt_box As TextBox = DirectCast(sender, TextBox)
         BeginEdit(TreeSearchEngine.ViewState.ActiveSide, target_txt_box)
-        TreeSearchEngine.ViewState.PrimaryMarker.BackColor = Color.Green
+        TreeSearchEngine.ViewState.TopSplitter.BackColor = Color.Green
 
         If Utilities.ViewMode = 2 Then
             MsgBox(target_txt_box.SelectionLength)
@@ -808,9 +803,9 @@ LABEL_SEARCH_TREE_NODE:
 
 #Region " フォーカス喪失 "
     Private Sub OnTextBoxGotFocus(ByVal sender As Object, ByVal e As EventArgs) _
-        Handles PrimaryTextBox1.Leave, PrimaryTextBox2.Leave, PrimaryTextBox3.Leave
+        Handles SearchTextBox.Leave, SizeTextBox.Leave, DateTextBox.Leave
         OnEditorLeave(TreeSearchEngine.ViewState.ActiveSide)
-        TreeSearchEngine.ViewState.PrimaryMarker.BackColor = Color.Gold
+        TreeSearchEngine.ViewState.TopSplitter.BackColor = Color.Gold
     End Sub
 #End Region
 
@@ -836,12 +831,12 @@ LABEL_SEARCH_TREE_NODE:
     End Sub
 
     Private Sub OnSearchBoxEdited(ByVal sender As Object, ByVal e As EventArgs) _
-        Handles SecondaryTextBox1.TextChanged, SecondaryTextBox2.TextChanged, SecondaryTextBox3.TextChanged
+        Handles NameTextBox.TextChanged, PathTextBox.TextChanged, CommentTextBox.TextChanged
         If EditState = 1 Then EditState = 2
     End Sub
 
     Private Sub OnSearchBoxEnter(ByVal sender As Object, ByVal e As EventArgs) _
-        Handles SecondaryTextBox1.Enter, SecondaryTextBox2.Enter, SecondaryTextBox3.Enter
+        Handles NameTextBox.Enter, PathTextBox.Enter, CommentTextBox.Enter
 
         Dim txt_box_mode As Integer
         Dim target_txt_box As TextBox = DirectCast(sender, TextBox)
@@ -854,11 +849,11 @@ LABEL_SEARCH_TREE_NODE:
         End If
 
         BeginEdit(txt_box_mode, target_txt_box)
-        TreeSearchEngine.ViewState.SecondaryMarker.BackColor = Color.Green
+        TreeSearchEngine.ViewState.BottomSplitter.BackColor = Color.Green
     End Sub
 
     Private Sub OnSearchBoxLeave(ByVal sender As Object, ByVal e As EventArgs) _
-        Handles SecondaryTextBox1.Leave, SecondaryTextBox2.Leave, SecondaryTextBox3.Leave
+        Handles NameTextBox.Leave, PathTextBox.Leave, CommentTextBox.Leave
 
         Dim txt_box_mode As Integer
         If TreeSearchEngine.ViewState.ActiveSide = 0 Then
@@ -868,12 +863,12 @@ LABEL_SEARCH_TREE_NODE:
         End If
 
         OnEditorLeave(txt_box_mode)
-        TreeSearchEngine.ViewState.SecondaryMarker.BackColor = Color.Yellow
+        TreeSearchEngine.ViewState.BottomSplitter.BackColor = Color.Yellow
     End Sub
 
 #Region " キーダウン時の処理 "
     Private Sub OnSearchBoxKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) _
-        Handles PrimaryTextBox1.KeyDown, PrimaryTextBox2.KeyDown, PrimaryTextBox3.KeyDown
+        Handles SearchTextBox.KeyDown, SizeTextBox.KeyDown, DateTextBox.KeyDown
         If e.Alt = True Then
             If e.KeyCode = Keys.Down Then
                 If e.Shift = True Then
@@ -910,7 +905,7 @@ LABEL_SEARCH_TREE_NODE:
                     ResizeListWidth(1)
 
                 ElseIf TreeSearchEngine.ViewState.ActiveSide = 0 Then
-                    If TreeSearchEngine.ViewState.GetPaneState(1) <> 0 Then
+                    If TreeSearchEngine.ViewState.HitTestSplitter(1) <> 0 Then
                         OnCollapseToTree(Nothing, Nothing)
 
                     Else
@@ -919,7 +914,7 @@ LABEL_SEARCH_TREE_NODE:
                     End If
 
                 Else
-                    If TreeSearchEngine.ViewState.GetPaneState(2) <> 0 Then
+                    If TreeSearchEngine.ViewState.HitTestSplitter(2) <> 0 Then
                         OnCollapseToList(Nothing, Nothing)
 
                     Else
@@ -933,7 +928,7 @@ LABEL_SEARCH_TREE_NODE:
                 If e.Shift = True Then
                     ResizeListWidth(0)
 
-                ElseIf TreeSearchEngine.ViewState.GetPaneState(0) <> 0 Then
+                ElseIf TreeSearchEngine.ViewState.HitTestSplitter(0) <> 0 Then
                     OnNavigateForward(Nothing, Nothing)
 
                 Else
@@ -963,7 +958,7 @@ LABEL_SEARCH_TREE_NODE:
     ''' pane.
     ''' </summary>
     Private Sub OnSearchBoxKeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) _
-        Handles SecondaryTextBox1.KeyDown, SecondaryTextBox2.KeyDown, SecondaryTextBox3.KeyDown
+        Handles NameTextBox.KeyDown, PathTextBox.KeyDown, CommentTextBox.KeyDown
         If e.Alt = True Then
             If e.KeyCode = Keys.Down Then
                 If e.Shift = True Then
@@ -998,7 +993,7 @@ LABEL_SEARCH_TREE_NODE:
                     ResizeListWidth(1)
 
                 ElseIf TreeSearchEngine.ViewState.ActiveSide = 0 Then
-                    If TreeSearchEngine.ViewState.GetPaneState(2) <> 0 Then
+                    If TreeSearchEngine.ViewState.HitTestSplitter(2) <> 0 Then
                         OnCollapseToList(Nothing, Nothing)
 
                     Else
@@ -1007,7 +1002,7 @@ LABEL_SEARCH_TREE_NODE:
                     End If
 
                 Else
-                    If TreeSearchEngine.ViewState.GetPaneState(1) <> 0 Then
+                    If TreeSearchEngine.ViewState.HitTestSplitter(1) <> 0 Then
                         OnCollapseToTree(Nothing, Nothing)
 
                     Else
@@ -1021,7 +1016,7 @@ LABEL_SEARCH_TREE_NODE:
                 If e.Shift = True Then
                     ResizeListWidth(0)
 
-                ElseIf TreeSearchEngine.ViewState.GetPaneState(0) <> 0 Then
+                ElseIf TreeSearchEngine.ViewState.HitTestSplitter(0) <> 0 Then
                     OnNavigateForward(Nothing, Nothing)
 
                 Else
@@ -1130,17 +1125,17 @@ LABEL_SEARCH_TREE_NODE:
         txt_box_height = CInt(txt_box_height_max * size_rate)
 
         If size_old = 1 Then
-            TreeSearchEngine.ViewState.UpperPane.Height = txt_box_height
+            TreeSearchEngine.ViewState.PathBox.Height = txt_box_height
             ' The stored height is kept in step with the pane so ApplyLayout uses the new value.
-            TreeSearchEngine.ViewState.UpperHeight = txt_box_height
+            TreeSearchEngine.ViewState.FirstPaneHeight = txt_box_height
 
         Else
-            TreeSearchEngine.ViewState.LowerPane.Height = txt_box_height
-            TreeSearchEngine.ViewState.LowerHeight = txt_box_height
+            TreeSearchEngine.ViewState.NameBox.Height = txt_box_height
+            TreeSearchEngine.ViewState.SecondPaneHeight = txt_box_height
         End If
 
         ' テキストボックスのサイズを反映する
-        TreeSearchEngine.ViewState.ApplyLayout()
+        TreeSearchEngine.ViewState.RecalculateLayout()
         ScrollSelectionsIntoView()
 
     End Sub
@@ -1165,7 +1160,7 @@ LABEL_SEARCH_TREE_NODE:
 
         ' テキストボックスの拡大・縮小が設定可能な条件を満たしているかを判定
         txt_box_width_max = MainTabs.TabPages(TreeSearchEngine.ActivePageIndex).Width - LeftSplitter.Width
-        txt_box_width = TreeSearchEngine.ViewState.SidePane.Width
+        txt_box_width = TreeSearchEngine.ViewState.DetailPanel.Width
 
         If txt_box_width_max <= 5 OrElse txt_box_width < 0 Then
             Return
@@ -1220,7 +1215,7 @@ LABEL_SEARCH_TREE_NODE:
         End If
 
         ' テキストボックスのサイズを反映する
-        TreeSearchEngine.ViewState.SidePane.Width = CInt(txt_box_width_max * size_rate)
+        TreeSearchEngine.ViewState.DetailPanel.Width = CInt(txt_box_width_max * size_rate)
         ScrollSelectionsIntoView()
 
     End Sub

@@ -13,7 +13,6 @@ Partial Public Class MainForm
   ''' </summary>
   Friend WithEvents _statusStrip1 As System.Windows.Forms.StatusStrip
   Friend WithEvents _statusLabel1 As System.Windows.Forms.ToolStripStatusLabel
-  Friend WithEvents _statusLabel2 As System.Windows.Forms.ToolStripStatusLabel
 
   Friend WithEvents _menuStrip1 As System.Windows.Forms.MenuStrip
   Friend WithEvents _menuFile As System.Windows.Forms.ToolStripMenuItem
@@ -91,7 +90,6 @@ Partial Public Class MainForm
   Friend WithEvents _menuPaste As System.Windows.Forms.ToolStripMenuItem
   Friend WithEvents _menuAppend As System.Windows.Forms.ToolStripMenuItem
   Friend WithEvents _menuDeleteFolder As System.Windows.Forms.ToolStripMenuItem
-  Friend WithEvents _separator10 As System.Windows.Forms.ToolStripSeparator
   Friend WithEvents _menuFileUp As System.Windows.Forms.ToolStripMenuItem
   Friend WithEvents _menuFileDown As System.Windows.Forms.ToolStripMenuItem
   Friend WithEvents _menuDeleteFile As System.Windows.Forms.ToolStripMenuItem
@@ -103,7 +101,6 @@ Partial Public Class MainForm
   Friend WithEvents _menuParentOpen As System.Windows.Forms.ToolStripMenuItem
   Friend WithEvents _menuNoteOpen As System.Windows.Forms.ToolStripMenuItem
   Friend WithEvents _menuProperties As System.Windows.Forms.ToolStripMenuItem
-  Friend WithEvents _separator11 As System.Windows.Forms.ToolStripSeparator
   Friend WithEvents _menuFolderExists As System.Windows.Forms.ToolStripMenuItem
   Friend WithEvents _menuResetExists As System.Windows.Forms.ToolStripMenuItem
   Friend WithEvents _fileExistMenuItem As System.Windows.Forms.ToolStripMenuItem
@@ -463,12 +460,12 @@ Partial Public Class MainForm
   Private _expandedSize As Size
   Private _collapsedSize As Size
 
-  Friend WithEvents _menuSelectAll As ToolStripMenuItem
-  Friend WithEvents _menuSelectDirectory As ToolStripMenuItem
-  Friend WithEvents _menuSelectFile As ToolStripMenuItem
-  Friend WithEvents _menuSelectNot As ToolStripMenuItem
-  Friend WithEvents _menuSelectNotDirectory As ToolStripMenuItem
-  Friend WithEvents _menuSelectNotFile As ToolStripMenuItem
+  Friend WithEvents MenuItem403 As ToolStripMenuItem
+  Friend WithEvents MenuItem413 As ToolStripMenuItem
+  Friend WithEvents MenuItem423 As ToolStripMenuItem
+  Friend WithEvents MenuItem433 As ToolStripMenuItem
+  Friend WithEvents MenuItem443 As ToolStripMenuItem
+  Friend WithEvents MenuItem453 As ToolStripMenuItem
 
   ''' <summary>
   ''' Integer state fields start at 0 until assigned, so 0 is the starting value of every flag, mode

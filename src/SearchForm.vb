@@ -138,3 +138,9 @@ Public Class SearchForm
     End Sub
 
 End Class
+
+Public Enum ENU_STR
+    FIND_EXPLAIN = 0
+    FIND_TYPE = 1
+    FIND_LIKE = 2
+End Enum

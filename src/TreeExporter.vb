@@ -46,7 +46,7 @@ Module TreeExporter
     Public ErrorFlag As Integer
     Public RowCount As Integer
     Public ColumnCount As Integer
-    Public FillChar As Char
+    Public HeaderChar As Char
     Public WidthLimit As Integer
     Public HeightLimit As Integer
     Public IndentWidth As Integer

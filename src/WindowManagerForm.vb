@@ -1,0 +1,3 @@
+Public Class WindowManagerForm
+    Inherits Form
+End Class
