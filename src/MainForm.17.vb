@@ -299,7 +299,7 @@ Partial Public Class MainForm
         pem.DropDownItems(9).Enabled = pbit
     End Sub
 
-    Private Sub ValidateDragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+    Private Sub ValidateDragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MyBase.DragOver
 
         ' The effect starts as None, so every early exit below refuses the drop.
         e.Effect = DragDropEffects.None
@@ -388,7 +388,7 @@ Partial Public Class MainForm
 
     End Function
 
-    Private Sub HandleDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+    Private Sub HandleDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MyBase.DragDrop
 
         ' A drop of this window's own drag is ignored; only the flag is reset.
         If _dragActive = 1 Then _dragActive = 0 : Exit Sub

@@ -426,7 +426,7 @@ Partial Public Class MainForm
             MainTabs.SelectedIndex = 0
         End If
         TreeSearchEngine.FolderTree.Select()
-        OpenDocumentDialog(0, _documentName)
+        OpenDocumentDialog(0, _dropFilePath)
     End Sub
     Private Function RefreshSelectedNode() As TreeNode
         CaptureSelectionLabels()

@@ -181,7 +181,7 @@ Partial Public Class MainForm
     End Sub
 
     '実行中の中断処理
-    Private Sub OnEscapeKeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub OnEscapeKeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Dim key As Integer
         ' Escape cancels only while a worker thread exists; all other keys are ignored.
         If Utilities.WorkerThread Is Nothing Then
@@ -471,7 +471,7 @@ Partial Public Class MainForm
 
     'ウィンドウを閉じる時の処理
 
-    Private Overloads Sub OnFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Overloads Sub OnFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Dim xc As String
         Dim hkey1 As Microsoft.Win32.RegistryKey = Nothing
         Dim cm As Integer
@@ -559,7 +559,7 @@ Partial Public Class MainForm
     End Sub
 
     '起動時の処理
-    Private Sub OnFormLoad(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnFormLoad(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim i As Integer
 
 
@@ -667,11 +667,13 @@ Partial Public Class MainForm
         ' The timer ticks every 100 ms once started; it is not started here.
         RefreshTimer.Interval = 100
         AddHandler RefreshTimer.Tick, AddressOf OnPollTick
+        Utilities.UpdatedHandler = AddressOf FinishOperation
+        Utilities.ChangedHandler = AddressOf ShowProcessedCount
         Me.Cursor = Cursors.WaitCursor
         'ツリーにパス区切りを設定
         FolderTree2.PathSeparator = CStr(NorveRaFormat.DirectorySeparator)
         FolderTree.PathSeparator = CStr(NorveRaFormat.DirectorySeparator)
-        FolderTree.PathSeparator = CStr(NorveRaFormat.DirectorySeparator)
+        ItemTree.PathSeparator = CStr(NorveRaFormat.DirectorySeparator)
         Utilities.Options.SetPageControls(New Control() {MainTabs, FolderTree2, FileListView, SearchTextBox, NameTextBox, FolderTree, DetailListView, SizeTextBox, PathTextBox, ItemTree, ItemsList, DateTextBox, CommentTextBox})
         ' Layout is suspended while the bounds and the three panes are set; pane 0 is switched
         ' to last, after panes 1 and 2.

@@ -729,7 +729,7 @@ ProcEnd:
 
     Private Sub OnRefreshClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewRefreshMenuItem.Click
         ' The selection goes back to the root before the rebuild.
-        _selectedPath = _rootPath
+        _selectedPath = _dropFilePath
         BeginBusy(0)
     End Sub
 

@@ -148,7 +148,7 @@ Partial Public Class MainForm
                 If previousMode = 1 AndAlso NorveRaFormat.DataText.Length = previousLength Then TreeSearchEngine.ContentBox.Select()
             ElseIf GetActiveControl() Is TreeSearchEngine.ItemList OrElse ViewMode = 2 Then
                 TreeSearchEngine.ItemList.Select()
-                DeleteListItems(0)
+                MoveSelectedItems(0)
                 If previousMode = 2 AndAlso NorveRaFormat.DataText.Length = previousLength Then TreeSearchEngine.DetailBox.Select()
             End If
 		End If

@@ -661,13 +661,13 @@ Partial Public Class MainForm
         If Utilities.ClosingStage = 0 Then OnWindowStateChanged(Nothing, Nothing)
     End Sub
 
-    Private Sub OnSuspendLayoutBegin(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnSuspendLayoutBegin(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.ResizeBegin
         Utilities.ClosingStage = 1
 
         Me.SuspendLayout()
     End Sub
 
-    Private Sub OnResumeLayoutEnd(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnResumeLayoutEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.ResizeEnd
         ' Stage 2 calls the handler once directly, since Resize is ignored after stage 0.
         Utilities.ClosingStage = 2
         OnWindowStateChanged(Nothing, Nothing)

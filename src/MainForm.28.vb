@@ -497,8 +497,8 @@ NamSubExit:
             pos = _importSource
 
             If pos = 1 Then
-                _nextLevelOffset = -100 : ValidateTarget(1, 2)
-                ' Any value other than 0 after ValidateTarget ends the import with 9.
+                _nextLevelOffset = -100 : AddNewEntry(1, 2)
+                ' Any value other than 0 after AddNewEntry ends the import with 9.
                 If Not _nextLevelOffset = 0 Then : Return 9 : Else : _nextLevelOffset = 0 : End If
                 tmpstr0 = ResolveSelectionText()
                 nodeIndex = CType(TreeExporter.SourceRoot.Tag, NodeTag).Index

@@ -855,8 +855,8 @@ Partial Public Class MainForm
     Private Sub ResetAllPages(ByVal sender As Object, ByVal e As System.EventArgs) Handles SortDescendingMenuItem.Click
         _globalFlags = 1
         For index As Integer = 0 To 2
-            If _historyA(index) = -2 Then
-                _historyA(index) = -1
+            If _historyA(index * 2) = -2 Then
+                _historyA(index * 2) = -1
             End If
             _tabFlags(index) = 0
         Next

@@ -504,7 +504,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub OnLoadTrees(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnLoadTrees(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         ' The title is renamed only on the first load.
         If _dropTargetIndex = 0 Then
             _dropTargetIndex = 1
@@ -554,7 +554,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub OnLocationChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnLocationChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.LocationChanged
         ' Only the normal-state position is stored, so a maximized or minimized position never
         ' replaces it.
         If WindowState = FormWindowState.Normal Then

@@ -360,15 +360,15 @@ Partial Public Class MainForm
 #End Region
 
     Private Sub HandleFirstViewModeClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem21.Click
-        DeleteListItems(0)
+        MoveSelectedItems(0)
     End Sub
 
     Private Sub HandleSecondViewModeClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem22.Click
-        DeleteListItems(1)
+        MoveSelectedItems(1)
     End Sub
 
     Private Sub HandleThirdViewModeClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem23.Click
-        DeleteListItems(2)
+        MoveSelectedItems(2)
     End Sub
 
     Public Sub HandleNavigateBackClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem24.Click

@@ -518,9 +518,9 @@ Partial Public Class MainForm
   Private _closeAction As Integer
   Private _viewMode As Integer
   Private _detailPaneFlag As Integer
-  Public FirstPaneSettings As PaneLayout
-  Public ListSplit As PaneLayout
-  Public TextSplit As PaneLayout
+  Public FirstPaneSettings As New PaneLayout
+  Public ListSplit As New PaneLayout
+  Public TextSplit As New PaneLayout
   Public ArrangerWindow As WindowManagerForm
   Private _mapFileCount As Integer
   Private _expandFlags As Integer
@@ -530,8 +530,8 @@ Partial Public Class MainForm
   Public EditState As Integer
   Public DisplayMode As Integer
   Private _originalText As String
-  Private _currentOffsets() As Integer
-  Private _dirMapIndices() As Integer
+  Private _currentOffsets(2) As Integer
+  Private _dirMapIndices(2) As Integer
   Public LayoutMode As Integer
   Private PendingItemIndex As Integer
   Private _layoutRow As Integer
@@ -549,27 +549,27 @@ Partial Public Class MainForm
   Private Const DefaultOffset As Integer = 0
 
   ''' <summary>
-  ''' The same holds for these history and index arrays: they are Nothing until sized, and ReDim
-  ''' without Preserve discards any existing entries.
+  ''' The per-page history and index arrays: three pages, two history entries per page, and 20
+  ''' slots of a name and four integers for each page.
   ''' </summary>
-  Private _historyA() As Integer
-  Private _cellValues() As Integer
-  Private _historyNames() As String
-  Private _confirmedIndexes() As Integer
-  Private _currentIndexes() As Integer
-  Private _bookmarkIndices() As Integer
-  Private _tabFlags() As Integer
+  Private _historyA(5) As Integer
+  Private _cellValues(239) As Integer
+  Private _historyNames(59) As String
+  Private _confirmedIndexes(2) As Integer
+  Private _currentIndexes(2) As Integer
+  Private _bookmarkIndices(2) As Integer
+  Private _tabFlags(2) As Integer
   Private _activeControlName As String
   Private _currentOffset As Integer
   Private _globalFlags As Integer
   Private _pathName As String
-  Private _itemCounts() As Integer
+  Private _itemCounts(2) As Integer
   Private _internalUpdate As Integer
   Private _focusRequest As Integer
   Private _confirmState As Integer
   Private _deferredTab As Integer
   Private _changedFlag As Integer
-  Private _pathFlags() As Integer
+  Private _pathFlags(5) As Integer
 
   Private _contextMenuA As ContextMenuStrip
   Private _arrangeMenu As ContextMenuStrip
@@ -619,11 +619,11 @@ Partial Public Class MainForm
   Private _hasImageCode As Integer
   Private _imageCode As Integer
   Private _importSource As Integer
-  Private _configName As String
-  Private _configPath As String
+  Private _configName As String = "\/:*?""<>|"
+  Private _configPath As String = "￥／：＊？＂＜＞｜"
 
-  Private _invalidChars() As Char
-  Private _illegalChars() As Char
+  Private _invalidChars() As Char = Enumerable.Range(0, 32).Select(Function(c) ChrW(c)).Concat("\/:*?""<>|").ToArray()
+  Private _illegalChars() As Char = Enumerable.Range(0, 32).Select(Function(c) ChrW(c)).ToArray()
   Private _duplicateCheckLimit As Integer
 
   Private _fileDialog As OpenFileDialog
