@@ -454,8 +454,8 @@ Partial Public Class MainForm
   ' マルチウィンドウ用
   Public Const CaptionText As String = "WinSelectArranger" 'WindowClassName( 必ず初期化時のNameに合わせる)
 
-  Private _backgroundImage As Image
-  Private _overlayImage As Image
+  Private _backgroundImage As Image = Global.Resources.ImageResources.UnDo
+  Private _overlayImage As Image = Global.Resources.ImageResources.UnDoX
   Public ReloadFlag As Integer
   Private _expandedSize As Size
   Private _collapsedSize As Size
@@ -603,12 +603,12 @@ Partial Public Class MainForm
   Private _mouseDownLocation As System.Drawing.Point
 
   ' 計測用：clock
-  Private _clickTimer As System.Diagnostics.Stopwatch
+  Private _clickTimer As New System.Diagnostics.Stopwatch
 
   Private _busyCount As Integer
   Private _busyLimit As Integer
 
-  Private _overflowToolTip As ToolTip
+  Private _overflowToolTip As New ToolTip
   Private _tipIndex As Integer
   Private _currentLine As String
   Private _currentBody As String
@@ -620,7 +620,7 @@ Partial Public Class MainForm
   Private _imageCode As Integer
   Private _importSource As Integer
   Private _configName As String = "\/:*?""<>|"
-  Private _configPath As String = "￥／：＊？＂＜＞｜"
+  Private _configPath As String = "￥／：＊？" & ChrW(&HFF02) & "＜＞｜"
 
   Private _invalidChars() As Char = Enumerable.Range(0, 32).Select(Function(c) ChrW(c)).Concat("\/:*?""<>|").ToArray()
   Private _illegalChars() As Char = Enumerable.Range(0, 32).Select(Function(c) ChrW(c)).ToArray()

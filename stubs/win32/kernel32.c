@@ -1,4 +1,5 @@
-/* Stand-in for the Win32 DLL kernel32 under Mono, built as libkernel32.so beside NorveRa.exe.
+/* Stand-in for the Win32 DLL kernel32 under Mono, built as libkernel32.so beside NorveRa.exe,
+ * to which stubs/App.config maps kernel32.dll.
  * It gives the named file mappings that NorveRa processes share memory through
  * (WindowApi.CollectSharedWindows, MainForm WndProc, WriteSharedMemory and ReadSharedPayload),
  * under the names the Declare statements in src/WindowApi.vb use.

@@ -1,5 +1,5 @@
-/* Stand-in for the Win32 DLL shell32 under Mono, built as libshell32.so and, for the
- * declarations that name it "Shell32", libShell32.so beside NorveRa.exe.
+/* Stand-in for the Win32 DLL shell32 under Mono, built as libshell32.so beside NorveRa.exe; the
+ * declarations that name it "Shell32" are mapped to it by stubs/App.config.
  * There is no Windows shell: the folder browser is cancelled at once, so a path is typed
  * instead, and the "properties" and "explore" verbs fail. */
 #include <stdint.h>
