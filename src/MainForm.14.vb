@@ -269,7 +269,8 @@ Partial Public Class MainForm
             ' Existing clipboard text is kept in front, followed by one separator, then the new
             ' entries.
             Dim clipData As System.Windows.Forms.IDataObject = System.Windows.Forms.Clipboard.GetDataObject
-            If clipData.GetDataPresent(System.Windows.Forms.DataFormats.Text) Then
+            ' Mono gives Nothing for an empty clipboard.
+            If clipData IsNot Nothing AndAlso clipData.GetDataPresent(System.Windows.Forms.DataFormats.Text) Then
                 builder.Append(CType(clipData.GetData(System.Windows.Forms.DataFormats.Text), String) & post)
             End If
         End If
@@ -314,7 +315,7 @@ Partial Public Class MainForm
         '「追加」の場合はクリップボードの既存テキストを先頭に置く
         If sender.ToString.IndexOf("追加") <> -1 Then
             Dim clipData As System.Windows.Forms.IDataObject = System.Windows.Forms.Clipboard.GetDataObject
-            If clipData.GetDataPresent(System.Windows.Forms.DataFormats.Text) Then
+            If clipData IsNot Nothing AndAlso clipData.GetDataPresent(System.Windows.Forms.DataFormats.Text) Then
                 target = CType(clipData.GetData(System.Windows.Forms.DataFormats.Text), String) & post & target
             End If
         End If

@@ -459,13 +459,14 @@ Partial Public Class MainForm
 	End Sub
 
 	''' <summary>
-	''' Returns Nothing unless the path starts with a drive letter, a colon and the separator, so an
-	''' empty string also gives Nothing. Otherwise it returns each ancestor path from the root down.
+	''' Returns Nothing unless the path starts with a drive letter, a colon and the separator, or
+	''' with the separator itself (a Unix root), so an empty string also gives Nothing. Otherwise it
+	''' returns each ancestor path from the root down.
 	''' For example, with \ as the separator, "C:\a\b" gives {"C:\", "C:\a", "C:\a\b"}, and "C:\"
 	''' alone gives {"C:\"}.
 	''' </summary>
 	Private Function ParsePathParts(ByVal path As String) As String()
-		If (Not (path.Length > 2 AndAlso path.Substring(1, 2) = ":" & NorveRaFormat.DirectorySeparator)) Then
+		If (Not (path.Length > 2 AndAlso path.Substring(1, 2) = ":" & NorveRaFormat.DirectorySeparator OrElse path.Length > 0 AndAlso path(0) = NorveRaFormat.DirectorySeparator)) Then
 			Return Nothing
 		End If
 
@@ -488,9 +489,9 @@ Partial Public Class MainForm
 					.Add(path.Substring(0, position))
 				Else
 					started = 1
-					' The root keeps its trailing separator (three characters). Every later part
-					' is cut just before its separator.
-					.Add(path.Substring(0, 3))
+					' The root keeps its trailing separator ("C:\" or "/"). Every later part is cut
+					' just before its separator.
+					.Add(path.Substring(0, position + 1))
 				End If
 				position = (position + 1)
 			Loop Until position >= length

@@ -62,27 +62,27 @@ Partial Public Class MainForm
             RefreshTreeSelection(Nothing, Nothing)
 		ElseIf itemName = "Tbb_FP" Then
             If TreeSearchEngine.ItemList Is GetActiveControl() Then
-                CopySelectedItems("", Nothing)
+                CopySelectedItems(e.ClickedItem.Text, Nothing)
             Else
-                CopyFolderPath("", Nothing)
+                CopyFolderPath(e.ClickedItem.Text, Nothing)
             End If
 		ElseIf itemName = "Tbb_FP2" Then
             If TreeSearchEngine.ItemList Is GetActiveControl() Then
-                CopySelectedItems("", Nothing)
+                CopySelectedItems(e.ClickedItem.Text, Nothing)
             Else
-                CopyFolderPath("", Nothing)
+                CopyFolderPath(e.ClickedItem.Text, Nothing)
             End If
 		ElseIf itemName = "Tbb_P" Then
             If TreeSearchEngine.ItemList Is GetActiveControl() Then
-                CopySelectedItems("", Nothing)
+                CopySelectedItems(e.ClickedItem.Text, Nothing)
             Else
-                CopyFolderPath("", Nothing)
+                CopyFolderPath(e.ClickedItem.Text, Nothing)
             End If
 		ElseIf itemName = "Tbb_P2" Then
             If TreeSearchEngine.ItemList Is GetActiveControl() Then
-                CopySelectedItems("", Nothing)
+                CopySelectedItems(e.ClickedItem.Text, Nothing)
             Else
-                CopyFolderPath("", Nothing)
+                CopyFolderPath(e.ClickedItem.Text, Nothing)
             End If
 		ElseIf itemName = "Tbb_WPy" Then
             OnSendClick(Nothing, Nothing)

@@ -556,8 +556,9 @@ NamSubExit:
             TreeSearchEngine.FolderTree.Select() : LastRootPath = ResolveSelectionText()
             strmm = "0,ファイル"
             ' The clipboard is offered only when it holds text. It is checked again after the
-            ' dialog, since it can change while the dialog is open.
-            If System.Windows.Forms.Clipboard.GetDataObject().GetDataPresent(DataFormats.Text) Then
+            ' dialog, since it can change while the dialog is open. ContainsData also answers an
+            ' empty clipboard, for which Mono's GetDataObject is Nothing.
+            If System.Windows.Forms.Clipboard.ContainsData(DataFormats.Text) Then
                 strmm = strmm & ChrW(&HD) & "1,クリップボード"
             End If
             ' Pages from index 3 on are text pages and are listed by their index.
@@ -576,7 +577,7 @@ NamSubExit:
                 If Not OpenImportFile() = 0 Then : Exit Sub : End If
             ElseIf k = 1 Then
                 Dim iDataObject As IDataObject = System.Windows.Forms.Clipboard.GetDataObject()
-                If iDataObject.GetDataPresent(DataFormats.Text) Then : TreeExporter.OutputText = CType(iDataObject.GetData(DataFormats.Text), String)
+                If iDataObject IsNot Nothing AndAlso iDataObject.GetDataPresent(DataFormats.Text) Then : TreeExporter.OutputText = CType(iDataObject.GetData(DataFormats.Text), String)
                 Else : Exit Sub : End If
             ElseIf k >= 3 AndAlso k < MainTabs.TabPages.Count Then
                 TreeExporter.OutputText = CType(MainTabs.TabPages(k).Controls(0), TextBox).Text

@@ -162,7 +162,7 @@ Partial Public Class MainForm
                     ' The menu point is clamped to the tree's client area so the menu opens inside
                     ' the tree.
                     If x > TreeSearchEngine.FolderTree.Width Then x = TreeSearchEngine.FolderTree.Width
-                    If x < 0 Then y = 0
+                    If x < 0 Then x = 0
                     If y > TreeSearchEngine.FolderTree.Height Then y = TreeSearchEngine.FolderTree.Height
                     If y < 0 Then y = 0
                     TreeContextMenu.Show(TreeSearchEngine.FolderTree, New Point(x, y))

@@ -624,7 +624,9 @@ Partial Public Class MainForm
 
   Private _invalidChars() As Char = Enumerable.Range(0, 32).Select(Function(c) ChrW(c)).Concat("\/:*?""<>|").ToArray()
   Private _illegalChars() As Char = Enumerable.Range(0, 32).Select(Function(c) ChrW(c)).ToArray()
-  Private _duplicateCheckLimit As Integer
+  ' ExtractTitle stops renaming duplicate titles at a level once more unique titles than this
+  ' have been read in a row; 0 stopped it after the first one.
+  Private _duplicateCheckLimit As Integer = Integer.MaxValue
 
   Private _fileDialog As OpenFileDialog
   Private _numberingStyle As Integer

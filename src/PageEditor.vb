@@ -134,7 +134,8 @@ Partial Public Class PageEditor
             UndoMenuItem.Enabled = txtFcs.CanUndo : .Items(1).Enabled = UndoMenuItem.Enabled
             Dim bm1 As Boolean = (txtFcs.SelectionLength <> 0)
             CutMenuItem.Enabled = bm1 : CopyMenuItem.Enabled = bm1 : CopyAppendMenuItem.Enabled = bm1 : DeleteMenuItem.Enabled = bm1
-            PasteMenuItem.Enabled = Clipboard.GetDataObject.GetDataPresent(DataFormats.Text)
+            ' ContainsData also answers an empty clipboard, for which Mono's GetDataObject is Nothing.
+            PasteMenuItem.Enabled = Clipboard.ContainsData(DataFormats.Text)
             .Items(7).Enabled = (bm1 OrElse PasteMenuItem.Enabled)
             bm1 = (txtFcs.Text.Length > 0) '内容があれば
             SelectAllMenuItem.Enabled = bm1 : .Items(9).Enabled = bm1
@@ -194,7 +195,7 @@ Partial Public Class PageEditor
         Dim data As IDataObject = Clipboard.GetDataObject()
         ' Existing clipboard text goes first, so the clipboard ends up holding the old text
         ' followed by the selection.
-        If data.GetDataPresent(DataFormats.Text) Then lps = CStr(data.GetData(DataFormats.Text)) & lps
+        If data IsNot Nothing AndAlso data.GetDataPresent(DataFormats.Text) Then lps = CStr(data.GetData(DataFormats.Text)) & lps
         ' True keeps the text on the clipboard after the application exits.
         Clipboard.SetDataObject(lps, True)
     End Sub
@@ -424,7 +425,9 @@ Partial Public Class PageEditor
         tgTpA.Text = (lpo + 2).ToString & tgTpA.Text.Substring((lpo + 1).ToString.Length)
         tgTpB.Text = (lpo + 1).ToString & tgTpB.Text.Substring((lpo + 2).ToString.Length)
         tcTEt.SuspendLayout()
-        tcTEt.TabPages(lpo) = tgTpB : tcTEt.TabPages(lpo + 1) = tgTpA
+        ' Remove and Insert move a page the same way under .NET and Mono; assigning a page that
+        ' is already in the collection to TabPages(i) drops the page at i under Mono.
+        tcTEt.TabPages.Remove(tgTpB) : tcTEt.TabPages.Insert(lpo, tgTpB)
         tcTEt.SelectedIndex = lpo + 1
         tcTEt.ResumeLayout() : IsDirty = 1 : tcTEt = Nothing
     End Sub
@@ -441,7 +444,7 @@ Partial Public Class PageEditor
         tgTpA.Text = lpo.ToString & tgTpA.Text.Substring((lpo + 1).ToString.Length)
         tgTpB.Text = (lpo + 1).ToString & tgTpB.Text.Substring(lpo.ToString.Length)
         tcTEt.SuspendLayout()
-        tcTEt.TabPages(lpo - 1) = tgTpA : tcTEt.TabPages(lpo) = tgTpB
+        tcTEt.TabPages.Remove(tgTpB) : tcTEt.TabPages.Insert(lpo, tgTpB)
         tcTEt.SelectedIndex = lpo - 1
         tcTEt.ResumeLayout() : IsDirty = 1 : tcTEt = Nothing
     End Sub
@@ -470,10 +473,9 @@ Partial Public Class PageEditor
         ' "3:" and "4:", and the moved page becomes "5:".
         tgTpA.Text = (lpa + 1).ToString & tgTpA.Text.Substring((lpo + 1).ToString.Length)
         tcTEt.SuspendLayout()
-        tcTEt.TabPages(lpa) = tgTpA
         lpy = lpo
         For j As Integer = 0 To lpz
-            tcTEt.TabPages(lpy) = tgTp(j) : lpy += 1
+            tcTEt.TabPages.Remove(tgTp(j)) : tcTEt.TabPages.Insert(lpy, tgTp(j)) : lpy += 1
         Next
         tcTEt.SelectedIndex = lpa
         tcTEt.ResumeLayout() : IsDirty = 1 : tcTEt = Nothing
@@ -501,10 +503,9 @@ Partial Public Class PageEditor
         ttgTp = tcTEt.TabPages(lpo)
         ttgTp.Text = (FixedPageCount + 1).ToString & ttgTp.Text.Substring((lpo + 1).ToString.Length)
         tcTEt.SuspendLayout()
-        tcTEt.TabPages(FixedPageCount) = ttgTp
-        lpy = FixedPageCount + 1
+        ' Each page before the moved one goes behind it in turn, which leaves it first.
         For j As Integer = 0 To lpz
-            tcTEt.TabPages(lpy) = tgTp(j) : lpy += 1
+            tcTEt.TabPages.Remove(tgTp(j)) : tcTEt.TabPages.Insert(lpo, tgTp(j))
         Next
         tcTEt.SelectedIndex = FixedPageCount
         tcTEt.ResumeLayout() : IsDirty = 1 : tcTEt = Nothing

@@ -2218,9 +2218,11 @@ Lbl_Get_Cur_Page_Edt_Info:
 
                 CType(root.Tag, NodeTag).Index = first_sep + 1
                 CType(root.Tag, NodeTag).HitCount = 0
+                ' Only a pruned root is marked to keep its record; a kept root goes through
+                ' the file checks below like any other, so NOT and all-files results keep its
+                ' files.
+                TreeExporter.OutputBuilder.Chars(first_sep + 2) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(first_sep + 2)) Or &H100)
             End If
-
-            TreeExporter.OutputBuilder.Chars(first_sep + 2) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(first_sep + 2)) Or &H100)
         End If
 
         TreeExporter.TargetText = TreeExporter.OutputBuilder.ToString()
@@ -2719,6 +2721,12 @@ Lbl_Set_Info_Of_No_Find_Str:
 
                 line_no += 1
 
+                ' next_pos is moved past every terminator before this record (those of the root,
+                ' of files and of nested records), so a described folder is matched below.
+                Do While next_pos > 0 AndAlso line_no > next_pos
+                    next_pos = TreeExporter.OutputText.IndexOf(NorveRaFormat.TerminatorChar, next_pos + 1)
+                Loop
+
                 If NorveRaFormat.IsBranchCode(TreeExporter.OutputText.Chars(line_no + 1)) Then
 
                     If next_pos > 0 Then
@@ -2733,11 +2741,6 @@ Lbl_Set_Info_Of_No_Find_Str:
                 Else
 
                     MarkMatchFlag(TreeExporter.OutputBuilder, line_no)
-                    If next_pos > 0 AndAlso line_no > next_pos Then
-
-                        next_pos = TreeExporter.OutputText.IndexOf(NorveRaFormat.TerminatorChar, next_pos + 1)
-
-                    End If
                 End If
             Loop
             line_no = ExtractStage

@@ -42,8 +42,11 @@ Friend Module ProgramHarness
                 Next
             End Sub
         timer.Start()
-        job()
-        timer.Dispose()
+        Try
+            job()
+        Finally
+            timer.Dispose()
+        End Try
         Pump()
     End Sub
 
