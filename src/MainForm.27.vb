@@ -192,7 +192,7 @@ Partial Public Class MainForm
         '履歴の前後色
         canOpen = (TreeSearchEngine.NavigationHistory.Length > 0)
         ToolButton15.Enabled = (canOpen AndAlso TreeSearchEngine.NavigationHistory.Length > TreeSearchEngine.HistoryPosition)
-        ' Back is enabled while either the history offset or the position is above 0.
+        ' Forward (Tbb_JG) is enabled while either the history offset or the position is above 0.
         ToolButton16.Enabled = (canOpen AndAlso (TreeSearchEngine.HistoryOffset > 0 OrElse TreeSearchEngine.HistoryPosition > 0))
 
         '９．フォーカス復帰（ペインを開いた時）
