@@ -27,7 +27,7 @@ Partial Public Class MainForm
         ' is kept, so "a\b" contributes "/a".
         For Each ch As ListViewItem In TreeSearchEngine.ItemList.Items
             If ch.Index < ex Then '階層
-                Dim p As Integer = ch.Text.IndexOf("\"c)
+                Dim p As Integer = ch.Text.IndexOf(NorveRaFormat.DirectorySeparator)
                 Dim sstr As String
                 If p > 0 Then
                     sstr = ch.Text.Substring(0, p)
@@ -485,7 +485,7 @@ Partial Public Class MainForm
         End If
         '連結フォルダーチェック
         If achan <> 0 Then
-            If aname.IndexOf("\"c) <> -1 Then
+            If aname.IndexOf(NorveRaFormat.DirectorySeparator) <> -1 Then
                 Utilities.ShowInformation("連結フォルダ名は変更できません", "オブジェクト名の変更")
                 Exit Sub
             End If

@@ -117,15 +117,12 @@ Partial Public Class MainForm
         'フォルダ系項目色　＝　フォルダのフォーカスもしくはイメージリスト１個選択の時
         available = (isTreeActive OrElse (isListFocused AndAlso TreeSearchEngine.ItemList.SelectedItems.Count = 1))
         OctonaryMenuItem.Enabled = available
-        SeptenaryMenuItem.Enabled = available
-
-        UndenaryMenuItem.Enabled = isTreeActive                                  'フォルダを削除
-        ' The root node (no Parent) cannot use these two commands.
-        If isTreeActive = True AndAlso TreeSearchEngine.FolderTree.SelectedNode.Parent Is Nothing Then
-            'ルートの時は一部の機能を排除
-            SeptenaryMenuItem.Enabled = False
-            UndenaryMenuItem.Enabled = False
-        End If
+        ' The root node (no Parent) cannot use these two commands. Each is set once per pass:
+        ' under Mono, switching Enabled on and off again on every idle keeps the hidden menu in
+        ' the paint queue, which spins the message loop and starves every timer.
+        isChildNode = Not (isTreeActive = True AndAlso TreeSearchEngine.FolderTree.SelectedNode.Parent Is Nothing)
+        SeptenaryMenuItem.Enabled = available AndAlso isChildNode
+        UndenaryMenuItem.Enabled = isTreeActive AndAlso isChildNode              'フォルダを削除
 
         'クリップボード条件色　＝　クリップボードにファイル系がある場合
         QuaternaryMenuItem.Enabled = (isTreeActive AndAlso NorveRaFormat.HasClipboardFormat("clipD001") = True)    '貼り付け
@@ -157,7 +154,9 @@ Partial Public Class MainForm
                 canOpen = False
             End If
         End If
-        TertiaryMenuItem.Enabled = canOpen
+        ' Held until the root check below, so the menu item is set only once per pass (see
+        ' SeptenaryMenuItem).
+        Dim canAlternate As Boolean = canOpen
 
         '８．処理状況読み込み　＝　フィルターとか検索情報
         If TenthMenuItem.Visible = False Then
@@ -353,6 +352,9 @@ Partial Public Class MainForm
         ToolbarButton6.Enabled = UndenaryMenuItem.Enabled  '文章編集
 
         '上へ移動、下へ移動、リスト更新系（ディスク編集系＝アイコンつき）
+        ' MoveMask is otherwise refreshed only when the page menu opens; the tool bar's move
+        ' buttons read it for the page shown now.
+        Utilities.Options.UpdateMoveItems()
         ToolbarButton7.Enabled = (MenuItem19.Enabled OrElse (Utilities.Options.MoveMask And 1) = 1)
         ToolbarButton8.Enabled = (MenuItem20.Enabled OrElse (Utilities.Options.MoveMask And 2) = 2)
         ToolbarButton9.Enabled = (OctonaryMenuItem.Enabled OrElse Me.ViewMode >= 1 OrElse TreeSearchEngine.ActivePageIndex >= 3)
@@ -370,7 +372,7 @@ Partial Public Class MainForm
         If canOpen = True AndAlso isChildNode = False Then canOpen = False
         ToolbarButton10.Enabled = canOpen
 
-        canOpen = TertiaryMenuItem.Enabled
+        canOpen = canAlternate
         If canOpen = True AndAlso isChildNode = False Then canOpen = False
         ToolbarButton11.Enabled = canOpen
         TertiaryMenuItem.Enabled = canOpen

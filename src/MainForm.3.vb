@@ -226,9 +226,10 @@ Partial Public Class MainForm
         With Utilities.Options
             If mode <> 0 Then .ApplyColorsToPages(7, 2)
             ' Mode 2 keeps the current pages and marks them changed; other modes replace them with
-            ' two untitled pages.
+            ' two untitled pages. Either way the window is no longer bound to the file.
             If mode = 2 Then
                 .IsDirty = 1
+                SetDirtyState(False)
             Else
                 .ClearAllPages()
                 .InsertPage(-1, "0無題", "", "")

@@ -495,10 +495,6 @@ Partial Public Class MainForm
         Me.Cursor = Cursors.WaitCursor
         Try
             status = 0
-            writer = New StreamWriter(path, False, GetFileEncoding())
-            ' A status of 1 marks that the writer exists, so the Catch closes only a writer
-            ' that was actually opened.
-            status = 1
             body = BuildHeaderText(output)
             startLength = body.Length
             body &= Utilities.Options.BuildClipboardData(FirstPaneSettings.ActiveSide, ListSplit.ActiveSide, TextSplit.ActiveSide)
@@ -520,6 +516,11 @@ Partial Public Class MainForm
             ' and the record. For example, a 419-character pane block is written as
             ' "000001A3".
             output = output & record.Length.ToString("X8") & body & record
+            ' The file is opened only now, so a refused serializer above leaves it untouched. A
+            ' status of 1 marks that the writer exists, so the Catch closes only a writer that
+            ' was actually opened.
+            writer = New StreamWriter(path, False, GetFileEncoding())
+            status = 1
             writer.Write(output)
             writer.Flush()
         Catch ex As Exception

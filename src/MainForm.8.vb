@@ -93,7 +93,9 @@ Partial Public Class MainForm
 
         If pSlt = 0 Then Exit Sub
 
-        f1 = TreeSearchEngine.ItemBlockSize <> 16
+        ' A folder target of 16 (無変更) or 14 (E, 対象外) leaves the folders alone, as the dialog's
+        ' OK rule has it.
+        f1 = TreeSearchEngine.ItemBlockSize <> 16 AndAlso TreeSearchEngine.ItemBlockSize <> 14
         f2 = TreeSearchEngine.PageSize <> 16
 
         If TreeSearchEngine.ColumnOffset = TreeSearchEngine.ItemBlockSize Then f1 = False

@@ -28,9 +28,10 @@ Public Class RenameForm2
     End Sub
 
     Private Sub RenameForm2_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
-        ' Only the OK click handler sets this, so closing by Cancel, Esc or the window button puts
-        ' no prefix back on the title.
-        If Me._okClicked = 1 Then
+        ' Only the OK button gives OK, so closing by Cancel, Esc or the window button puts no
+        ' prefix back on the title. Mono raises FormClosed while the OK button sets DialogResult,
+        ' before the button's Click handler runs, so the result is read here, not _okClicked.
+        If Me.DialogResult = Windows.Forms.DialogResult.OK Then
 
             _prefixText = ""
             For Each ctl As System.Windows.Forms.Control In _symbolButtons

@@ -18,7 +18,8 @@ Public Class RootPathDialog
         Dim sPathw As String
         SelectedPath = sPath
         'パスからコンボボックスの情報を作る
-        Dim s_a As String = sPath.Substring(2)
+        ' The items start at the first separator: after "C:" on Windows, at once for a Unix root.
+        Dim s_a As String = sPath.Substring(sPath.IndexOf(NorveRaFormat.DirectorySeparator))
         sPathw = s_a
         With Me.FolderCombo
             .Items.Clear()

@@ -328,6 +328,9 @@ Module TreeExporter
 
         Try
             folders = dirInfo.GetDirectories()
+            ' NTFS lists names in case-blind order; other file systems do not, so the listing is
+            ' sorted that way here and at the other GetDirectories and GetFiles calls.
+            Array.Sort(folders, Function(a, b) String.Compare(a.Name, b.Name, StringComparison.OrdinalIgnoreCase))
             count = folders.Length
         Catch ex1 As UnauthorizedAccessException
             count = 0
@@ -348,6 +351,7 @@ Module TreeExporter
         If OmitFiles = 0 Then
             Try
                 files = dirInfo.GetFiles()
+                Array.Sort(files, Function(a, b) String.Compare(a.Name, b.Name, StringComparison.OrdinalIgnoreCase))
                 count = files.Length
             Catch ex1 As UnauthorizedAccessException
                 count = 0
@@ -860,6 +864,7 @@ Module TreeExporter
 
         Try
             files = dirInfo.GetFiles()
+            Array.Sort(files, Function(a, b) String.Compare(a.Name, b.Name, StringComparison.OrdinalIgnoreCase))
             count = files.Length
         Catch ex1 As UnauthorizedAccessException
             count = 0
@@ -1101,6 +1106,7 @@ Module TreeExporter
         Try
             If dirInfo IsNot Nothing Then
                 folders = dirInfo.GetDirectories()
+                Array.Sort(folders, Function(a, b) String.Compare(a.Name, b.Name, StringComparison.OrdinalIgnoreCase))
             End If
             count = folders.Length
         Catch ex1 As UnauthorizedAccessException
