@@ -306,7 +306,7 @@ Public Class ViewJobsTests
             ' 次/前のノード, 次/前の項目
             form.FolderTree2.Focus() : Pump()
             Run(form.MenuItem263)
-            Assert.Equal("sub2", form.FolderTree2.SelectedNode.Text)
+            Assert.Same(form.FolderTree2.Nodes(0).Nodes(0), form.FolderTree2.SelectedNode)
             Assert.Same(form.SearchTextBox, form.GetActiveControl())
             Run(form.MenuItem313)
             Assert.Same(form.FolderTree2.Nodes(0), form.FolderTree2.SelectedNode)
