@@ -636,6 +636,8 @@ Module Utilities
 
 	Public Sub ClearTree(ByVal tree As TreeView)
 		If tree.GetNodeCount(False) > 0 Then
+			' Mono keeps a cleared tree's SelectedNode; the selection goes first, as on .NET.
+			tree.SelectedNode = Nothing
 			tree.Nodes.Clear()
 		End If
 	End Sub
