@@ -72,31 +72,6 @@ Public Class ExchangeJobsTests
         Settle(form)
     End Sub
 
-    ''' <summary>
-    ''' Like Answer, but a failing job does not leave the timer behind for later tests; typeName
-    ''' picks dialogs whose type is internal to Mono (file dialogs, message boxes).
-    ''' </summary>
-    Private Shared Sub Reply(Of T As Form)(ByVal job As Action, ByVal action As Action(Of T), Optional ByVal typeName As String = Nothing)
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick,
-            Sub()
-                For Each f As Form In Application.OpenForms
-                    If f.Visible AndAlso If(typeName Is Nothing, TypeOf f Is T, f.GetType().Name = typeName) Then
-                        timer.Stop()
-                        action(DirectCast(f, T))
-                        Exit For
-                    End If
-                Next
-            End Sub
-        timer.Start()
-        Try
-            job()
-        Finally
-            timer.Dispose()
-        End Try
-        Pump()
-    End Sub
-
     ''' <summary>Types file into Mono's open/save dialog and accepts it.</summary>
     Private Shared Function PickFile(ByVal file As String) As Action(Of Form)
         Return Sub(f)
@@ -108,7 +83,7 @@ Public Class ExchangeJobsTests
     ''' <summary>Closes a message box and returns its text.</summary>
     Private Shared Function MessageOf(ByVal job As Action) As String
         Dim text As String = Nothing
-        Reply(Of Form)(job,
+        Answer(Of Form)(job,
                        Sub(f)
                            text = CStr(f.GetType().GetField("msgbox_text", Flags).GetValue(f))
                            f.Close()
@@ -140,7 +115,7 @@ Public Class ExchangeJobsTests
         Try
             LoadSample(form, root)
             SelectNode(form, form.FolderTree2.Nodes(0))
-            Reply(Of Form)(Sub() Reply(Of ExportDialog)(Sub() form.MenuItem393.PerformClick(),
+            Answer(Of Form)(Sub() Answer(Of ExportDialog)(Sub() form.MenuItem393.PerformClick(),
                                                         Sub(d)
                                                             d.OutputCombo.SelectedIndex = 0
                                                             d.OkButton.PerformClick()
@@ -167,7 +142,7 @@ Public Class ExchangeJobsTests
             LoadSample(form, root)
             SelectNode(form, form.FolderTree2.Nodes(0).Nodes(0))
             Clipboard.Clear()
-            Reply(Of Form)(Sub() Reply(Of TextImportForm)(Sub() form.MenuItem383.PerformClick(),
+            Answer(Of Form)(Sub() Answer(Of TextImportForm)(Sub() form.MenuItem383.PerformClick(),
                                                           Sub(d)
                                                               d.LocationCombo.SelectedIndex = 0
                                                               d.AppendChildButton.PerformClick()
@@ -196,7 +171,7 @@ Public Class ExchangeJobsTests
             Dim import As Action(Of String) =
                 Sub(text)
                     Clipboard.SetText(text)
-                    Reply(Of TextImportForm)(Sub() form.MenuItem383.PerformClick(),
+                    Answer(Of TextImportForm)(Sub() form.MenuItem383.PerformClick(),
                                              Sub(d)
                                                  d.LocationCombo.SelectedIndex = 1
                                                  d.MergeButton.PerformClick()
@@ -209,7 +184,7 @@ Public Class ExchangeJobsTests
                                    End Sub))
             Assert.Equal(before, Data())
             ' Titles are compared without case, and a repeat is numbered wherever it comes.
-            Reply(Of MergeDialog)(Sub()
+            Answer(Of MergeDialog)(Sub()
                                       import(".X" & vbCrLf & "..b" & vbCrLf & "..c" & vbCrLf & "..C" & vbCrLf & "..b")
                                       WaitForWorker()
                                   End Sub,
@@ -230,7 +205,7 @@ Public Class ExchangeJobsTests
             SelectAllListItems(form)
             Dim export As Action(Of Integer) =
                 Sub(output)
-                    Reply(Of ExportDialog)(Sub() form.MenuItem393.PerformClick(),
+                    Answer(Of ExportDialog)(Sub() form.MenuItem393.PerformClick(),
                                            Sub(d)
                                                Assert.EndsWith("2 (リスト側で選択されている項目)", d.RootCountLabel.Text)
                                                d.IconNumberCheck.Checked = True
@@ -285,7 +260,7 @@ Public Class ExchangeJobsTests
             LoadSample(form, root)
             SetClip(root & Sep & "1`" & name & Sep & "2`B" & Sep & "1@c.txt" & Sep & "3@b.txt" & Term & "note b" & Sep)
             SelectNode(form, form.FolderTree2.Nodes(0))
-            Reply(Of MergeDialog)(Sub() form.MenuItem16.PerformClick(), Sub(d) d.AddAllButton.PerformClick())
+            Answer(Of MergeDialog)(Sub() form.MenuItem16.PerformClick(), Sub(d) d.AddAllButton.PerformClick())
             WaitForWorker()
             Assert.Equal(root & "|1`" & name & "|2`A|1@a.txt~note a|0`B|1@c.txt|3@b.txt~note b|", Data())
             Assert.Equal({"A", "B"}, form.FolderTree2.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
@@ -332,7 +307,7 @@ Public Class ExchangeJobsTests
             form.MenuItem16.PerformClick()
             Settle(form)
             Drop(form, drb)
-            Reply(Of MergeDialog)(Sub() form.ViewRefreshMenuItem.PerformClick(), Sub(d) d.AddAllButton.PerformClick())
+            Answer(Of MergeDialog)(Sub() form.ViewRefreshMenuItem.PerformClick(), Sub(d) d.AddAllButton.PerformClick())
             form.ListContextMenu.Close()
             WaitForWorker()
             Assert.Equal(root & "|1`" & name & "|2`B|0`A|1@a.txt~note a|3@b.txt|", Data())

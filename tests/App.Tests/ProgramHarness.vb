@@ -27,14 +27,15 @@ Friend Module ProgramHarness
 
     ''' <summary>
     ''' Runs action on the first open form of type T as soon as one shows (a modal dialog runs its
-    ''' own message loop, in which the timer still ticks), while job runs.
+    ''' own message loop, in which the timer still ticks), while job runs. typeName picks dialogs
+    ''' whose type is internal to Mono (file dialogs, message boxes).
     ''' </summary>
-    Friend Sub Answer(Of T As Form)(ByVal job As Action, ByVal action As Action(Of T))
+    Friend Sub Answer(Of T As Form)(ByVal job As Action, ByVal action As Action(Of T), Optional ByVal typeName As String = Nothing)
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick,
             Sub()
                 For Each f As Form In Application.OpenForms
-                    If TypeOf f Is T AndAlso f.Visible Then
+                    If f.Visible AndAlso If(typeName Is Nothing, TypeOf f Is T, f.GetType().Name = typeName) Then
                         timer.Stop()
                         action(DirectCast(f, T))
                         Exit For
