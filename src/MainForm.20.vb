@@ -459,14 +459,8 @@ Partial Public Class MainForm
 
         ' HTMLヘルプファイル の有無＆パスの取得に関する処理
         Try
-            Dim num_i1 As Integer = WindowApi.GetProcessIdOf(Me.Handle.ToInt32)
-            Dim processH As Process = System.Diagnostics.Process.GetProcessById(num_i1)
-            Dim FilePath As String = processH.MainModule.FileName
-            processH.Close()
-            processH.Dispose()
-            Dim fi1 As New System.IO.FileInfo(FilePath)
-            Dim str_i1 As String = fi1.DirectoryName
-            If str_i1.EndsWith("\") = False Then str_i1 &= "\"
+            Dim str_i1 As String = Application.StartupPath
+            If str_i1.EndsWith(NorveRaFormat.DirectorySeparator) = False Then str_i1 &= NorveRaFormat.DirectorySeparator
             str_i1 &= "NorveRaHelp.html"
 
             Return If(Utilities.FileExists(str_i1), str_i1, "")

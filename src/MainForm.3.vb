@@ -64,13 +64,9 @@ Partial Public Class MainForm
             Handles NewItem.Click
         Try
             TreeSearchEngine.PrepareWindowFocus(2)
-            Dim p As Process = Process.GetProcessById(WindowApi.GetProcessIdOf(Me.Handle.ToInt32))
-            ' The own executable is restarted with no arguments; the path is quoted so spaces in
-            ' it survive.
-            Dim cmdLine As String = """" & p.MainModule.FileName & """"
-            p.Close()
-            p.Dispose()
-            Call Process.Start(cmdLine)
+            ' The own executable is restarted with no arguments. Its path is passed as it is: it
+            ' names the file and is not parsed, so spaces in it survive.
+            Call Process.Start(Application.ExecutablePath)
             StartPolling()
         Catch
             ' A failed launch clears the pending activation set by PrepareWindowFocus.
@@ -172,7 +168,7 @@ Partial Public Class MainForm
             ElseIf c Is TreeSearchEngine.ItemList Then
                 UpdateListMenuState(TreeSearchEngine.ItemList)
                 If TreeSearchEngine.ItemList.FocusedItem IsNot Nothing Then
-                    TreeSearchEngine.ItemList.FocusedItem.EnsureVisible()
+                    EnsureItemVisible(TreeSearchEngine.ItemList.FocusedItem)
                     ItemContextMenu.Show(TreeSearchEngine.ItemList, New Point(TreeSearchEngine.ItemList.FocusedItem.Position.X + 50, _
                         TreeSearchEngine.ItemList.FocusedItem.Position.Y + 10))
                 Else
@@ -759,11 +755,7 @@ Partial Public Class MainForm
     Public Sub OpenInNewWindow(ByVal fileName As String)
         Try
             TreeSearchEngine.PrepareWindowFocus(1)
-            Dim p As Process = Process.GetProcessById(WindowApi.GetProcessIdOf(Me.Handle.ToInt32))
-            Dim cmdLine As String = """" & p.MainModule.FileName & """"
-            p.Close()
-            p.Dispose()
-            Call Process.Start(cmdLine, """" & fileName & """")
+            Call Process.Start(Application.ExecutablePath, """" & fileName & """")
             StartPolling()
         Catch
             TreeSearchEngine.PendingActivation = 0

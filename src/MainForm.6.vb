@@ -353,7 +353,7 @@ Partial Public Class MainForm
                 ' EndUpdate.
                 If selectIndex > 0 Then
                     list.EndUpdate()
-                    list.EnsureVisible(selectIndex)
+                    EnsureItemVisible(list.Items(selectIndex))
                 End If
             Else
                 ' An empty folder leaves nothing to edit, so the detail box is cleared and

@@ -207,7 +207,7 @@ Partial Public Class MainForm
                 Next
 
                 If work_count >= 1 Then
-                    .SelectedItems(0).EnsureVisible()
+                    EnsureItemVisible(.SelectedItems(0))
                 Else
                     .SelectedItems.Clear()
                     Utilities.ShowInfo("現在のリスト(説明) : 現在のリスト内で検出データはありません")
@@ -654,7 +654,7 @@ LABEL_SEARCH_TREE_NODE:
                 .Select()
                 .SelectedItems.Clear()
                 .Items(node_index).Selected = True
-                .EnsureVisible(node_index)
+                EnsureItemVisible(.Items(node_index))
                 .EndUpdate()
             End With
 
@@ -730,7 +730,7 @@ LABEL_SEARCH_TREE_NODE:
                 .Select()
                 .SelectedItems.Clear()
                 .Items(node_index).Selected = True
-                .EnsureVisible(node_index)
+                EnsureItemVisible(.Items(node_index))
                 .EndUpdate()
             End With
 

@@ -106,14 +106,19 @@ Public Class FileJobsTests
         End Try
     End Sub
 
-    ''' <summary>A .drb as WriteDocument lays it out: six sections, the last the Dir3 record.</summary>
-    Private Shared Function BuildDrb(ByVal data As String, ByVal pageText As String, ByVal tab As Integer, Optional ByVal panes As String = "") As String
+    ''' <summary>
+    ''' A .drb as WriteDocument lays it out: six sections, the last the Dir3 record. listIndex is the
+    ''' page-1 list selection saved with the root node (node index root.Length + 1) selected.
+    ''' </summary>
+    Private Shared Function BuildDrb(ByVal data As String, ByVal pageText As String, ByVal tab As Integer, Optional ByVal panes As String = "", Optional ByVal height As Integer = 600, Optional ByVal listIndex As Integer = 0) As String
+        Dim root As String = data.Substring(0, data.IndexOf(S))
         Dim page As String = "0memo" & vbTab
         Dim sections() As String = {
             "0" & New String(" "c, 31) & "00000000", "DirBasic" & New String(" "c, 24) & "00000000",
-            "20006" & String.Concat({30, 40, 800, 600, 0, tab}.Select(Function(v) v.ToString("X8"))),
+            "20006" & String.Concat({30, 40, 800, height, 0, tab}.Select(Function(v) v.ToString("X8"))),
             panes, "0001" & page.Length.ToString("X4") & pageText.Length.ToString("X8") & page & pageText,
-            "Dir3" & "1" & S & T & "0123@`  " & New String(" "c, 84) & "A" & New String("0"c, 160) & data}
+            "Dir3" & "1" & S & T & "0123@`  " & New String(" "c, 84) & "A" & New String("0"c, 96) & listIndex.ToString("X8") & New String("0"c, 16) &
+            If(listIndex = 0, 0, root.Length + 1).ToString("X8") & New String("0"c, 32) & data}
         Return "00000006" & String.Concat(sections.Select(Function(x) x.Length.ToString("X8"))) & String.Concat(sections)
     End Function
 
@@ -313,12 +318,18 @@ Public Class FileJobsTests
             End Sub)
     End Sub
 
-    <Fact>
-    Public Sub StartingWithADrbArgumentOpensItInTheNewWindow()
+    ''' <summary>
+    ''' Starts NorveRa.exe as its own process with dir/start.drb, in which the third item of the
+    ''' root's list is selected in a window too low for Mono to scroll it, and checks that its window
+    ''' shows and stays. body gets the process, dir and the root; the process and the ones it
+    ''' started are ended afterwards.
+    ''' </summary>
+    Private Shared Sub WithChild(ByVal body As Action(Of Process, String, String))
         Dim dir As String = Path.Combine(Path.GetTempPath(), "fj" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Dim drb As String = Path.Combine(dir, "start.drb")
-        File.WriteAllText(drb, BuildDrb(SampleData(Path.Combine(dir, "scan")), "memo", 0))
+        Dim root As String = Path.Combine(dir, "scan")
+        File.WriteAllText(drb, BuildDrb(root & S & "1`scan" & S & "2@a.txt" & S & "0@b.txt" & S & "0@c.txt" & S & "0@d.txt" & S & "3@e.txt" & S, "memo", 0, "", 300, 2))
         Dim child As Process = Process.Start(New ProcessStartInfo(Process.GetCurrentProcess().MainModule.FileName,
             """" & GetType(MainForm).Assembly.Location & """ """ & drb & """") With {.UseShellExecute = False})
         Try
@@ -328,13 +339,73 @@ Public Class FileJobsTests
                 Threading.Thread.Sleep(500)
                 title = String.Join("|", WindowTitles().Where(Function(x) x.StartsWith("start.drb")))
             Loop
-            Assert.Equal("start.drb - NorveRa [" & Path.Combine(dir, "scan") & "]", title)
+            Assert.Equal("start.drb - NorveRa [" & root & "]", title)
+            Threading.Thread.Sleep(2000)
+            Assert.False(child.HasExited)
+            body(child, dir, root)
         Finally
+            For Each pid As Integer In ChildProcesses(child.Id).Keys
+                Process.GetProcessById(pid).Kill()
+            Next
             If Not child.HasExited Then child.Kill()
             child.WaitForExit()
             Directory.Delete(dir, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub StartingWithADrbArgumentOpensItInTheNewWindow()
+        WithChild(Sub(child, dir, root) Assert.Empty(ChildProcesses(child.Id)))
+    End Sub
+
+    <Fact>
+    Public Sub NewWindowItemsStartNorveRaAgainWithTheChosenFile()
+        WithChild(
+            Sub(child, dir, root)
+                Dim exe As String = GetType(MainForm).Assembly.Location
+                Dim other As String = Path.Combine(dir, "other.drb")
+                File.Copy(Path.Combine(dir, "start.drb"), other)
+                ' 別ウィンドウで新規作成 (ファイル > N), then 別ウィンドウで開く (ファイル > O) with other.drb.
+                XDo("search --name ^start.drb windowfocus key alt+f n")
+                Assert.Equal({exe}, WaitForChildren(child, 1).Select(Function(c) c.Substring(c.IndexOf(" "c) + 1)).ToArray())
+                XDo("search --name ^start.drb windowfocus key alt+f o")
+                XDo("search --name ^Open$ windowfocus type " & other)
+                XDo("key Return")
+                Assert.Contains(exe & " " & other, WaitForChildren(child, 2).Select(Function(c) c.Substring(c.IndexOf(" "c) + 1)))
+            End Sub)
+    End Sub
+
+    ''' <summary>Runs xdotool on this display; keys reach a window only after it has the focus.</summary>
+    Private Shared Sub XDo(ByVal args As String)
+        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+        Threading.Thread.Sleep(1000)
+    End Sub
+
+    ''' <summary>The command lines of the processes that parent started, once there are count of them (10 s at most).</summary>
+    Private Shared Function WaitForChildren(ByVal parent As Process, ByVal count As Integer) As String()
+        Dim limit As Date = Date.Now.AddSeconds(10)
+        Do While ChildProcesses(parent.Id).Count < count AndAlso Date.Now < limit
+            Threading.Thread.Sleep(250)
+        Loop
+        Return ChildProcesses(parent.Id).Values.ToArray()
+    End Function
+
+    ''' <summary>The processes whose parent is pid, with their command lines, read from /proc.</summary>
+    Private Shared Function ChildProcesses(ByVal pid As Integer) As Dictionary(Of Integer, String)
+        Dim children As New Dictionary(Of Integer, String)
+        For Each folder As String In Directory.GetDirectories("/proc")
+            Try
+                Dim stat As String = File.ReadAllText(Path.Combine(folder, "stat"))
+                If stat.Substring(stat.LastIndexOf(")"c) + 2).Split(" "c)(1) = pid.ToString() Then
+                    children(CInt(Path.GetFileName(folder))) = File.ReadAllText(Path.Combine(folder, "cmdline")).Replace(ChrW(0), " ").Trim()
+                End If
+            Catch
+            End Try
+        Next
+        Return children
+    End Function
 
     ''' <summary>The names of the top-level X windows on this display (Mono sets them from Form.Text).</summary>
     Private Shared Function WindowTitles() As List(Of String)
