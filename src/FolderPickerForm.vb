@@ -50,8 +50,8 @@ Partial Public Class FolderPickerForm
             If currentDirectory.Length >= 1 AndAlso i = driveCount - 1 Then
                 SelectedFolder = currentDirectory
             Else
-                ' Each drive code is its first two characters, so "C:" becomes the root "C:\".
-                SelectedFolder = folderCodes.Substring(i * 2, 2) & "\"
+                ' A drive entry returns its root as listed, such as "C:\" or "/".
+                SelectedFolder = Environment.GetLogicalDrives()(i)
             End If
             Me.Tag = CType(sender, Button).Tag
             Me.Close()
@@ -96,8 +96,9 @@ Partial Public Class FolderPickerForm
             For Each str In s
                 .Items.Add("[ " & str & "]")
                 ' Every listed item appends exactly two characters, so item i's code is
-                ' folderCodes.Substring(i * 2, 2); drive "C:\" stores "C:".
-                Me.folderCodes &= str.Substring(0, 2)
+                ' folderCodes.Substring(i * 2, 2); drive "C:\" stores "C:" and the root "/"
+                ' stores "/ ".
+                Me.folderCodes &= str.PadRight(2).Substring(0, 2)
             Next
             driveCount = s.Length
             'カレントディレクトリ
@@ -108,7 +109,7 @@ Partial Public Class FolderPickerForm
             End Try
             If currentDirectory.Length >= 1 Then
                 .Items.Add("[ カレントディレクトリ ]")
-                folderCodes &= currentDirectory.Substring(0, 2)
+                folderCodes &= currentDirectory.PadRight(2).Substring(0, 2)
                 driveCount += 1
             End If
             '特殊フォルダー

@@ -352,15 +352,17 @@ Partial Public Class MainForm
         With activeBox
           work = .SelectionStart
           lineStart = 0
-          ' With the caret at 0 or 1, no CRLF can end before it, so the line starts at 0.
-          If work >= 2 Then
+          ' Lines are split at the line end the text box gives a typed line, Environment.NewLine:
+          ' CRLF on Windows, LF under Mono (a CR left before an LF is trimmed below). With the
+          ' caret at 0, the line starts at 0.
+          If work >= 1 Then
             ' The backward search starts at the character before the caret, and the line starts
-            ' just after the CRLF. For "ab" CRLF "cd" with the caret at 5, the CRLF is found at 2,
-            ' so the line starts at 4 and the text read is "cd".
-            lineStart = .Text.LastIndexOf(vbCrLf, work - 1)
-            If lineStart = -1 Then lineStart = 0 Else lineStart += 2
+            ' just after the line end. For "ab" CRLF "cd" with the caret at 5, the CRLF is found at
+            ' 2, so the line starts at 4 and the text read is "cd".
+            lineStart = .Text.LastIndexOf(Environment.NewLine, work - 1)
+            If lineStart = -1 Then lineStart = 0 Else lineStart += Environment.NewLine.Length
           End If
-          textLen = .Text.IndexOf(vbCrLf, work)
+          textLen = .Text.IndexOf(Environment.NewLine, work)
           If textLen = -1 Then textLen = .TextLength
           textLen -= lineStart
           targetPath = .Text.Substring(lineStart, textLen)
@@ -437,11 +439,11 @@ CheckData:
 
     If FTab < 0 Then
       drives = Environment.GetLogicalDrives()
-      ' The first three characters must match a logical drive root such as "C:\", ignoring case.
-      message = targetPath.Substring(0, 3).ToUpper()
+      ' The path's root must match a logical drive root such as "C:\" or "/", ignoring case.
+      message = IO.Path.GetPathRoot(targetPath).ToUpper()
       errCode = 0
       For Each savedPath In drives
-        If message = savedPath.Substring(0, 3).ToUpper() Then
+        If message = savedPath.ToUpper() Then
           errCode = 1
           Exit For
         End If

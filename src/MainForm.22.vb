@@ -31,7 +31,10 @@ Partial Public Class MainForm
 
             'フルパス化
             resolved = 0
-            If Not (path.Chars(0) = "\"c OrElse _
+            If IO.Path.VolumeSeparatorChar = IO.Path.DirectorySeparatorChar AndAlso IO.Path.IsPathRooted(path) Then
+                ' A system without drive letters roots a full path at its separator.
+                resolved = 1
+            ElseIf Not (path.Chars(0) = "\"c OrElse _
              (path.Length <> 1 AndAlso path.Chars(1) = ":"c)) Then
                 If TreeSearchEngine.ActivePageIndex < 3 Then
                     basePath = GetCurrentPath()
@@ -304,13 +307,14 @@ Partial Public Class MainForm
             If TreeSearchEngine.ActivePageIndex >= 3 Then Exit Sub
             path = GetCurrentPath()
             If path.Length = 0 Then Exit Sub
+            ' "?" stands for the drive letter; a rooted path of a system without drive letters has none.
+            If Not (IO.Path.VolumeSeparatorChar = IO.Path.DirectorySeparatorChar AndAlso IO.Path.IsPathRooted(path)) Then path = "?" & path.Substring(1)
             If TreeSearchEngine.FolderTree Is GetActiveControl() Then
-                TreeSearchEngine.JumpCommandText = ">P>=" & ChrW(34) & "?" & path.Substring(1) & ChrW(34)
+                TreeSearchEngine.JumpCommandText = ">P>=" & ChrW(34) & path & ChrW(34)
             ElseIf TreeSearchEngine.ItemList Is GetActiveControl() Then
                 selected = TreeSearchEngine.ItemList.SelectedItems
                 If selected.Count = 0 Then Exit Sub
                 builder = New System.Text.StringBuilder
-                path = "?" & path.Substring(1)
                 If path.Chars(path.Length - 1) <> NorveRaFormat.DirectorySeparator Then
                     path &= NorveRaFormat.DirectorySeparator
                 End If

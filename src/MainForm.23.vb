@@ -508,7 +508,7 @@ Err_Renamed:
         If wDir.Length = 3 Then
             clipData = wDir + wStr2 + wDir + clipData
         Else
-            wInt = wDir.LastIndexOf("\"c)
+            wInt = wDir.LastIndexOf(NorveRaFormat.DirectorySeparator)
             clipData = wDir + wStr2 + wDir.Substring(wInt + 1) + clipData
         End If
         ' The header is "Dir31", 10 characters of HeaderBuffer and 245 spaces. Then comes an
@@ -538,9 +538,10 @@ ProcEnd:
     End Sub
 
     Private Function NormalizeDirectory(ByVal chipInfo As String) As String
-        ' Returns "" unless the text starts with a drive letter, colon and backslash and FileInfo
-        ' accepts it; otherwise returns the full path.
-        If chipInfo.Length > 2 AndAlso chipInfo.Substring(1, 2) = ":\" Then
+        ' Returns "" unless the text starts with a drive letter, colon and backslash, or is a
+        ' rooted path of a system without drive letters, and FileInfo accepts it; otherwise
+        ' returns the full path.
+        If chipInfo.Length > 2 AndAlso chipInfo.Substring(1, 2) = ":\" OrElse IO.Path.VolumeSeparatorChar = IO.Path.DirectorySeparatorChar AndAlso IO.Path.IsPathRooted(chipInfo) Then
         Else
             Return ""
         End If

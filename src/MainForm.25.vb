@@ -503,10 +503,11 @@ skip:
         If PathStart.Length <= 2 Then
             Return -2
         End If
-        If PathStart.Substring(1, 2) <> ":\" Then
+        If IO.Path.VolumeSeparatorChar = IO.Path.DirectorySeparatorChar AndAlso IO.Path.IsPathRooted(PathStart) Then
+            ' A system without drive letters roots a full path at its separator.
+        ElseIf PathStart.Substring(1, 2) <> ":\" Then
             Return -3
-        End If
-        If Char.IsLetter(PathStart(0)) = False Then
+        ElseIf Char.IsLetter(PathStart(0)) = False Then
             Return -4
         End If
 
@@ -594,7 +595,7 @@ skip:
                 ItemIndex = TreeSearchEngine.ItemList.SelectedIndices(0)
                 PathMatch = GetCurrentPath()
                 If PathMatch.Length >= 4 Then
-                    PathMatch = PathMatch & "\"
+                    PathMatch = PathMatch & NorveRaFormat.DirectorySeparator
                 End If
                 FileName = TreeSearchEngine.ItemList.SelectedItems(0).Text
                 PathMatch = PathMatch & FileName

@@ -408,8 +408,8 @@ Partial Public Class MainForm
     Private Function GetParentFolder() As String
         Dim pos As Integer
         Dim path As String = Utilities.DefaultNewPath
-        pos = path.LastIndexOf("\")
-        ' A backslash at index 0 or 1 is not treated as a folder boundary, so the path is
+        pos = path.LastIndexOf(NorveRaFormat.DirectorySeparator)
+        ' A separator at index 0 or 1 is not treated as a folder boundary, so the path is
         ' returned as it is. For example, "C:\x.db" gives "C:".
         If Not (pos > 1) Then
             Return path

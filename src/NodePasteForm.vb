@@ -88,9 +88,9 @@ Public Class NodePasteForm
 			ParentPath = ""
 			SiblingPositionRadio.Enabled = False
 		Else
-			Separator = "\"
+			Separator = NorveRaFormat.DirectorySeparator
 			i = CurrentPath.LastIndexOf(Separator)
-			' The parent keeps its trailing "\". For example, "C:\A\B" gives i = 4 and "C:\A\".
+			' The parent keeps its trailing separator. For example, "C:\A\B" gives i = 4 and "C:\A\".
 			If i >= 2 Then
 				'' ok
 				ParentPath = CurrentPath.Substring(0, i + 1)
@@ -104,7 +104,7 @@ Public Class NodePasteForm
 		If ClipboardRootPath.Length = 3 Then
 			OriginalName = "無題"
 		Else
-			x = ClipboardRootPath.LastIndexOf("\")
+			x = ClipboardRootPath.LastIndexOf(NorveRaFormat.DirectorySeparator)
 			If x >= 2 Then
 				OriginalName = ClipboardRootPath.Substring(x + 1)
 			End If

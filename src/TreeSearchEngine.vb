@@ -3649,7 +3649,8 @@ LblS_55:
                 txt_page_idx = txt_page_idx.Substring(txt_page_idx.IndexOf(":") + 1)
             Else
                 t_rt = 1
-                txt_page_idx = ("?"c & txt_page_idx.Substring(1))
+                ' "?" stands for the drive letter; a rooted path of a system without drive letters has none.
+                If Not (Path.VolumeSeparatorChar = Path.DirectorySeparatorChar AndAlso Path.IsPathRooted(txt_page_idx)) Then txt_page_idx = ("?"c & txt_page_idx.Substring(1))
             End If
 
             Dim tb As TextBox = box

@@ -270,6 +270,62 @@ Public Class ExchangeJobsTests
     End Sub
 
     <Fact>
+    Public Sub PasteAtTheSelectedNodeMergesTheCopiedSubtreeThere()
+        Dim root As String = Nothing, form As MainForm = Start(root)
+        Try
+            LoadSample(form, root)
+            SelectNode(form, form.FolderTree2.Nodes(0).Nodes(0))
+            form.MenuItem13.PerformClick()
+            SelectNode(form, form.FolderTree2.Nodes(0))
+            Answer(Of MergeDialog)(Sub() Answer(Of NodePasteForm)(Sub() form.QuaternaryMenuItem.PerformClick(),
+                                                                Sub(d)
+                                                                    Assert.Equal(root, d.TargetPathTextBox.Text)
+                                                                    d.PasteButton.PerformClick()
+                                                                End Sub),
+                                  Sub(d) d.AddAllButton.PerformClick())
+            WaitForWorker()
+            Assert.Equal(root & "|1`" & Path.GetFileName(root) & "|2`A|1@a.txt~note a|0@b.txt|3@a.txt~note a|", Data())
+        Finally
+            Finish(form, root)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CopiedDescriptionIsWrittenBackToItsObject()
+        Dim root As String = Nothing, form As MainForm = Start(root)
+        Try
+            LoadSample(form, root)
+            SelectNode(form, form.FolderTree2.Nodes(0).Nodes(0))
+            form.FileListView.Select()
+            form.FileListView.Items(0).Selected = True
+            Settle(form)
+            form.MenuItem353.PerformClick()
+            Dim clip As String = Clipboard.GetText()
+            Assert.Equal("<!-- )|| " & Path.Combine(root, "A", "a.txt") & " |-->" & vbCrLf & "note a", clip)
+            Clipboard.SetText(clip.Replace("note a", "new note"))
+            SelectNode(form, form.FolderTree2.Nodes(0))
+            Answer(Of Form)(Sub() form.MenuItem363.PerformClick(),
+                           Sub(f) f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Yes").PerformClick(), "MessageBoxForm")
+            Assert.Contains("|1@a.txt~" & clip.Replace("note a", "new note") & "|3@b.txt|", Data())
+        Finally
+            Finish(form, root)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SaveAsOfAPastedTreeOpensInMyDocuments()
+        Dim root As String = Nothing, form As MainForm = Start(root)
+        Try
+            LoadSample(form, root)
+            Answer(Of Form)(Sub() form.CloseItem.PerformClick(),
+                           Sub(f) f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Cancel").PerformClick(), "DialogForm")
+            Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.Personal), form.OutputSaveDialog.InitialDirectory)
+        Finally
+            Finish(form, root)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PasteIntoAnEmptyDocumentRefusesDataOfTheWrongLength()
         Dim root As String = Nothing, form As MainForm = Start(root)
         Try

@@ -410,6 +410,31 @@ Public Class SearchJobsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub FullPathOnADescriptionLineJumpsOrOpensAndTheHistoryReturns()
+        Dim form As MainForm = Start(Data)
+        Dim tv As TreeView = form.FolderTree2, box As TextBox = form.SearchTextBox
+        Try
+            ' Lines typed into a Mono text box end in LF alone; only the caret's line is read.
+            SelectNode(tv, tv.Nodes(0).Nodes(0))
+            box.Text = "see" & vbLf & Path.Combine(_folder, "tree", "beta") & vbLf & Path.Combine(_folder, "tree", "gone.txt")
+            box.Select() : box.Select(box.TextLength, 0) : Idle()
+            Click(form.MenuItem24)
+            Assert.Equal(Path.Combine(_folder, "tree", "gone.txt") & vbCrLf & "上記のオブジェクトは実在していません。", _messages.Single())
+
+            box.Select(5, 0) : Idle()
+            Click(form.ZoomInMenuItem)
+            Assert.Equal("beta", tv.SelectedNode.Text)
+            Click(form.MenuItem112)
+            Assert.Equal("alpha", tv.SelectedNode.Text)
+            Click(form.MenuItem122)
+            Assert.Equal("beta", tv.SelectedNode.Text)
+            Assert.Single(_messages)
+        Finally
+            Finish(form)
+        End Try
+    End Sub
+
     ' ---------------------------------------------------------------- #37 jump labels
 
     <Fact>
@@ -429,6 +454,18 @@ Public Class SearchJobsTests
             links.Select() : links.Select(8, 0) : Idle()
             Click(form.MenuItem102)
             Assert.Equal({"3", "== label here"}, {form.MainTabs.SelectedIndex.ToString(), memo.SelectedText})
+
+            ' Copied from a node, the target is the node's full path, and a page 1 jump to it selects the node.
+            form.MainTabs.SelectedIndex = 0
+            SelectNode(form.FolderTree2, form.FolderTree2.Nodes(0).Nodes(0).Nodes(0))
+            Click(form.MenuItem152)
+            Assert.Equal(">P>=""" & Path.Combine(_folder, "tree", "alpha", "deep") & """", TreeSearchEngine.JumpCommandText)
+            SelectNode(form.FolderTree2, form.FolderTree2.Nodes(0))
+            form.MainTabs.SelectedIndex = 4
+            links.Text = TreeSearchEngine.JumpCommandText
+            links.Select() : links.Select(0, 0) : Idle()
+            Click(form.MenuItem072)
+            Assert.Equal({"0", "deep"}, {form.MainTabs.SelectedIndex.ToString(), form.FolderTree2.SelectedNode.Text})
         Finally
             Finish(form)
         End Try

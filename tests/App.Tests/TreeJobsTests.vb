@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 
-''' <summary>Tree maintenance jobs: sort, join/split, delimiters, rebuild, list rebuild, icons, root, existence.</summary>
+''' <summary>Tree maintenance jobs: sort, join/split, delimiters, rebuild, list rebuild, icons, root, existence, adding a folder.</summary>
 Public Class TreeJobsTests
     Private Const Sep As Char = ChrW(1)
     Private Const Term As Char = ChrW(2)
@@ -412,6 +412,28 @@ Public Class TreeJobsTests
             Assert.Equal("RM[B,A,C[D]]", Tree(form.FolderTree2.Nodes))
         Finally
             Finish(form, moved)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AddFolderListsThisSystemsFoldersAndAddsTheCurrentOne()
+        Dim root As String = MakeTree(Plain)
+        Dim form As MainForm = Open(root & ".drb"), saved As String = Environment.CurrentDirectory
+        Dim listed As String() = Nothing
+        Try
+            Environment.CurrentDirectory = Directory.CreateDirectory(Path.Combine(root, "G")).FullName
+            Choose(form, Nothing, form.MenuItem17, Dialog(Of FolderPickerForm)(
+                Sub(d)
+                    listed = d.FolderComboBox.Items.Cast(Of String).ToArray()
+                    d.FolderComboBox.SelectedIndex = Array.IndexOf(listed, "[ カレントディレクトリ ]")
+                    Assert.True(d.AddButton.Enabled)
+                    Click(d.AddButton)
+                End Sub))
+            Assert.Equal({"[ /]", "[ カレントディレクトリ ]", "[ ユーザー名\マイドキュメント ]"}, listed.Take(3))
+            Assert.Equal("R[B,A,C[D],G]", Tree(form.FolderTree2.Nodes))
+        Finally
+            Environment.CurrentDirectory = saved
+            Finish(form, root)
         End Try
     End Sub
 
