@@ -738,7 +738,7 @@ Partial Public Class MainForm
 
             End If
 
-            ' SwapFlag must be toggled before HandleTabChanged so the handler sees the new layout.
+            ' ViewState.ActiveSide must be toggled before HandleTabChanged so the handler sees the new layout.
             If TreeSearchEngine.ViewState.ActiveSide = 0 Then
 
                 TreeSearchEngine.ViewState.ActiveSide = 1
@@ -1009,8 +1009,8 @@ Partial Public Class MainForm
 
         End If
 
-        ' No split happens in the swapped layout, when PaneFlags(0) is set, or when the target
-        ' text box is disabled.
+        ' No split happens in the swapped layout, when ViewState.HitTestSplitter(0) finds the panes
+        ' off their default layout, or when the target text box is disabled.
         If canSplit = True AndAlso TreeSearchEngine.ViewState.HitTestSplitter(0) <> 0 Then
 
             canSplit = False

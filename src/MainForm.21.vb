@@ -320,7 +320,7 @@ Partial Public Class MainForm
           If TreeSearchEngine.DetailBox.Visible Then work += 2
           If textLen = -1 Then
             ' A hidden pane is shown by flipping its visibility flag. Which side it is on depends
-            ' on PaneOrder.
+            ' on ViewState.ActiveSide.
             If (work And 1) = 0 Then
               If TreeSearchEngine.ViewState.ActiveSide = 0 Then SyncScrollLeft(TreeSearchEngine.ViewState.FirstPaneState Xor 1) Else SyncScrollRight(TreeSearchEngine.ViewState.SecondPaneState Xor 1)
             End If

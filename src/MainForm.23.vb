@@ -729,7 +729,7 @@ ProcEnd:
     End Function
 
     Private Sub OnRefreshClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewRefreshMenuItem.Click
-        ' The selection goes back to the root before the rebuild.
+        ' The dropped .drb file is the one opened and merged into the tree.
         _selectedPath = _dropFilePath
         BeginBusy(0)
     End Sub

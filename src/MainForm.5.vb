@@ -428,6 +428,9 @@ Partial Public Class MainForm
         ToolStripContainer.LeftToolStripPanel.Join(SecondToolStrip)
         ToolStripContainer.LeftToolStripPanel.Join(MainToolStrip)
         ToolStripContainer.LeftToolStripPanel.Join(MainToolStrip2)
+        ' Standing upright, a strip is one button wide. Mono keeps the upright height of a strip
+        ' rejoined to the top, so each one gets that width back as its height.
+        Dim rowHeight As Integer = MainToolStrip.Width
 
         topPanel.Join(MainToolStrip2)
         MainToolStrip2.Location = New Point(200, 0)
@@ -437,6 +440,9 @@ Partial Public Class MainForm
 
         topPanel.Join(SecondToolStrip)
         SecondToolStrip.Location = New Point(0, 0)
+        SecondToolStrip.Height = rowHeight
+        MainToolStrip.Height = rowHeight
+        MainToolStrip2.Height = rowHeight
         SecondToolStrip.Visible = True
         MainToolStrip.Visible = True
         MainToolStrip2.Visible = True

@@ -787,7 +787,7 @@ Partial Public Class MainForm
             summary = ""
         End If
 
-        ' UpdateEntryLine gets the entry's start. ReplaceEntryText gets entryOffset, which
+        ' UpdateListItems gets the entry's start. ReplaceEntryText gets entryOffset, which
         ' ParseEntryBounds moved to the terminator or separator.
         Call UpdateListItems(startOffset, delta, imageNo, summary, 0, "")
         Call ReplaceEntryText(box.Text, entryOffset, textLength, endOffset)

@@ -1126,7 +1126,7 @@ LABEL_SEARCH_TREE_NODE:
 
         If size_old = 1 Then
             TreeSearchEngine.ViewState.PathBox.Height = txt_box_height
-            ' The stored height is kept in step with the pane so ApplyLayout uses the new value.
+            ' The stored height is kept in step with the pane so RecalculateLayout uses the new value.
             TreeSearchEngine.ViewState.FirstPaneHeight = txt_box_height
 
         Else

@@ -584,7 +584,7 @@ Partial Public Class MainForm
   Private _clickKind As Integer
   Private _pendingAction As Integer
   Public ActiveItem As System.Windows.Forms.ToolStripItem
-  Public ActiveItemIndex As Integer
+  Public ActiveItemIndex As Integer = -1
   Private SubstitutionEnabled As Integer
   Private _hoverLevel As Integer
   Public DragState As Integer

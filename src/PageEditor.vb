@@ -195,7 +195,7 @@ Partial Public Class PageEditor
         Dim data As IDataObject = Clipboard.GetDataObject()
         ' Existing clipboard text goes first, so the clipboard ends up holding the old text
         ' followed by the selection.
-        If data IsNot Nothing AndAlso data.GetDataPresent(DataFormats.Text) Then lps = CStr(data.GetData(DataFormats.Text)) & lps
+        If data IsNot Nothing AndAlso data.GetDataPresent(DataFormats.UnicodeText) Then lps = CStr(data.GetData(DataFormats.UnicodeText)) & lps
         ' True keeps the text on the clipboard after the application exits.
         Clipboard.SetDataObject(lps, True)
     End Sub
