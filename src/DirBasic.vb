@@ -631,6 +631,14 @@ Module Utilities
 		End Try
 	End Function
 
+	''' <summary>
+	''' True for a rooted path of a system without drive letters, such as "/home/x", which the
+	''' program accepts beside a drive path. Always False on Windows.
+	''' </summary>
+	Public Function IsRootedWithoutDrive(ByVal path As String) As Boolean
+		Return System.IO.Path.VolumeSeparatorChar = System.IO.Path.DirectorySeparatorChar AndAlso System.IO.Path.IsPathRooted(path)
+	End Function
+
 	Public Sub MoveNode(ByVal source As TreeNode, ByVal target As TreeNode)
 	End Sub
 

@@ -31,7 +31,7 @@ Partial Public Class MainForm
 
             'フルパス化
             resolved = 0
-            If IO.Path.VolumeSeparatorChar = IO.Path.DirectorySeparatorChar AndAlso IO.Path.IsPathRooted(path) Then
+            If Utilities.IsRootedWithoutDrive(path) Then
                 ' A system without drive letters roots a full path at its separator.
                 resolved = 1
             ElseIf Not (path.Chars(0) = "\"c OrElse _
@@ -308,7 +308,7 @@ Partial Public Class MainForm
             path = GetCurrentPath()
             If path.Length = 0 Then Exit Sub
             ' "?" stands for the drive letter; a rooted path of a system without drive letters has none.
-            If Not (IO.Path.VolumeSeparatorChar = IO.Path.DirectorySeparatorChar AndAlso IO.Path.IsPathRooted(path)) Then path = "?" & path.Substring(1)
+            If Not Utilities.IsRootedWithoutDrive(path) Then path = "?" & path.Substring(1)
             If TreeSearchEngine.FolderTree Is GetActiveControl() Then
                 TreeSearchEngine.JumpCommandText = ">P>=" & ChrW(34) & path & ChrW(34)
             ElseIf TreeSearchEngine.ItemList Is GetActiveControl() Then

@@ -541,7 +541,7 @@ ProcEnd:
         ' Returns "" unless the text starts with a drive letter, colon and backslash, or is a
         ' rooted path of a system without drive letters, and FileInfo accepts it; otherwise
         ' returns the full path.
-        If chipInfo.Length > 2 AndAlso chipInfo.Substring(1, 2) = ":\" OrElse IO.Path.VolumeSeparatorChar = IO.Path.DirectorySeparatorChar AndAlso IO.Path.IsPathRooted(chipInfo) Then
+        If chipInfo.Length > 2 AndAlso chipInfo.Substring(1, 2) = ":\" OrElse Utilities.IsRootedWithoutDrive(chipInfo) Then
         Else
             Return ""
         End If

@@ -503,7 +503,7 @@ skip:
         If PathStart.Length <= 2 Then
             Return -2
         End If
-        If IO.Path.VolumeSeparatorChar = IO.Path.DirectorySeparatorChar AndAlso IO.Path.IsPathRooted(PathStart) Then
+        If Utilities.IsRootedWithoutDrive(PathStart) Then
             ' A system without drive letters roots a full path at its separator.
         ElseIf PathStart.Substring(1, 2) <> ":\" Then
             Return -3

@@ -63,7 +63,7 @@ Public Class NewTreeForm
             Else
                 GoTo JPS_BAD
             End If
-        ElseIf IO.Path.VolumeSeparatorChar = IO.Path.DirectorySeparatorChar AndAlso IO.Path.IsPathRooted(path) Then
+        ElseIf Utilities.IsRootedWithoutDrive(path) Then
             ' A system without drive letters roots an absolute path at its separator.
         Else
 JPS_BAD:

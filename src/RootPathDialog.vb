@@ -95,7 +95,7 @@ Public Class RootPathDialog
             '1対1の変更である
             Dim st As String = Me.PathTextBox.Text
             'パスを検証する
-            If Not (Path.VolumeSeparatorChar = Path.DirectorySeparatorChar AndAlso Path.IsPathRooted(st)) AndAlso (st.Length <= 2 _
+            If Not Utilities.IsRootedWithoutDrive(st) AndAlso (st.Length <= 2 _
                 OrElse Not Char.IsLetter(st.Chars(0)) _
                 OrElse st.Chars(1) <> ":" _
                 OrElse (st.Chars(2) <> NorveRaFormat.DirectorySeparator AndAlso st.Chars(2) <> Path.AltDirectorySeparatorChar)) _

@@ -3650,7 +3650,7 @@ LblS_55:
             Else
                 t_rt = 1
                 ' "?" stands for the drive letter; a rooted path of a system without drive letters has none.
-                If Not (Path.VolumeSeparatorChar = Path.DirectorySeparatorChar AndAlso Path.IsPathRooted(txt_page_idx)) Then txt_page_idx = ("?"c & txt_page_idx.Substring(1))
+                If Not Utilities.IsRootedWithoutDrive(txt_page_idx) Then txt_page_idx = ("?"c & txt_page_idx.Substring(1))
             End If
 
             Dim tb As TextBox = box
