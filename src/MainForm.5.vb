@@ -440,6 +440,9 @@ Partial Public Class MainForm
 
         topPanel.Join(SecondToolStrip)
         SecondToolStrip.Location = New Point(0, 0)
+        ' Mono hands the strips the sizes of these moves later, from the message queue; they are
+        ' taken first, so that the heights set here are the last.
+        Application.DoEvents()
         SecondToolStrip.Height = rowHeight
         MainToolStrip.Height = rowHeight
         MainToolStrip2.Height = rowHeight

@@ -324,7 +324,7 @@ Public Class FileJobsTests
     ''' shows and stays. body gets the process, dir and the root; the process and the ones it
     ''' started are ended afterwards.
     ''' </summary>
-    Private Shared Sub WithChild(ByVal body As Action(Of Process, String, String))
+    Friend Shared Sub WithChild(ByVal body As Action(Of Process, String, String))
         Dim dir As String = Path.Combine(Path.GetTempPath(), "fj" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Dim drb As String = Path.Combine(dir, "start.drb")
@@ -376,7 +376,7 @@ Public Class FileJobsTests
     End Sub
 
     ''' <summary>Runs xdotool on this display; keys reach a window only after it has the focus.</summary>
-    Private Shared Sub XDo(ByVal args As String)
+    Friend Shared Sub XDo(ByVal args As String)
         Using p As Process = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False})
             p.WaitForExit()
         End Using
@@ -426,6 +426,30 @@ Public Class FileJobsTests
         Return titles
     End Function
 
+    ''' <summary>The sizes of all X windows inside the top-level window whose name starts with title.</summary>
+    Friend Shared Function WindowSizes(ByVal title As String) As List(Of Size)
+        Dim sizes As New List(Of Size)
+        Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+        Dim walk As Action(Of IntPtr, Boolean) =
+            Sub(w, inside)
+                Dim root, parent, children, name As IntPtr, count, x, y, width, height, border, depth As Integer
+                If XFetchName(display, w, name) <> 0 AndAlso name <> IntPtr.Zero Then
+                    inside = inside OrElse Marshal.PtrToStringAnsi(name).StartsWith(title)
+                    XFree(name)
+                End If
+                If inside AndAlso XGetGeometry(display, w, root, x, y, width, height, border, depth) <> 0 Then sizes.Add(New Size(width, height))
+                If XQueryTree(display, w, root, parent, children, count) = 0 Then Return
+                For i As Integer = 0 To count - 1
+                    walk(Marshal.ReadIntPtr(children, i * IntPtr.Size), inside)
+                Next
+                If children <> IntPtr.Zero Then XFree(children)
+            End Sub
+        walk(XDefaultRootWindow(display), False)
+        XCloseDisplay(display)
+        Return sizes
+    End Function
+
+    Private Declare Function XGetGeometry Lib "libX11.so.6" (ByVal display As IntPtr, ByVal w As IntPtr, ByRef root As IntPtr, ByRef x As Integer, ByRef y As Integer, ByRef width As Integer, ByRef height As Integer, ByRef border As Integer, ByRef depth As Integer) As Integer
     Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
     Private Declare Function XDefaultRootWindow Lib "libX11.so.6" (ByVal display As IntPtr) As IntPtr
     Private Declare Function XQueryTree Lib "libX11.so.6" (ByVal display As IntPtr, ByVal w As IntPtr, ByRef root As IntPtr, ByRef parent As IntPtr, ByRef children As IntPtr, ByRef count As Integer) As Integer

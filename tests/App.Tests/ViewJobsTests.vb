@@ -400,6 +400,15 @@ Public Class ViewJobsTests
         Finally
             Close(form)
         End Try
+        ' The same items through their shortcut keys, pressed on a program of its own (300 px high):
+        ' no strip inside its window is taller than the window.
+        FileJobsTests.WithChild(
+            Sub(child, dir, root)
+                For Each keys As String In {"ctrl+F9", "ctrl+shift+F9"}
+                    FileJobsTests.XDo("search --name ^start.drb windowfocus key " & keys)
+                    Assert.All(FileJobsTests.WindowSizes("start.drb"), Sub(z) Assert.InRange(z.Height, 1, 300))
+                Next
+            End Sub)
     End Sub
 
     <Fact>
