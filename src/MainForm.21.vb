@@ -352,9 +352,8 @@ Partial Public Class MainForm
         With activeBox
           work = .SelectionStart
           lineStart = 0
-          ' Lines are split at the line end the text box gives a typed line, Environment.NewLine:
-          ' CRLF on Windows, LF under Mono (a CR left before an LF is trimmed below). With the
-          ' caret at 0, the line starts at 0.
+          ' Lines are split at Environment.NewLine: CRLF on Windows, LF under Mono (a CR left
+          ' before an LF is trimmed below). With the caret at 0, the line starts at 0.
           If work >= 1 Then
             ' The backward search starts at the character before the caret, and the line starts
             ' just after the line end. For "ab" CRLF "cd" with the caret at 5, the CRLF is found at

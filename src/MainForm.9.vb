@@ -1038,6 +1038,16 @@ LABEL_SEARCH_TREE_NODE:
             EditState = 1
         End If
     End Sub
+
+    ''' <summary>
+    ''' Enter in a description box or text page ends the line in CRLF, as Windows does, where Mono
+    ''' would put LF alone; the code finds the lines of these boxes at CRLF.
+    ''' </summary>
+    Friend Sub OnBoxEnterPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) _
+        Handles SearchTextBox.KeyPress, SizeTextBox.KeyPress, DateTextBox.KeyPress, NameTextBox.KeyPress, PathTextBox.KeyPress, CommentTextBox.KeyPress
+        Dim box As TextBox = DirectCast(sender, TextBox)
+        If e.KeyChar = ControlChars.Cr AndAlso Environment.NewLine = vbLf AndAlso Not box.ReadOnly Then e.Handled = True : box.Paste(vbCrLf)
+    End Sub
 #End Region
 
 #Region " テキストエリアの高さ設定処理 "

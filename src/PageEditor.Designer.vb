@@ -137,6 +137,7 @@ Partial Public Class PageEditor
         AddHandler txtP.MouseDown, AddressOf lkTP_KeyDown
         AddHandler txtP.TextChanged, AddressOf txtPMDi
         AddHandler txtP.KeyDown, AddressOf KeyEventTP
+        AddHandler txtP.KeyPress, AddressOf frmMain.OnBoxEnterPress
         AddHandler txtP.Enter, AddressOf OPEstxtP
         AddHandler txtP.DoubleClick, AddressOf mSmdXp
         tcTE.TabPages.Insert(position, tgTp)

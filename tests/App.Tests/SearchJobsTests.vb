@@ -415,7 +415,7 @@ Public Class SearchJobsTests
         Dim form As MainForm = Start(Data)
         Dim tv As TreeView = form.FolderTree2, box As TextBox = form.SearchTextBox
         Try
-            ' Lines typed into a Mono text box end in LF alone; only the caret's line is read.
+            ' Lines that end in LF alone are read too; only the caret's line is read.
             SelectNode(tv, tv.Nodes(0).Nodes(0))
             box.Text = "see" & vbLf & Path.Combine(_folder, "tree", "beta") & vbLf & Path.Combine(_folder, "tree", "gone.txt")
             box.Select() : box.Select(box.TextLength, 0) : Idle()
@@ -430,6 +430,39 @@ Public Class SearchJobsTests
             Click(form.MenuItem122)
             Assert.Equal("beta", tv.SelectedNode.Text)
             Assert.Single(_messages)
+        Finally
+            Finish(form)
+        End Try
+    End Sub
+
+    ''' <summary>Types text into the focused box as the keyboard does: one WM_CHAR per character, CR for Enter.</summary>
+    Private Shared Sub TypeKeys(ByVal box As TextBox, ByVal text As String)
+        Dim wndProc As MethodInfo = GetType(TextBox).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
+        For Each c As Char In text
+            wndProc.Invoke(box, {Message.Create(box.Handle, &H102, New IntPtr(AscW(c)), IntPtr.Zero)})
+        Next
+        Idle()
+    End Sub
+
+    <Fact>
+    Public Sub TypedLinesAreFoundByDescriptionCopyAndLinkSearchText()
+        Dim form As MainForm = Start(Data)
+        Dim tv As TreeView = form.FolderTree2, box As TextBox = form.SearchTextBox, beta As String = Path.Combine(_folder, "tree", "beta")
+        Try
+            SelectNode(tv, tv.Nodes(0).Nodes(1))
+            box.Select() : box.Select(box.TextLength, 0) : TypeKeys(box, vbCr & "target line")
+            SelectNode(tv, tv.Nodes(0).Nodes(0))
+            box.Select() : box.Select(box.TextLength, 0) : TypeKeys(box, vbCr & "see || " & beta & vbCr & "last line")
+            ' The caret on the typed line 2 names beta, whose description is copied.
+            box.Select(14, 0) : Idle()
+            Click(form.MenuItem353)
+            Assert.Equal("<!-- )|| " & beta & " |-->" & vbCrLf & "beta NOTE" & vbCrLf & "target line", Clipboard.GetText())
+
+            ' A link with a search text selects beta and the typed line that starts with it.
+            box.Select(box.TextLength, 0) : TypeKeys(box, vbCr & ">P>=""" & beta & """target")
+            Click(form.ZoomInMenuItem)
+            Assert.Equal({"beta", "target"}, {tv.SelectedNode.Text, TreeSearchEngine.ContentBox.SelectedText})
+            Assert.Empty(_messages)
         Finally
             Finish(form)
         End Try
