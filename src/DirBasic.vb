@@ -650,14 +650,16 @@ Module Utilities
 		End If
 	End Sub
 
-	Public Sub EnsureItemVisible(ByVal item As ListViewItem)
-		' Mono's ListView.EnsureVisible moves its scroll bar by the item's distance from the view
-		' without keeping it in the bar's range, and throws while the list is not laid out yet or
-		' has less room than one item. The item is then left where it is, as on .NET.
-		Try
-			item.EnsureVisible()
-		Catch ex As ArgumentOutOfRangeException
-		End Try
+	Public Sub FitListColumn(ByVal list As ListView)
+		' Windows sizes a first column of width -1 to its longest item. Mono does so only in Details
+		' view; in List view it keeps -1 as the step between item columns, so a filled list there
+		' gets the width of its longest item.
+		If Type.GetType("Mono.Runtime") Is Nothing OrElse list.View <> View.List Then Exit Sub
+		Dim width As Integer = -1
+		For Each item As ListViewItem In list.Items
+			width = Math.Max(width, item.Bounds.Width)
+		Next
+		list.Columns(0).Width = width
 	End Sub
 
 	Public Sub ClearNodeTags(ByVal node As TreeNode)

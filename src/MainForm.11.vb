@@ -276,7 +276,7 @@ Fnds:
                     nFls = aprItms(0)
                 End If
             End If
-            EnsureItemVisible(TreeSearchEngine.ItemList.Items(nFls))
+            TreeSearchEngine.ItemList.Items(nFls).EnsureVisible()
             TreeSearchEngine.ItemList.Items.Item(nFls).Focused = True
         Else
             TreeSearchEngine.FolderTree.Select()
@@ -300,7 +300,7 @@ Fnds:
             TreeSearchEngine.ItemList.Items(nFnd).Selected = True
             TreeSearchEngine.ItemList.Items(nFnd).Focused = True
             TreeSearchEngine.ItemList.Select()
-            EnsureItemVisible(TreeSearchEngine.ItemList.Items(nFnd))
+            TreeSearchEngine.ItemList.Items(nFnd).EnsureVisible()
         Else
             TreeSearchEngine.FolderTree.Select()
         End If

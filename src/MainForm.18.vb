@@ -849,7 +849,7 @@ SelectExisting:
         End If
 
         If list.SelectedItems.Count > 0 Then
-            EnsureItemVisible(list.SelectedItems.Item(0))
+            list.SelectedItems.Item(0).EnsureVisible()
             list.SelectedItems.Item(0).Focused = True
             list.Select()
         End If

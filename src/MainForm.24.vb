@@ -805,9 +805,9 @@ EndOfMerging:
 		
 		'スクロール
 		If Not TreeSearchEngine.ItemList.FocusedItem Is Nothing Then
-			EnsureItemVisible(TreeSearchEngine.ItemList.Items(TreeSearchEngine.ItemList.FocusedItem.Index))
+			TreeSearchEngine.ItemList.EnsureVisible(TreeSearchEngine.ItemList.FocusedItem.Index)
 		ElseIf TreeSearchEngine.ItemList.SelectedItems.Count >= 1 Then
-			EnsureItemVisible(TreeSearchEngine.ItemList.Items(TreeSearchEngine.ItemList.SelectedIndices(0)))
+			TreeSearchEngine.ItemList.EnsureVisible(TreeSearchEngine.ItemList.SelectedIndices(0))
 		End If
 	End Sub
 	

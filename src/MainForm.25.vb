@@ -137,7 +137,7 @@ Partial Public Class MainForm
                 Next
                 If FocusIndex < 0 Then FocusIndex = SelectedIdx(0)
                 TreeSearchEngine.ItemList.Items(FocusIndex).Focused = True
-                EnsureItemVisible(TreeSearchEngine.ItemList.Items(FocusIndex))
+                TreeSearchEngine.ItemList.Items(FocusIndex).EnsureVisible()
         End Select
 
     End Sub

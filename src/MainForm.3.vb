@@ -168,7 +168,7 @@ Partial Public Class MainForm
             ElseIf c Is TreeSearchEngine.ItemList Then
                 UpdateListMenuState(TreeSearchEngine.ItemList)
                 If TreeSearchEngine.ItemList.FocusedItem IsNot Nothing Then
-                    EnsureItemVisible(TreeSearchEngine.ItemList.FocusedItem)
+                    TreeSearchEngine.ItemList.FocusedItem.EnsureVisible()
                     ItemContextMenu.Show(TreeSearchEngine.ItemList, New Point(TreeSearchEngine.ItemList.FocusedItem.Position.X + 50, _
                         TreeSearchEngine.ItemList.FocusedItem.Position.Y + 10))
                 Else

@@ -833,7 +833,7 @@ Partial Public Class MainForm
             With TreeSearchEngine.ItemList.Items(index)
                 .Selected = True
                 .Focused = True
-                EnsureItemVisible(TreeSearchEngine.ItemList.Items(index))
+                .EnsureVisible()
             End With
             Return
         End If

@@ -102,10 +102,10 @@ Partial Public Class MainForm
     Private Sub EnsureListItemVisible()
 
         If TreeSearchEngine.ItemList.SelectedItems.Count > 0 Then
-            EnsureItemVisible(TreeSearchEngine.ItemList.SelectedItems.Item(0))
+            TreeSearchEngine.ItemList.SelectedItems.Item(0).EnsureVisible()
         Else
             If TreeSearchEngine.ItemList.FocusedItem IsNot Nothing Then
-                EnsureItemVisible(TreeSearchEngine.ItemList.Items(TreeSearchEngine.ItemList.FocusedItem.Index))
+                TreeSearchEngine.ItemList.EnsureVisible(TreeSearchEngine.ItemList.FocusedItem.Index)
             End If
         End If
 

@@ -353,7 +353,8 @@ Partial Public Class MainForm
                 ' EndUpdate.
                 If selectIndex > 0 Then
                     list.EndUpdate()
-                    EnsureItemVisible(list.Items(selectIndex))
+                    FitListColumn(list)
+                    list.EnsureVisible(selectIndex)
                 End If
             Else
                 ' An empty folder leaves nothing to edit, so the detail box is cleared and
@@ -368,6 +369,7 @@ Partial Public Class MainForm
             End If
 
             list.EndUpdate()
+            FitListColumn(list)
             list = Nothing
             Me.Cursor = System.Windows.Forms.Cursors.Default
             '

@@ -207,7 +207,7 @@ Partial Public Class MainForm
                 Next
 
                 If work_count >= 1 Then
-                    EnsureItemVisible(.SelectedItems(0))
+                    .SelectedItems(0).EnsureVisible()
                 Else
                     .SelectedItems.Clear()
                     Utilities.ShowInfo("現在のリスト(説明) : 現在のリスト内で検出データはありません")
@@ -654,7 +654,7 @@ LABEL_SEARCH_TREE_NODE:
                 .Select()
                 .SelectedItems.Clear()
                 .Items(node_index).Selected = True
-                EnsureItemVisible(.Items(node_index))
+                .EnsureVisible(node_index)
                 .EndUpdate()
             End With
 
@@ -730,7 +730,7 @@ LABEL_SEARCH_TREE_NODE:
                 .Select()
                 .SelectedItems.Clear()
                 .Items(node_index).Selected = True
-                EnsureItemVisible(.Items(node_index))
+                .EnsureVisible(node_index)
                 .EndUpdate()
             End With
 

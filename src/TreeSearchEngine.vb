@@ -747,7 +747,7 @@ Lbl_Get_Cur_Page_Edt_Info:
 
         If (lview.SelectedItems.Count > 0) Then
 
-            EnsureItemVisible(lview.SelectedItems(0))
+            lview.SelectedItems(0).EnsureVisible()
         End If
 
         lview.EndUpdate()
@@ -1152,7 +1152,7 @@ Lbl_Get_Cur_Page_Edt_Info:
 
                         If (ItemList.SelectedItems.Count > 0) Then
 
-                            EnsureItemVisible(ItemList.SelectedItems(0))
+                            ItemList.SelectedItems(0).EnsureVisible()
                             ItemList.SelectedItems(0).Focused = True
                         End If
                     Else
@@ -4422,7 +4422,7 @@ Lbl_Next_Pos_Not_Found:
                                 tmp_item.Selected = True
 
                                 tmp_item.Focused = True
-                                EnsureItemVisible(tmp_item)
+                                tmp_item.EnsureVisible()
 
                                 found = 1
                                 Exit For
