@@ -655,6 +655,9 @@ Module Utilities
 		' view; in List view it keeps -1 as the step between item columns, so a filled list there
 		' gets the width of its longest item.
 		If Type.GetType("Mono.Runtime") Is Nothing OrElse list.View <> View.List Then Exit Sub
+		' Mono's EnsureVisible scrolls a List view to the right only with RightToLeftLayout set,
+		' which it reads nowhere else (and Windows only with RightToLeft on).
+		list.RightToLeftLayout = True
 		Dim width As Integer = -1
 		For Each item As ListViewItem In list.Items
 			width = Math.Max(width, item.Bounds.Width)

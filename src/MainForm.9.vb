@@ -654,8 +654,8 @@ LABEL_SEARCH_TREE_NODE:
                 .Select()
                 .SelectedItems.Clear()
                 .Items(node_index).Selected = True
-                .EnsureVisible(node_index)
                 .EndUpdate()
+                .EnsureVisible(node_index)
             End With
 
         Else
@@ -730,8 +730,8 @@ LABEL_SEARCH_TREE_NODE:
                 .Select()
                 .SelectedItems.Clear()
                 .Items(node_index).Selected = True
-                .EnsureVisible(node_index)
                 .EndUpdate()
+                .EnsureVisible(node_index)
             End With
 
             ' 選択状態を作りたくないためSelectionLengthには0を設定

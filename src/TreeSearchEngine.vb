@@ -745,12 +745,13 @@ Lbl_Get_Cur_Page_Edt_Info:
             Loop
         End If
 
+        lview.EndUpdate()
+        Utilities.FitListColumn(lview)
+
         If (lview.SelectedItems.Count > 0) Then
 
             lview.SelectedItems(0).EnsureVisible()
         End If
-
-        lview.EndUpdate()
 
         Return 1
     End Function

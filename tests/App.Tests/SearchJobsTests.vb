@@ -195,6 +195,42 @@ Public Class SearchJobsTests
         End Try
     End Sub
 
+    ''' <summary>Mono took the first column's width of -1 as the step between the item columns of List view.</summary>
+    <Fact>
+    Public Sub LongListsStandInColumnsAndSearchScrollsToAFileRightOfTheView()
+        Dim files As Func(Of String, String) = Function(name) "2@" & String.Join(S & "0@", Enumerable.Range(10, 49).Select(Function(k) name & k & ".txt")) & S & "3@" & name & "59.txt" & S
+        Dim form As MainForm = Start("1`tree" & S & "2`sub" & S & files("f").Replace("f58.txt", "f58.txt" & T & "far note") & "3`sub2" & S & files("longname"))
+        Dim list As ListView = form.FileListView
+        ' The item beside the first one stands right of it, and the selected one is in the view.
+        Dim check As Action(Of String) =
+            Sub(selected)
+                Dim first As Drawing.Rectangle = list.Items(0).Bounds
+                Assert.InRange(list.Items.Cast(Of ListViewItem).First(Function(i) i.Index > 0 AndAlso i.Bounds.Y = first.Y).Bounds.X, first.Right, Integer.MaxValue)
+                Assert.Equal(selected, list.SelectedItems(0).Text)
+                Assert.True(list.ClientRectangle.Contains(list.SelectedItems(0).Bounds), list.SelectedItems(0).Bounds.ToString())
+            End Sub
+        Try
+            SelectNode(form.FolderTree2, form.FolderTree2.Nodes(0).Nodes(0))
+            check("f10.txt")
+            ' A name search lists the next folder with its matches selected, the first one scrolled in.
+            Dialog(Of SearchForm)(form.MenuItem182, Sub(sf)
+                sf.FileRadio.Checked = True
+                sf.SearchTextBox.Text = "name5"
+                sf.NextButton.PerformClick()
+            End Sub)
+            check("longname50.txt")
+            ' A file description found from the top selects its file.
+            Dialog(Of SearchForm)(form.MenuItem182, Sub(sf)
+                sf.DescriptionRadio.Checked = True
+                sf.SearchTextBox.Text = "far"
+                sf.SearchTopButton.PerformClick()
+            End Sub)
+            check("f58.txt")
+        Finally
+            Finish(form)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub SearchDialogKeepsOneTextPerModeAndChecksLikePatterns()
         Dim form As MainForm = Start(Data)

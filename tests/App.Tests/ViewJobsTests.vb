@@ -61,15 +61,12 @@ Public Class ViewJobsTests
                           End Sub)
     End Sub
 
-    ''' <summary>Builds root{sub2, sub1{b.txt}, a.txt, c1.txt … c&lt;files&gt;.txt} through 閉じてツリーの新規作成 and selects the root.</summary>
-    Private Shared Function MakeTree(ByVal form As MainForm, Optional ByVal files As Integer = 0) As String
+    ''' <summary>Builds root{sub2, sub1{b.txt}, a.txt} through 閉じてツリーの新規作成 and selects the root.</summary>
+    Private Shared Function MakeTree(ByVal form As MainForm) As String
         Dim root As String = Path.Combine(Path.GetTempPath(), "vj" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Directory.CreateDirectory(Path.Combine(root, "sub2"))
         Directory.CreateDirectory(Path.Combine(root, "sub1"))
         File.WriteAllText(Path.Combine(root, "a.txt"), "a")
-        For k As Integer = 1 To files
-            File.WriteAllText(Path.Combine(root, "c" & k & ".txt"), "c")
-        Next
         File.WriteAllText(Path.Combine(root, "sub1", "b.txt"), "b")
         Answer(Of NewTreeForm)(Sub() form.PrintPreviewItem.PerformClick(),
                                Sub(d)
@@ -284,22 +281,6 @@ Public Class ViewJobsTests
             form.FolderTree2.Focus() : Pump()
             Run(form.DuodenaryMenuItem)
             Assert.Equal(width, pane.DetailPanel.Width)
-        Finally
-            Close(form, root)
-        End Try
-    End Sub
-
-    ''' <summary>Mono took the first column's width of -1 as the step between the item columns of List view, which piled them up.</summary>
-    <Fact>
-    Public Sub LongListShowsItsColumnsSideBySide()
-        Dim form As MainForm = Start()
-        Dim root As String = Nothing
-        Try
-            root = MakeTree(form, 40)
-            Dim list As ListView = form.FileListView
-            Dim first As Drawing.Rectangle = list.Items(0).Bounds
-            Dim beside As ListViewItem = list.Items.Cast(Of ListViewItem).First(Function(i) i.Index > 0 AndAlso i.Bounds.Y = first.Y)
-            Assert.InRange(beside.Bounds.X, first.Right, Integer.MaxValue)
         Finally
             Close(form, root)
         End Try
