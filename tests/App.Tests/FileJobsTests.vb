@@ -336,11 +336,11 @@ Public Class FileJobsTests
             Dim title As String = ""
             Dim limit As Date = Date.Now.AddSeconds(40)
             Do While Date.Now < limit AndAlso title.Length = 0 AndAlso Not child.HasExited
-                Threading.Thread.Sleep(500)
+                Wait(500)
                 title = String.Join("|", WindowTitles().Where(Function(x) x.StartsWith("start.drb")))
             Loop
             Assert.Equal("start.drb - NorveRa [" & root & "]", title)
-            Threading.Thread.Sleep(2000)
+            Wait(2000)
             Assert.False(child.HasExited)
             body(child, dir, root)
         Finally
@@ -375,19 +375,27 @@ Public Class FileJobsTests
             End Sub)
     End Sub
 
+    ''' <summary>Waits, pumping messages: a child asks this process for the clipboard it may hold.</summary>
+    Private Shared Sub Wait(ByVal milliseconds As Integer)
+        Dim limit As Date = Date.Now.AddMilliseconds(milliseconds)
+        Do While Date.Now < limit
+            Pump()
+        Loop
+    End Sub
+
     ''' <summary>Runs xdotool on this display; keys reach a window only after it has the focus.</summary>
     Friend Shared Sub XDo(ByVal args As String)
         Using p As Process = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False})
             p.WaitForExit()
         End Using
-        Threading.Thread.Sleep(1000)
+        Wait(1000)
     End Sub
 
     ''' <summary>The command lines of the processes that parent started, once there are count of them (10 s at most).</summary>
     Private Shared Function WaitForChildren(ByVal parent As Process, ByVal count As Integer) As String()
         Dim limit As Date = Date.Now.AddSeconds(10)
         Do While ChildProcesses(parent.Id).Count < count AndAlso Date.Now < limit
-            Threading.Thread.Sleep(250)
+            Wait(250)
         Loop
         Return ChildProcesses(parent.Id).Values.ToArray()
     End Function
