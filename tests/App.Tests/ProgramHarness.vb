@@ -14,6 +14,9 @@ Friend Module ProgramHarness
 
     Friend Sub CloseProgram(ByVal form As MainForm)
         RemoveHandler Application.Idle, AddressOf Utilities.OnApplicationIdle
+        ' The idle handler polls the clipboard, and under Mono/X11 that poll can stall for minutes
+        ' while this process owns it: the next start finds it free.
+        Clipboard.Clear()
         form.Dispose()
         Pump()
     End Sub
