@@ -665,6 +665,16 @@ Module Utilities
 		list.Columns(0).Width = width
 	End Sub
 
+	Public Sub EnsureItemVisible(ByVal item As ListViewItem)
+		' Mono's ListView.EnsureVisible moves its scroll bar by the item's distance from the view
+		' without keeping it in the bar's range, and throws while the list is not laid out yet or
+		' has less room than one item. The item is then left where it is, as on .NET.
+		Try
+			item.EnsureVisible()
+		Catch ex As ArgumentOutOfRangeException
+		End Try
+	End Sub
+
 	Public Sub ClearNodeTags(ByVal node As TreeNode)
 		For Each child As TreeNode In node.Nodes
 			' Children with subnodes recurse, which clears their own tag. Leaves are cleared here.

@@ -793,7 +793,7 @@ Partial Public Class MainForm
         xtp_lpi.SelectedItems.Clear()
         xtp_lpi.Items(wall_command_line).Selected = True
         xtp_lpi.FocusedItem = xtp_lpi.Items(wall_command_line)
-        xtp_lpi.Items(wall_command_line).EnsureVisible()
+        EnsureItemVisible(xtp_lpi.Items(wall_command_line))
     End Sub
 
     Private Sub RestoreDefaultSelection()
@@ -867,7 +867,7 @@ Partial Public Class MainForm
             xtp_lpi.SelectedItems.Clear()
             xtp_lpi.Items(wall_command_line).Selected = True
             xtp_lpi.FocusedItem = xtp_lpi.Items(wall_command_line)
-            xtp_lpi.Items(wall_command_line).EnsureVisible()
+            EnsureItemVisible(xtp_lpi.Items(wall_command_line))
         End If
     End Sub
 

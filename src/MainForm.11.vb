@@ -276,7 +276,7 @@ Fnds:
                     nFls = aprItms(0)
                 End If
             End If
-            TreeSearchEngine.ItemList.Items(nFls).EnsureVisible()
+            EnsureItemVisible(TreeSearchEngine.ItemList.Items(nFls))
             TreeSearchEngine.ItemList.Items.Item(nFls).Focused = True
         Else
             TreeSearchEngine.FolderTree.Select()
@@ -300,7 +300,7 @@ Fnds:
             TreeSearchEngine.ItemList.Items(nFnd).Selected = True
             TreeSearchEngine.ItemList.Items(nFnd).Focused = True
             TreeSearchEngine.ItemList.Select()
-            TreeSearchEngine.ItemList.Items(nFnd).EnsureVisible()
+            EnsureItemVisible(TreeSearchEngine.ItemList.Items(nFnd))
         Else
             TreeSearchEngine.FolderTree.Select()
         End If

@@ -173,7 +173,7 @@ Partial Public Class MainForm
         ' st is the index of the first new entry: the old folder count for folders, or the old
         ' item count for files. The n new entries follow it.
         TreeSearchEngine.ItemList.FocusedItem = TreeSearchEngine.ItemList.Items(st)
-        TreeSearchEngine.ItemList.Items(st).EnsureVisible()
+        EnsureItemVisible(TreeSearchEngine.ItemList.Items(st))
         Dim enst As Integer = st + n - 1
         For i As Integer = st To enst
             TreeSearchEngine.ItemList.Items(i).Selected = True
@@ -321,7 +321,7 @@ Partial Public Class MainForm
             TreeSearchEngine.ItemList.SelectedItems.Clear()
             TreeSearchEngine.ItemList.Items(ex).Selected = True
             TreeSearchEngine.ItemList.FocusedItem = TreeSearchEngine.ItemList.Items(ex)
-            TreeSearchEngine.ItemList.Items(ex).EnsureVisible()
+            EnsureItemVisible(TreeSearchEngine.ItemList.Items(ex))
         End If
 
     End Function
@@ -418,7 +418,7 @@ Partial Public Class MainForm
             '選択項目セット
             TreeSearchEngine.ItemList.SelectedItems.Clear()
             TreeSearchEngine.ItemList.FocusedItem = TreeSearchEngine.ItemList.Items(sel)
-            TreeSearchEngine.ItemList.Items(sel).EnsureVisible()
+            EnsureItemVisible(TreeSearchEngine.ItemList.Items(sel))
             TreeSearchEngine.ItemList.Items(sel).Selected = True
 
             TreeSearchEngine.FolderTree.SelectedNode.Expand()

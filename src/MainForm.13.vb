@@ -641,7 +641,7 @@ Partial Public Class MainForm
             With TreeSearchEngine.ItemList.Items(tnNode.Index)
                 .Selected = True
                 .Focused = True
-                .EnsureVisible()
+                EnsureItemVisible(TreeSearchEngine.ItemList.Items(tnNode.Index))
             End With
         Else
             If tnNode Is Nothing Then
@@ -662,7 +662,7 @@ Partial Public Class MainForm
                     With TreeSearchEngine.ItemList.Items(tnNode.Index)
                         .Selected = True
                         .Focused = True
-                        .EnsureVisible()
+                        EnsureItemVisible(TreeSearchEngine.ItemList.Items(tnNode.Index))
                     End With
                 Else
                     If tnNode.Text.Chars(1) = ":"c Then

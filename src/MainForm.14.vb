@@ -74,7 +74,7 @@ Partial Public Class MainForm
             Next index
             If .SelectedItems.Count > 0 Then
                 .SelectedItems(0).Focused = True
-                .EnsureVisible(.SelectedItems(0).Index)
+                EnsureItemVisible(.Items(.SelectedItems(0).Index))
                 .Select()
             Else
                 MsgBox("現在のツリー側フォルダに登録されたすべてのサブフォルダは実在しています", MsgBoxStyle.OkOnly, "実在しないサブフォルダの確認")
@@ -121,7 +121,7 @@ Partial Public Class MainForm
             Next index
             If .SelectedItems.Count > 0 Then
                 .SelectedItems(0).Focused = True
-                .EnsureVisible(.SelectedItems(0).Index)
+                EnsureItemVisible(.Items(.SelectedItems(0).Index))
                 .Select()
             Else
                 MsgBox("現在のツリー側フォルダに登録されたすべてのファイルは実在しています", MsgBoxStyle.OkOnly, "実在しないファイルの確認")

@@ -755,7 +755,7 @@ Partial Public Class MainForm
 		' Each For loop leaves index one past its end, at most itemCount, so every branch resets
 		' it. Files-only commands use folderCount, which the state check keeps below itemCount.
 		list.Items(index).Focused = True
-		list.Items(index).EnsureVisible()
+		EnsureItemVisible(list.Items(index))
 
 	End Sub
 

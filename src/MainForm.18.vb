@@ -848,13 +848,13 @@ SelectExisting:
 
         End If
 
+        list.EndUpdate()
+
         If list.SelectedItems.Count > 0 Then
-            list.SelectedItems.Item(0).EnsureVisible()
+            EnsureItemVisible(list.SelectedItems.Item(0))
             list.SelectedItems.Item(0).Focused = True
             list.Select()
         End If
-
-        list.EndUpdate()
 
         list = Nothing
         ' Names and counts are cleared after use, so they must be set again before the next call.

@@ -485,7 +485,7 @@ Partial Public Class MainForm
 
         If TreeSearchEngine.ItemList.SelectedItems.Count >= 1 Then
             TreeSearchEngine.ItemList.FocusedItem = TreeSearchEngine.ItemList.SelectedItems.Item(0)
-            TreeSearchEngine.ItemList.EnsureVisible(TreeSearchEngine.ItemList.SelectedIndices(0)) '範囲内にする
+            EnsureItemVisible(TreeSearchEngine.ItemList.Items(TreeSearchEngine.ItemList.SelectedIndices(0))) '範囲内にする
 
             If chn = 3 Then TreeSearchEngine.DetailBox.Select()
             If chn = 3 Then TreeSearchEngine.PushHistory(entry)
@@ -683,7 +683,7 @@ Eme:
 
             FillListView(anm)
             view.EndUpdate()
-            view.EnsureVisible(anm) '可視範囲内に
+            EnsureItemVisible(view.Items(anm)) '可視範囲内に
 
             If Me.ViewMode = 2 Then
                 If PendingItemIndex >= 0 AndAlso PendingItemIndex < TreeSearchEngine.ItemList.Items.Count Then
@@ -706,7 +706,7 @@ Eme:
             FillListView(anm)
             view.EndUpdate()
 
-            view.EnsureVisible(anm) '可視範囲内に
+            EnsureItemVisible(view.Items(anm)) '可視範囲内に
 
             MainTabs.SelectedIndex = jmp
         End If

@@ -805,9 +805,9 @@ EndOfMerging:
 		
 		'スクロール
 		If Not TreeSearchEngine.ItemList.FocusedItem Is Nothing Then
-			TreeSearchEngine.ItemList.EnsureVisible(TreeSearchEngine.ItemList.FocusedItem.Index)
+			EnsureItemVisible(TreeSearchEngine.ItemList.Items(TreeSearchEngine.ItemList.FocusedItem.Index))
 		ElseIf TreeSearchEngine.ItemList.SelectedItems.Count >= 1 Then
-			TreeSearchEngine.ItemList.EnsureVisible(TreeSearchEngine.ItemList.SelectedIndices(0))
+			EnsureItemVisible(TreeSearchEngine.ItemList.Items(TreeSearchEngine.ItemList.SelectedIndices(0)))
 		End If
 	End Sub
 	

@@ -137,7 +137,7 @@ Partial Public Class MainForm
                 Next
                 If FocusIndex < 0 Then FocusIndex = SelectedIdx(0)
                 TreeSearchEngine.ItemList.Items(FocusIndex).Focused = True
-                TreeSearchEngine.ItemList.Items(FocusIndex).EnsureVisible()
+                EnsureItemVisible(TreeSearchEngine.ItemList.Items(FocusIndex))
         End Select
 
     End Sub

@@ -168,7 +168,7 @@ Partial Public Class MainForm
             ElseIf c Is TreeSearchEngine.ItemList Then
                 UpdateListMenuState(TreeSearchEngine.ItemList)
                 If TreeSearchEngine.ItemList.FocusedItem IsNot Nothing Then
-                    TreeSearchEngine.ItemList.FocusedItem.EnsureVisible()
+                    EnsureItemVisible(TreeSearchEngine.ItemList.FocusedItem)
                     ItemContextMenu.Show(TreeSearchEngine.ItemList, New Point(TreeSearchEngine.ItemList.FocusedItem.Position.X + 50, _
                         TreeSearchEngine.ItemList.FocusedItem.Position.Y + 10))
                 Else

@@ -833,7 +833,7 @@ Partial Public Class MainForm
             With TreeSearchEngine.ItemList.Items(index)
                 .Selected = True
                 .Focused = True
-                .EnsureVisible()
+                EnsureItemVisible(TreeSearchEngine.ItemList.Items(index))
             End With
             Return
         End If

@@ -102,10 +102,10 @@ Partial Public Class MainForm
     Private Sub EnsureListItemVisible()
 
         If TreeSearchEngine.ItemList.SelectedItems.Count > 0 Then
-            TreeSearchEngine.ItemList.SelectedItems.Item(0).EnsureVisible()
+            EnsureItemVisible(TreeSearchEngine.ItemList.SelectedItems.Item(0))
         Else
             If TreeSearchEngine.ItemList.FocusedItem IsNot Nothing Then
-                TreeSearchEngine.ItemList.EnsureVisible(TreeSearchEngine.ItemList.FocusedItem.Index)
+                EnsureItemVisible(TreeSearchEngine.ItemList.Items(TreeSearchEngine.ItemList.FocusedItem.Index))
             End If
         End If
 

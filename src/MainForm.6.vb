@@ -354,7 +354,7 @@ Partial Public Class MainForm
                 If selectIndex > 0 Then
                     list.EndUpdate()
                     FitListColumn(list)
-                    list.EnsureVisible(selectIndex)
+                    EnsureItemVisible(list.Items(selectIndex))
                 End If
             Else
                 ' An empty folder leaves nothing to edit, so the detail box is cleared and

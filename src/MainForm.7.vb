@@ -637,7 +637,7 @@ Partial Public Class MainForm
         TreeSearchEngine.ItemList.SelectedItems.Clear()                                             '前の選択項目を選択解除
         TreeSearchEngine.ItemList.Items(i_SecondLast).Selected = True
         TreeSearchEngine.ItemList.FocusedItem = TreeSearchEngine.ItemList.Items(i_SecondLast)
-        TreeSearchEngine.ItemList.Items(i_SecondLast).EnsureVisible()
+        EnsureItemVisible(TreeSearchEngine.ItemList.Items(i_SecondLast))
 
     End Sub
 
@@ -694,7 +694,7 @@ Partial Public Class MainForm
             If b_PagesFolderNode Then TreeSearchEngine.ContentBox.Select()
 
             TreeSearchEngine.FolderTree.SelectedNode.EnsureVisible()
-            If TreeSearchEngine.ItemList.SelectedItems.Count > 0 Then TreeSearchEngine.ItemList.SelectedItems(0).EnsureVisible()
+            If TreeSearchEngine.ItemList.SelectedItems.Count > 0 Then EnsureItemVisible(TreeSearchEngine.ItemList.SelectedItems(0))
         End If
     End Sub
 
@@ -770,7 +770,7 @@ Partial Public Class MainForm
         lv_ListView.Items(i_ListItemIndex).Selected = False
         lv_ListView.Items(i_SwapIndex).Selected = True
         lv_ListView.Items(i_SwapIndex).Focused = True
-        lv_ListView.EnsureVisible(i_SwapIndex)
+        EnsureItemVisible(lv_ListView.Items(i_SwapIndex))
         Me._currentOffsets(TreeSearchEngine.ActivePageIndex) = 0
 
         If Me.ViewMode <= -8 Then Me.ViewMode += 10 : Me.PendingItemIndex = i_SwapIndex
@@ -923,7 +923,7 @@ Partial Public Class MainForm
         lv_ListView.Items(i_SelectedIndex).Selected = False
         lv_ListView.Items(i_ItemLocation).Selected = True
         lv_ListView.Items(i_ItemLocation).Focused = True
-        lv_ListView.EnsureVisible(i_ItemLocation)
+        EnsureItemVisible(lv_ListView.Items(i_ItemLocation))
         Me._currentOffsets(TreeSearchEngine.ActivePageIndex) = 0
 
         If Me.ViewMode <= -8 Then Me.ViewMode += 10 : Me.PendingItemIndex = i_ItemLocation

@@ -207,7 +207,7 @@ Partial Public Class MainForm
                 Next
 
                 If work_count >= 1 Then
-                    .SelectedItems(0).EnsureVisible()
+                    EnsureItemVisible(.SelectedItems(0))
                 Else
                     .SelectedItems.Clear()
                     Utilities.ShowInfo("現在のリスト(説明) : 現在のリスト内で検出データはありません")
@@ -655,7 +655,7 @@ LABEL_SEARCH_TREE_NODE:
                 .SelectedItems.Clear()
                 .Items(node_index).Selected = True
                 .EndUpdate()
-                .EnsureVisible(node_index)
+                EnsureItemVisible(.Items(node_index))
             End With
 
         Else
@@ -731,7 +731,7 @@ LABEL_SEARCH_TREE_NODE:
                 .SelectedItems.Clear()
                 .Items(node_index).Selected = True
                 .EndUpdate()
-                .EnsureVisible(node_index)
+                EnsureItemVisible(.Items(node_index))
             End With
 
             ' 選択状態を作りたくないためSelectionLengthには0を設定

@@ -750,7 +750,7 @@ Lbl_Get_Cur_Page_Edt_Info:
 
         If (lview.SelectedItems.Count > 0) Then
 
-            lview.SelectedItems(0).EnsureVisible()
+            EnsureItemVisible(lview.SelectedItems(0))
         End If
 
         Return 1
@@ -1153,7 +1153,7 @@ Lbl_Get_Cur_Page_Edt_Info:
 
                         If (ItemList.SelectedItems.Count > 0) Then
 
-                            ItemList.SelectedItems(0).EnsureVisible()
+                            EnsureItemVisible(ItemList.SelectedItems(0))
                             ItemList.SelectedItems(0).Focused = True
                         End If
                     Else
@@ -4423,7 +4423,7 @@ Lbl_Next_Pos_Not_Found:
                                 tmp_item.Selected = True
 
                                 tmp_item.Focused = True
-                                tmp_item.EnsureVisible()
+                                EnsureItemVisible(tmp_item)
 
                                 found = 1
                                 Exit For

@@ -231,6 +231,25 @@ Public Class SearchJobsTests
         End Try
     End Sub
 
+    ''' <summary>Mono's EnsureVisible throws for a Details-view list with less room than one row.</summary>
+    <Fact>
+    Public Sub DetailsListShorterThanOneRowKeepsItsRememberedLastItem()
+        Dim form As MainForm = Start("1`tree" & S & "2`sub" & S & "2@" & String.Join(S & "0@", Enumerable.Range(10, 39).Select(Function(k) "f" & k & ".txt")) & S & "3@f49.txt" & S & "3`sub2" & S & "1@x.txt" & S)
+        Dim tv As TreeView = form.FolderTree2, list As ListView = form.FileListView
+        Try
+            SelectNode(tv, tv.Nodes(0).Nodes(0))
+            Click(form.MenuItem272)
+            SelectItem(list, 39)
+            SelectNode(tv, tv.Nodes(0).Nodes(1))
+            form.Size = New Drawing.Size(450, 200) : Idle()
+            Assert.InRange(list.ClientSize.Height, 0, list.Items(0).Bounds.Height * 2)
+            SelectNode(tv, tv.Nodes(0).Nodes(0))
+            Assert.Equal("f49.txt", list.SelectedItems(0).Text)
+        Finally
+            Finish(form)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub SearchDialogKeepsOneTextPerModeAndChecksLikePatterns()
         Dim form As MainForm = Start(Data)
@@ -448,7 +467,7 @@ Public Class SearchJobsTests
 
     <Fact>
     Public Sub FullPathOnADescriptionLineJumpsOrOpensAndTheHistoryReturns()
-        Dim form As MainForm = Start(Data)
+        Dim form As MainForm = Start(Data.Replace("1Cb1.log", "2Cb1.log" & S & String.Concat(Enumerable.Range(10, 39).Select(Function(k) "0@z" & k & ".txt" & S)) & "3@z49.txt"))
         Dim tv As TreeView = form.FolderTree2, box As TextBox = form.SearchTextBox
         Try
             ' Lines that end in LF alone are read too; only the caret's line is read.
@@ -466,6 +485,14 @@ Public Class SearchJobsTests
             Click(form.MenuItem122)
             Assert.Equal("beta", tv.SelectedNode.Text)
             Assert.Single(_messages)
+
+            ' A file far down beta's list is selected and scrolled into view.
+            SelectNode(tv, tv.Nodes(0).Nodes(0))
+            box.Text = Path.Combine(_folder, "tree", "beta", "z49.txt") : box.Select() : Idle()
+            Click(form.ZoomInMenuItem)
+            Dim list As ListView = form.FileListView
+            Assert.Equal({"beta", "z49.txt"}, {tv.SelectedNode.Text, list.SelectedItems(0).Text})
+            Assert.True(list.ClientRectangle.Contains(list.SelectedItems(0).Bounds), list.SelectedItems(0).Bounds.ToString())
         Finally
             Finish(form)
         End Try
