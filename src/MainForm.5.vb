@@ -443,9 +443,12 @@ Partial Public Class MainForm
         ' Mono hands the strips the sizes of these moves later, from the message queue; they are
         ' taken first, so that the heights set here are the last.
         Application.DoEvents()
-        SecondToolStrip.Height = rowHeight
-        MainToolStrip.Height = rowHeight
+        ' Each height lays the row out again, and a strip resized away from its place in the row is
+        ' left where it was; so the heights go from the row's first strip on, each strip moved to its
+        ' place by the one before.
         MainToolStrip2.Height = rowHeight
+        MainToolStrip.Height = rowHeight
+        SecondToolStrip.Height = rowHeight
         SecondToolStrip.Visible = True
         MainToolStrip.Visible = True
         MainToolStrip2.Visible = True

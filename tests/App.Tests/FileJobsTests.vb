@@ -434,10 +434,11 @@ Public Class FileJobsTests
         Return titles
     End Function
 
-    ''' <summary>The sizes of all X windows inside the top-level window whose name starts with title.</summary>
-    Friend Shared Function WindowSizes(ByVal title As String) As List(Of Size)
-        Dim sizes As New List(Of Size)
+    ''' <summary>The parents and bounds of the shown X windows inside the top-level window whose name starts with title.</summary>
+    Friend Shared Function WindowBounds(ByVal title As String) As List(Of (Parent As IntPtr, Bounds As Rectangle))
+        Dim bounds As New List(Of (Parent As IntPtr, Bounds As Rectangle))
         Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+        Dim attributes As IntPtr = Marshal.AllocHGlobal(256)
         Dim walk As Action(Of IntPtr, Boolean) =
             Sub(w, inside)
                 Dim root, parent, children, name As IntPtr, count, x, y, width, height, border, depth As Integer
@@ -445,19 +446,23 @@ Public Class FileJobsTests
                     inside = inside OrElse Marshal.PtrToStringAnsi(name).StartsWith(title)
                     XFree(name)
                 End If
-                If inside AndAlso XGetGeometry(display, w, root, x, y, width, height, border, depth) <> 0 Then sizes.Add(New Size(width, height))
                 If XQueryTree(display, w, root, parent, children, count) = 0 Then Return
+                ' map_state (offset 92 of XWindowAttributes) is 2 for a window that is shown.
+                If inside AndAlso XGetGeometry(display, w, root, x, y, width, height, border, depth) <> 0 AndAlso
+                    XGetWindowAttributes(display, w, attributes) <> 0 AndAlso Marshal.ReadInt32(attributes, 92) = 2 Then bounds.Add((parent, New Rectangle(x, y, width, height)))
                 For i As Integer = 0 To count - 1
                     walk(Marshal.ReadIntPtr(children, i * IntPtr.Size), inside)
                 Next
                 If children <> IntPtr.Zero Then XFree(children)
             End Sub
         walk(XDefaultRootWindow(display), False)
+        Marshal.FreeHGlobal(attributes)
         XCloseDisplay(display)
-        Return sizes
+        Return bounds
     End Function
 
     Private Declare Function XGetGeometry Lib "libX11.so.6" (ByVal display As IntPtr, ByVal w As IntPtr, ByRef root As IntPtr, ByRef x As Integer, ByRef y As Integer, ByRef width As Integer, ByRef height As Integer, ByRef border As Integer, ByRef depth As Integer) As Integer
+    Private Declare Function XGetWindowAttributes Lib "libX11.so.6" (ByVal display As IntPtr, ByVal w As IntPtr, ByVal attributes As IntPtr) As Integer
     Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
     Private Declare Function XDefaultRootWindow Lib "libX11.so.6" (ByVal display As IntPtr) As IntPtr
     Private Declare Function XQueryTree Lib "libX11.so.6" (ByVal display As IntPtr, ByVal w As IntPtr, ByRef root As IntPtr, ByRef parent As IntPtr, ByRef children As IntPtr, ByRef count As Integer) As Integer

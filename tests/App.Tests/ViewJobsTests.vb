@@ -400,13 +400,17 @@ Public Class ViewJobsTests
         Finally
             Close(form)
         End Try
-        ' The same items through their shortcut keys, pressed on a program of its own (300 px high):
-        ' no strip inside its window is taller than the window.
+        ' The same items through their shortcut keys and the menu, pressed on a program of its own
+        ' (300 px high): no window inside it is taller than it, and no two in one parent overlap.
         FileJobsTests.WithChild(
             Sub(child, dir, root)
-                For Each keys As String In {"ctrl+F9", "ctrl+shift+F9"}
+                ' Menu keys reach the menu after a click into the window (here its status bar).
+                FileJobsTests.XDo("search --name ^start.drb mousemove --window %1 100 290 click 1")
+                For Each keys As String In {"ctrl+F9", "ctrl+shift+F9", "alt+v b r", "alt+v b t"}
                     FileJobsTests.XDo("search --name ^start.drb windowfocus key " & keys)
-                    Assert.All(FileJobsTests.WindowSizes("start.drb"), Sub(z) Assert.InRange(z.Height, 1, 300))
+                    Dim windows = FileJobsTests.WindowBounds("start.drb")
+                    Assert.All(windows, Sub(w) Assert.InRange(w.Bounds.Height, 1, 300))
+                    Assert.Empty(windows.SelectMany(Function(a, i) windows.Skip(i + 1).Where(Function(b) b.Parent = a.Parent AndAlso b.Bounds.IntersectsWith(a.Bounds))))
                 Next
             End Sub)
     End Sub
