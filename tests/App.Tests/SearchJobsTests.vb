@@ -143,6 +143,11 @@ Public Class SearchJobsTests
         Return names.Where(Function(n) NorveRaFormat.DataText.Contains(n)).ToArray()
     End Function
 
+    ''' <summary>Files name10.txt to name59.txt, as the items of one folder.</summary>
+    Private Shared Function FolderFiles(ByVal name As String) As String
+        Return "2@" & String.Join(S & "0@", Enumerable.Range(10, 49).Select(Function(k) name & k & ".txt")) & S & "3@" & name & "59.txt" & S
+    End Function
+
     Private Shared Sub SelectItem(ByVal lv As ListView, ByVal index As Integer)
         lv.Select()
         lv.SelectedItems.Clear()
@@ -198,8 +203,7 @@ Public Class SearchJobsTests
     ''' <summary>Mono took the first column's width of -1 as the step between the item columns of List view.</summary>
     <Fact>
     Public Sub LongListsStandInColumnsAndSearchScrollsToAFileRightOfTheView()
-        Dim files As Func(Of String, String) = Function(name) "2@" & String.Join(S & "0@", Enumerable.Range(10, 49).Select(Function(k) name & k & ".txt")) & S & "3@" & name & "59.txt" & S
-        Dim form As MainForm = Start("1`tree" & S & "2`sub" & S & files("f").Replace("f58.txt", "f58.txt" & T & "far note") & "3`sub2" & S & files("longname"))
+        Dim form As MainForm = Start("1`tree" & S & "2`sub" & S & FolderFiles("f").Replace("f58.txt", "f58.txt" & T & "far note") & "3`sub2" & S & FolderFiles("longname"))
         Dim list As ListView = form.FileListView
         ' The item beside the first one stands right of it, and the selected one is in the view.
         Dim check As Action(Of String) =
@@ -234,17 +238,17 @@ Public Class SearchJobsTests
     ''' <summary>Mono's EnsureVisible throws for a Details-view list with less room than one row.</summary>
     <Fact>
     Public Sub DetailsListShorterThanOneRowKeepsItsRememberedLastItem()
-        Dim form As MainForm = Start("1`tree" & S & "2`sub" & S & "2@" & String.Join(S & "0@", Enumerable.Range(10, 39).Select(Function(k) "f" & k & ".txt")) & S & "3@f49.txt" & S & "3`sub2" & S & "1@x.txt" & S)
+        Dim form As MainForm = Start("1`tree" & S & "2`sub" & S & FolderFiles("f") & "3`sub2" & S & "1@x.txt" & S)
         Dim tv As TreeView = form.FolderTree2, list As ListView = form.FileListView
         Try
             SelectNode(tv, tv.Nodes(0).Nodes(0))
             Click(form.MenuItem272)
-            SelectItem(list, 39)
+            SelectItem(list, 49)
             SelectNode(tv, tv.Nodes(0).Nodes(1))
             form.Size = New Drawing.Size(450, 200) : Idle()
             Assert.InRange(list.ClientSize.Height, 0, list.Items(0).Bounds.Height * 2)
             SelectNode(tv, tv.Nodes(0).Nodes(0))
-            Assert.Equal("f49.txt", list.SelectedItems(0).Text)
+            Assert.Equal("f59.txt", list.SelectedItems(0).Text)
         Finally
             Finish(form)
         End Try
