@@ -134,11 +134,11 @@ Public Class PaneLayout
 
 	Public Sub RecalculateLayout()
 		Dim form As MainForm = Workspace
-		If PaneLayout.LastSize.Width = SideSplitter.Width Then
+		If PaneLayout.LastSize.Width <= SideSplitter.Width Then
 		Else
 			' Scales the panel in proportion to the usable width. For example, width 300, old
 			' width 600, new width 1000 and splitter 4 give 300 * 996 / 596, about 501. The
-			' equality check keeps the divisor from being zero.
+			' check above keeps the divisor from being zero or negative.
 			DetailPanel.Width = CInt(CDbl(DetailPanel.Width) * CDbl(PaneLayout.ClientSize.Width - SideSplitter.Width) / (PaneLayout.LastSize.Width - SideSplitter.Width))
 		End If
 		If PaneLayout.ClientSize.Width - SideSplitter.Width < DetailPanel.Width Then
