@@ -91,7 +91,7 @@ Partial Class FolderRebuildDialog
         Me.SortButton.Name = "btnSort"
         Me.SortButton.Size = New System.Drawing.Size(96, 22)
         Me.SortButton.TabIndex = 36
-        Me.SortButton.Text = "整列(&N)"
+        Me.SortButton.Text = "整列(&S)"
         Me.SortButton.UseVisualStyleBackColor = False
         'ResetButton
         Me.ResetButton.BackColor = System.Drawing.Color.FromArgb(CType(CType(250, Byte), Integer), CType(CType(250, Byte), Integer), CType(CType(128, Byte), Integer))
