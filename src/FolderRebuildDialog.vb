@@ -472,7 +472,11 @@ Public Class FolderRebuildDialog
             Utilities.Workspace.IconList.Draw(e.Graphics, e.Bounds.X + 1, e.Bounds.Y + 1, LtrbfIq(DrawItemN))
         End If
         ' The red stroke marks entries whose LtrbfTA has bit 0 clear.
-        If ((LtrbfTA(DrawItemN) And 1) = 0) Then e.Graphics.DrawLine(New Pen(Color.Red, 2), 17, e.Bounds.Y, 10, e.Bounds.Y + 17)
+        If ((LtrbfTA(DrawItemN) And 1) = 0) Then
+            Using redPen As New Pen(Color.Red, 2)
+                e.Graphics.DrawLine(redPen, 17, e.Bounds.Y, 10, e.Bounds.Y + 17)
+            End Using
+        End If
         e.Graphics.DrawString(LtrbfN(DrawItemN), e.Font, bshDraw, e.Bounds.X + 20, e.Bounds.Y + 3)
     End Sub
 
