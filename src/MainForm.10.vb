@@ -199,6 +199,8 @@ Partial Public Class MainForm
                 TreeSearchEngine.ItemList.Items(PendingItemIndex).Focused = True
                 i_item = TreeSearchEngine.ItemList.Items(PendingItemIndex)
                 i_item.ImageIndex += 1
+            Else
+                PendingItemIndex = -1
             End If
         End If
 

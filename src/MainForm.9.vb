@@ -821,7 +821,7 @@ LABEL_SEARCH_TREE_NODE:
 
         Else
             ActivateListItem(-1)
-            TreeSearchEngine.ItemList.Items(PendingItemIndex).ImageIndex = _layoutRow + 1
+            If PendingItemIndex >= 0 Then TreeSearchEngine.ItemList.Items(PendingItemIndex).ImageIndex = _layoutRow + 1
 
             FocusListItemHandler(Nothing, Nothing)
             FocusListItemHandler(Nothing, Nothing)
