@@ -249,10 +249,10 @@ Partial Public Class MainForm
 		' drives and only a selected folder row is opened. Any other mode acts on whichever of the
 		' two has focus.
 		If mode = 1 Then
-			If TreeSearchEngine.FolderTree.SelectedNode.Parent Is Nothing Then Exit Sub
+			If TreeSearchEngine.FolderTree.SelectedNode Is Nothing OrElse TreeSearchEngine.FolderTree.SelectedNode.Parent Is Nothing Then Exit Sub
 			TreeSearchEngine.FolderTree.Select()
 		ElseIf mode = 2 Then
-			If TreeSearchEngine.ItemList.SelectedIndices(0) >= CInt(TreeSearchEngine.ItemList.Tag) Then Exit Sub
+			If TreeSearchEngine.ItemList.SelectedIndices.Count = 0 OrElse TreeSearchEngine.ItemList.SelectedIndices(0) >= CInt(TreeSearchEngine.ItemList.Tag) Then Exit Sub
 			TreeSearchEngine.ItemList.Select()
 		End If
 
