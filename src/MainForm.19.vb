@@ -449,7 +449,7 @@ Partial Public Class MainForm
 
         Dim text As StringBuilder, index As Integer, fullName As String = ""
         text = New StringBuilder()
-        Dim basePath As String = ParentFolderPath & NorveRaFormat.DirectorySeparator
+        Dim basePath As String = If(ParentFolderPath.EndsWith(NorveRaFormat.DirectorySeparator), ParentFolderPath, ParentFolderPath & NorveRaFormat.DirectorySeparator)
 
         For index = 0 To IsFolderSelected - 1
             fullName = basePath & _folderNames(index)
