@@ -415,7 +415,10 @@ ParseTarget:
             TreeSearchEngine.PrepareWindowFocus(1)
             work = WindowApi.StartProcess(linkText, "", "")
             StartPolling()
-            If work <= 32 Then Return 0
+            If work <= 32 Then
+              TreeSearchEngine.PendingActivation = 0
+              Utilities.ShowErrorTitled(linkText & vbCrLf & "を開くまたは実行することができませんでした。", title)
+            End If
             Return 0
           End If
         End If

@@ -3370,6 +3370,10 @@ Lbl_next2:
 
                     line_no = WindowApi.StartProcess(s, "", "")
                     Utilities.Workspace.StartPolling()
+                    If line_no <= 32 Then
+                        PendingActivation = 0
+                        Utilities.ShowErrorTitled(s & ChrW(13) & ChrW(10) & "を開くまたは実行することができませんでした。", s2name)
+                    End If
 
                     Exit Sub
                 Else
