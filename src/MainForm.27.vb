@@ -150,7 +150,7 @@ Partial Public Class MainForm
         If canOpen = True Then
             ' Index at or beyond the ItemList.Tag count is a file item, which disables this
             ' command.
-            If (isListFocused OrElse Me.ViewMode = 2) AndAlso TreeSearchEngine.ItemList.SelectedIndices(0) >= DirectCast(TreeSearchEngine.ItemList.Tag, Integer) Then
+            If (isListFocused OrElse Me.ViewMode = 2) AndAlso TreeSearchEngine.ItemList.SelectedIndices.Count > 0 AndAlso TreeSearchEngine.ItemList.SelectedIndices(0) >= DirectCast(TreeSearchEngine.ItemList.Tag, Integer) Then
                 canOpen = False
             End If
         End If
@@ -541,7 +541,9 @@ Partial Public Class MainForm
     Public Sub UpdateImeStatusColor()
         ' An open status of 0 means the IME is closed (pale yellow). Any other value shows
         ' yellow-green.
-        Dim openStatus As Integer = ImmGetOpenStatus(ImmGetContext(SearchTextBox.Handle))
+        Dim imeContext As IntPtr = ImmGetContext(SearchTextBox.Handle)
+        Dim openStatus As Integer = ImmGetOpenStatus(imeContext)
+        ImmReleaseContext(SearchTextBox.Handle, imeContext)
         If openStatus = 0 Then
             StatusStrip.BackColor = Color.FromArgb(255, 255, 128)
         Else

@@ -666,6 +666,10 @@ Partial Public Class MainForm
   ''' </summary>
   Private Declare Function ImmGetOpenStatus Lib "imm32.dll" (ByVal hIMC As IntPtr) As Integer
   ''' <summary>
+  ''' Every context that ImmGetContext returns is given back here.
+  ''' </summary>
+  Private Declare Function ImmReleaseContext Lib "imm32.dll" (ByVal hWnd As IntPtr, ByVal hIMC As IntPtr) As Integer
+  ''' <summary>
   ''' Passing fOpen = 0 closes the IME; the return value is nonzero on success. DLL names are
   ''' matched case-insensitively, so "imm32.dll" and "Imm32.dll" load the same module.
   ''' </summary>

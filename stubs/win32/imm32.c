@@ -6,3 +6,5 @@
 intptr_t ImmGetContext(intptr_t hwnd) { return 0; }
 
 int ImmGetOpenStatus(intptr_t input_context) { return 0; }
+
+int ImmReleaseContext(intptr_t hwnd, intptr_t input_context) { return 1; }
