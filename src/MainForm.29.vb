@@ -756,7 +756,7 @@ Partial Public Class MainForm
                     ' "<00x" gives two. Text handled by "<=" above is cleared, so it never reaches
                     ' this check.
                     If iphax.Length >= 2 AndAlso _
-                        iphax(0) = "<"c Then
+                        iphax(0) = "<"c AndAlso iphax(1) = "0"c Then
                         wanc = iphax(1)
                         If wanc = "0"c Then
 
