@@ -96,12 +96,14 @@ Do
  If cls.Text.Length > 0 Then
 
   If _keyIndex = 1 Then
+       If WindowApi.IsWindowVisible(nwin1) Then txtB = " 可視" Else txtB = " 不可視"
        If WindowApi.GetWindowInfo(nwin1, PE) <> 0 Then
-        If WindowApi.IsWindowVisible(nwin1) Then txtB = " 可視" Else txtB = " 不可視"
 
         txtB &= " 位置(" & PE.WindowLeft.ToString & "," & PE.WindowTop.ToString & ")"
         txtB &= " 相対位置(" & (PE.WindowLeft - r1.ClientLeft).ToString & "," & (PE.WindowTop - r1.ClientTop).ToString & ")"
         txtB &= " サイズ(" & (PE.WindowRight - PE.WindowLeft).ToString & "," & (PE.WindowBottom - PE.WindowTop).ToString & ")"
+       Else
+        PE = New WindowApi.WindowInfo : PE.Size = Marshal.SizeOf(PE)
        End If
        ' Clamp before formatting, because "X3" on a negative Integer gives eight hex digits and
        ' breaks the fixed three-digit layout; e.g. top 16, left 255 gives "0100FF".
@@ -201,7 +203,7 @@ For nMax = 0 To A.Count \ 3 - 1
              PE = New WindowApi.WindowInfo : PE.Size = Marshal.SizeOf(PE) 'Size にセットしないとぜんぶ０返し
              EnumerateChildWindows(nwini, 1, PE)
              ' The result has the form "page title || address".
-             _copiedUrls = ti.Substring(0, ti.Length - title.Length) & " || " & _copiedUrls
+             If _copiedUrls.Length > 0 Then _copiedUrls = ti.Substring(0, ti.Length - title.Length) & " || " & _copiedUrls
              Exit For
           End If
        End If
