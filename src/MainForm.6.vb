@@ -776,7 +776,10 @@ Partial Public Class MainForm
             ' "概略なし".
             lineEnd = box.Text.IndexOf(vbCr)
             If lineEnd = -1 Then
-                lineEnd = textLength
+                lineEnd = box.Text.IndexOf(vbLf)
+                If lineEnd = -1 Then
+                    lineEnd = textLength
+                End If
             End If
             If lineEnd > NorveRaFormat.MaxLineWidth Then
                 lineEnd = NorveRaFormat.MaxLineWidth
@@ -943,7 +946,7 @@ Partial Public Class MainForm
 
 
         endOffset = NorveRaFormat.DataText.IndexOf(NorveRaFormat.SeparatorChar, entryOffset)
-        If endOffset = 0 Then
+        If endOffset < 0 Then
             Return -1
         End If
         '
