@@ -49,7 +49,7 @@ Public Class NodePasteForm
 				s = "変更するフォルダ名は" & vbCrLf & _
 					EditName & vbCrLf & _
 					"でよろしいですか？"
-				ir = MsgBox(s, MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.Critical, "フォルダ名の確認")
+				ir = MsgBox(s, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "フォルダ名の確認")
 				If ir = MsgBoxResult.No Then
 					If NewNameTextBox.Text.Length = 0 Then
 						NewNameTextBox.Text = EditName
