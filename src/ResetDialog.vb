@@ -63,8 +63,10 @@ Public Class ResetDialog
         TreeSearchEngine.FoundTotal = 0
         If FolderCheck.Checked Then TreeSearchEngine.FoundTotal += 1
         If SkipCheck.Checked Then TreeSearchEngine.FoundTotal += 2
-        TreeSearchEngine.ErrorCount = FolderIconCombo.SelectedIndex
-        TreeSearchEngine.SkipCount = FileIconCombo.SelectedIndex
+        If NorveRaFormat.UseExtendedRanges Then
+            TreeSearchEngine.ErrorCount = FolderIconCombo.SelectedIndex
+            TreeSearchEngine.SkipCount = FileIconCombo.SelectedIndex
+        End If
         TreeSearchEngine.ViewKind = ObjectTypeCombo.SelectedIndex + 1
     End Sub
 End Class
