@@ -113,6 +113,7 @@ Public Class SearchForm
             Try
                 Dim isMatch As Boolean = "abc" Like TreeSearchEngine.LikePatternInput
             Catch ex As Exception
+                Me.Tag = 0
                 Utilities.ShowWarning("入力した文字列はLike演算の正しいパターンでありません。", "Like演算の引数")
                 SearchTextBox.Select()
                 Exit Sub

@@ -289,6 +289,15 @@ Public Class SearchJobsTests
                 sf.CloseButton.PerformClick()
             End Sub)
             Assert.Equal("True?1", texts.Last())
+            ' Closing by the title bar after a refused pattern is no search request.
+            SelectItem(form.FileListView, 0)
+            Dialog(Of SearchForm)(form.MenuItem182, Sub(sf)
+                sf.SearchTextBox.Text = "[a"
+                sf.NextButton.PerformClick()
+                sf.Close()
+            End Sub)
+            Assert.Equal(2, _messages.Count)
+            Assert.Equal("deep*,a1.txt", Items(form.FileListView))
         Finally
             Finish(form)
         End Try
