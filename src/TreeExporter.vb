@@ -1750,6 +1750,7 @@ Module TreeExporter
                     Else
                         childPath = path & NorveRaFormat.DirectorySeparator & childPath
                     End If
+                    childDir = Nothing
                     Try
                         childDir = New System.IO.DirectoryInfo(childPath)
                     Catch ex1 As ArgumentException
@@ -2092,6 +2093,7 @@ Module TreeExporter
                 Else
                     childPath = path & NorveRaFormat.DirectorySeparator & childPath
                 End If
+                childDir = Nothing
                 Try
                     childDir = New System.IO.DirectoryInfo(childPath)
                 Catch ex1 As ArgumentException
@@ -2577,7 +2579,7 @@ Module TreeExporter
         rightPos = NodeData(dataPos + 2)
 
         If SourceOrder = 0 Then
-            If NodeData(dataPos + 1) = 0 AndAlso NorveRaFormat.UseExtendedRanges AndAlso leftText(leftPos + 1) = WildcardChar AndAlso leftText(leftPos + 2 + nameLength) = NorveRaFormat.SeparatorChar Then
+            If NodeData(dataPos + 1) = 0 AndAlso NorveRaFormat.UseExtendedRanges AndAlso leftText(leftPos + 1) = WildcardChar AndAlso leftText(leftPos + 2 + nameLen) = NorveRaFormat.SeparatorChar Then
                 OutputBuilder.Append(rightText(rightPos + 1) & leftText.Substring(leftPos + 2, nameLen))
             Else
                 OutputBuilder.Append(leftText.Substring(leftPos + 1, nameLen + 1))
