@@ -424,7 +424,7 @@ Public Class WindowApi
 	End Sub
 
 	Public Shared Function SetSmallIcon(ByVal hwnd As Integer, ByVal icon As Integer) As Integer
-		Return SendMessage(hwnd, 127, icon, 0)
+		Return SendMessage(hwnd, 128, 0, icon)
 	End Function
 
 	''' <summary>
@@ -515,7 +515,7 @@ Public Class WindowApi
 		End If
 		' This path returns only the calling window. With an empty map name, view stays zero, so
 		' an empty name always ends here.
-		If count = 0 OrElse hMap = 0 OrElse view.ToInt32() = 0 Then
+		If count = 0 OrElse hMap = 0 OrElse view.Equals(IntPtr.Zero) Then
 			With result
 				.Add("")
 				.Add(hwnd)
@@ -541,10 +541,14 @@ Public Class WindowApi
 						selfIndex = idx
 					ElseIf className = GetClassNameOf(other) Then
 						pid = GetProcessIdOf(other)
-						proc = Process.GetProcessById(pid)
-						otherPath = proc.MainModule.FileName
-						proc.Close()
-						proc.Dispose()
+						Try
+							proc = Process.GetProcessById(pid)
+							otherPath = proc.MainModule.FileName
+							proc.Close()
+							proc.Dispose()
+						Catch ex As Exception
+							otherPath = ""
+						End Try
 						If otherPath = exePath Then
 							.Add(all(idx))
 							.Add(other)
