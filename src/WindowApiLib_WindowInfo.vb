@@ -26,15 +26,15 @@ Partial Class WindowApi
 		Public WindowStatus As Integer
 		Public BorderWidth As Integer
 		Public BorderHeight As Integer
-		Public WindowType As Integer
-		Public CreatorVersion As Integer
+		Public WindowType As UShort
+		Public CreatorVersion As UShort
 	End Structure
 
 	Public Declare Auto Function SystemParametersInfo Lib "user32.dll" _
 		Alias "SystemParametersInfoW" ( _
-			ByVal uiAction As Long, _
-			ByVal uiParam As Long, _
+			ByVal uiAction As Integer, _
+			ByVal uiParam As Integer, _
 			ByRef pvParam As WindowInfo, _
-			ByVal fWinIni As Long) As Integer
+			ByVal fWinIni As Integer) As Integer
 
 End Class
