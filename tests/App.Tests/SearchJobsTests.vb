@@ -50,7 +50,7 @@ Public Class SearchJobsTests
         Directory.Delete(_folder, True)
     End Sub
 
-    ''' <summary>Writes a .drb (resources-and-format.md §3) rooted at folder/tree and opens it.</summary>
+    ''' <summary>Writes a .drb rooted at folder/tree and opens it.</summary>
     Private Sub Load(ByVal form As MainForm, ByVal tree As String, ByVal pages As String)
         Dim header As String = "1" & S & T & "0123@`  " & New String(" "c, 82) & "  A" & New String("0"c, 160)
         Dim sections() As String = {"0".PadRight(32) & "00000000", "DirBasic".PadRight(32) & "00000000", "", "", pages,
@@ -161,7 +161,7 @@ Public Class SearchJobsTests
         Idle()
     End Sub
 
-    ' ---------------------------------------------------------------- #38 search
+    ' ---------------------------------------------------------------- search
 
     <Fact>
     Public Sub SearchDialogF3AndToolbarFindNamesAndDescriptions()
@@ -303,7 +303,7 @@ Public Class SearchJobsTests
         End Try
     End Sub
 
-    ' ---------------------------------------------------------------- #39 extract
+    ' ---------------------------------------------------------------- extract
 
     ''' <summary>Extracts from the root into the tree itself (the new-window hand-off is not run).</summary>
     Private Sub Extract(Of D As Form)(ByVal form As MainForm, ByVal item As ToolStripItem, ByVal setup As Action(Of D))
@@ -376,7 +376,7 @@ Public Class SearchJobsTests
         End Try
     End Sub
 
-    ' ---------------------------------------------------------------- #35 navigation
+    ' ---------------------------------------------------------------- navigation
 
     <Fact>
     Public Sub NavigationMovesSelectionPagesAndFocus()
@@ -420,7 +420,7 @@ Public Class SearchJobsTests
         End Try
     End Sub
 
-    ' ---------------------------------------------------------------- #36 jumps and history
+    ' ---------------------------------------------------------------- jumps and history
 
     <Fact>
     Public Sub JumpsShowTheSelectionOnAnotherPageAndTheHistoryGoesBack()
@@ -544,7 +544,7 @@ Public Class SearchJobsTests
         End Try
     End Sub
 
-    ' ---------------------------------------------------------------- #37 jump labels
+    ' ---------------------------------------------------------------- jump labels
 
     <Fact>
     Public Sub CopiedJumpTargetLeadsBackToTheLabelLine()
@@ -580,7 +580,7 @@ Public Class SearchJobsTests
         End Try
     End Sub
 
-    ' ---------------------------------------------------------------- #44 click behaviour
+    ' ---------------------------------------------------------------- click behaviour
 
     <Fact>
     Public Sub ClickBehaviourOptionsSwitchTheRestoreOffAndOn()
@@ -614,7 +614,7 @@ Public Class SearchJobsTests
         End Try
     End Sub
 
-    ' ---------------------------------------------------------------- #46 pages 2 and 3
+    ' ---------------------------------------------------------------- pages 2 and 3
 
     <Fact>
     Public Sub PagesTwoAndThreeShowLinkAndReset()

@@ -2,8 +2,8 @@ Imports System.IO
 Imports System.Reflection
 
 ''' <summary>
-''' Jobs #40-#43 and #47-#51: text pages, format, description boxes, split layout, bars, window
-''' manager and the tab-strip menu, run through their menus.
+''' Text pages, format, description boxes, split layout, bars, window manager and the tab-strip
+''' menu, run through their menus.
 ''' </summary>
 Public Class ViewJobsTests
 
