@@ -20,18 +20,18 @@ Public Class AddItemForm
 
     Private Sub btnItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
             Handles DirButton.Click, FileButton.Click, CancelButton.Click
-        Dim namKubun As Char
+        Dim buttonLetter As Char
         Dim i As Integer
         Dim posX As Integer
         ' Relies on the designer Name strings, not the field names: "btnDir", "btnFile" and
         ' "btnCancel" give D, F and C at index 3. Cancel returns here because its DialogResult
         ' already closes the form.
-        namKubun = CType(sender, Button).Name.Chars(3)
-        If namKubun = "C"c Then
+        buttonLetter = CType(sender, Button).Name.Chars(3)
+        If buttonLetter = "C"c Then
             Exit Sub
         End If
 
-        _itemKind = namKubun '項目種別 (D/F)
+        _itemKind = buttonLetter '項目種別 (D/F)
         '入力した項目名を行ごとの配列に
         Dim inTitle As String = TitleTextBox.Text
         Dim inNum As Integer = 0
@@ -46,11 +46,11 @@ Public Class AddItemForm
         ' value is 4: "b" matches at 2, so it is an existing name. Adding "c" gives "/A/B/C/", and
         ' a second "c" then matches at 4, so it is a repeated name.
         Dim pthTopLng As Integer = pthWork.Length - 1
-        Dim impro As String = "/"
-        Dim divs, noNon, rensou As String
+        Dim reportedNames As String = "/"
+        Dim divs, rejectedText, reason As String
         divs = ""
-        noNon = ""
-        rensou = ""
+        rejectedText = ""
+        reason = ""
 
         For Each divX As String In _parsedItems
             ' This loop runs once, so each Exit Do skips the remaining checks.
@@ -105,22 +105,22 @@ Public Class AddItemForm
             If i = 1 Then
                 Dim maString As String = "/" & divX.ToUpper & "/"
                 ' This records reported names so each rejected name is listed only once.
-                If impro.IndexOf(maString) = -1 Then
-                    impro = impro & (maString.Substring(1))
+                If reportedNames.IndexOf(maString) = -1 Then
+                    reportedNames = reportedNames & (maString.Substring(1))
                     If posX = -1 Then
-                        rensou = "不正文字列: "
+                        reason = "不正文字列: "
                     ElseIf posX < pthTopLng Then
-                        rensou = "既存項目名: "
+                        reason = "既存項目名: "
                     Else
-                        rensou = "重複項目名: "
+                        reason = "重複項目名: "
                     End If
-                    noNon = noNon & rensou & divX & vbNewLine
+                    rejectedText = rejectedText & reason & divX & vbNewLine
                 End If
             End If
         Next
 
         TitleTextBox.Text = divs
-        RejectedTextBox.Text = noNon
+        RejectedTextBox.Text = rejectedText
 
         If divs.Length = 0 Then '未作成の項目はなし
             TitleTextBox.Select()
@@ -168,9 +168,9 @@ Public Class AddItemForm
 
     Private Sub keyChgBG(ByVal sender As System.Object, ByVal e As System.EventArgs) _
                  Handles OkButton.Click, ReenterButton.Click
-        Dim namKubun As Char
-        namKubun = CType(sender, Button).Name.Chars(3)
-        If namKubun = "R"c Then
+        Dim buttonLetter As Char
+        buttonLetter = CType(sender, Button).Name.Chars(3)
+        If buttonLetter = "R"c Then
             CancelButton.Visible = True
             DirButton.Visible = True
             FileButton.Visible = True

@@ -114,14 +114,14 @@ Public Class ExtractForm
     End Sub
 
     Private Sub UpdateOptionStates()
-        Dim nF As Integer
+        Dim andMode As Integer
         ' AND mode only applies to name (0) and description (2).
         If (KindIndex = 0 OrElse KindIndex = 2) AndAlso AndModeCheckBox.Checked = True Then
-            nF = 1
+            andMode = 1
         Else
-            nF = 0
+            andMode = 0
         End If
-        If nF <> 0 Then
+        If andMode <> 0 Then
             AllFilesInFileModeCheckBox.Enabled = False
             ' In AND mode, all files is kept only for folder extraction.
             If TargetIndex <> 2 Then

@@ -60,9 +60,9 @@ Public Class ExtractLikeForm
     Private Sub BothRadio_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileRadio.CheckedChanged _
                                                                                                         , FolderRadio.CheckedChanged _
                                                                                                         , BothRadio.CheckedChanged
-        Dim tRdo As RadioButton = CType(sender, RadioButton)
-        If (tRdo.Checked) Then
-            Me._selectedMode = CType(tRdo.Tag, Integer)
+        Dim radio As RadioButton = CType(sender, RadioButton)
+        If (radio.Checked) Then
+            Me._selectedMode = CType(radio.Tag, Integer)
             ' The empty-folder option applies only to file extraction.
             If (Me._selectedMode = 1) Then
                 Me.EmptyCheck.Enabled = True

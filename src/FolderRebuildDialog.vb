@@ -441,30 +441,30 @@ Public Class FolderRebuildDialog
         Dim ind As Integer = e.Index
         ' The background is drawn before the guard, so rows past the live count are blanked.
         e.DrawBackground()
-        Dim bshDraw As Brush
-        Dim ExIcn As System.Drawing.Icon = Nothing
+        Dim textBrush As Brush
+        Dim fileIcon As System.Drawing.Icon = Nothing
         ' The item count can exceed the live count while DspTe is rebuilding.
         If ListAN <= ind Then Return
 
         If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
-            bshDraw = SystemBrushes.HighlightText
+            textBrush = SystemBrushes.HighlightText
         Else
-            bshDraw = SystemBrushes.ControlText
+            textBrush = SystemBrushes.ControlText
         End If
         ' Only entries whose icon index equals DisplayMode get their real associated icon from
         ' BasePath plus the name. The others use the shared image list.
         If (LtrbfIq(DrawItemN) = DisplayMode) Then
             'アイコン取り出し
             Try
-                ExIcn = System.Drawing.Icon.ExtractAssociatedIcon(BasePath + LtrbfN(DrawItemN))
+                fileIcon = System.Drawing.Icon.ExtractAssociatedIcon(BasePath + LtrbfN(DrawItemN))
             Catch ex As Exception
                 ' ListAN is reused as a failure flag from here on. On failure the image at
                 ' DrawImgListN is drawn instead.
                 ListAN = -1
             End Try
             If Not ListAN = -1 Then
-                e.Graphics.DrawIcon(ExIcn, New Rectangle(e.Bounds.X + 1, e.Bounds.Y + 1, 16, 16))
-                ExIcn.Dispose()
+                e.Graphics.DrawIcon(fileIcon, New Rectangle(e.Bounds.X + 1, e.Bounds.Y + 1, 16, 16))
+                fileIcon.Dispose()
             Else
                 Utilities.Workspace.IconList.Draw(e.Graphics, e.Bounds.X + 1, e.Bounds.Y + 1, DrawImgListN)
             End If
@@ -477,7 +477,7 @@ Public Class FolderRebuildDialog
                 e.Graphics.DrawLine(redPen, 17, e.Bounds.Y, 10, e.Bounds.Y + 17)
             End Using
         End If
-        e.Graphics.DrawString(LtrbfN(DrawItemN), e.Font, bshDraw, e.Bounds.X + 20, e.Bounds.Y + 3)
+        e.Graphics.DrawString(LtrbfN(DrawItemN), e.Font, textBrush, e.Bounds.X + 20, e.Bounds.Y + 3)
     End Sub
 
     Private Sub btnSort_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SortButton.Click
@@ -711,10 +711,10 @@ Public Class FolderRebuildDialog
 
     Private Sub Label3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HighlightLabel.Click
         ' Toggles icon extraction. -1 matches only entries whose icon index is -1.
-        If (DisplayMode = 225) Then
+        If (DisplayMode = DrawImgListN) Then
             DisplayMode = -1
         Else
-            DisplayMode = 225
+            DisplayMode = DrawImgListN
         End If
         RegisterList.Refresh()
         RemoveList.Refresh()

@@ -38,22 +38,22 @@ Public Class IconChangeDialog
         ' OK is never enabled while UseExtendedRanges is False.
         If NorveRaFormat.UseExtendedRanges = False Then Me.OkButton.Enabled = False : Exit Sub
 
-        Dim f0 As Boolean
-        ' f0 True means no folder change: after is 16 (no change) or 14 (excluded E), or before is
-        ' 14.
+        Dim folderUnchanged As Boolean
+        ' folderUnchanged True means no folder change: after is 16 (no change) or 14 (excluded E),
+        ' or before is 14.
         If (FolderAfterCombo.SelectedIndex = 16) OrElse (FolderBeforeCombo.SelectedIndex = 14) Then
-            f0 = True
+            folderUnchanged = True
         ElseIf (FolderAfterCombo.SelectedIndex <> 14) Then
-            f0 = False
+            folderUnchanged = False
         Else
-            f0 = True
+            folderUnchanged = True
         End If
-        Dim f1 As Boolean = (FileAfterCombo.SelectedIndex = 16)
+        Dim fileUnchanged As Boolean = (FileAfterCombo.SelectedIndex = 16)
         ' Equal before and after indexes also count as no change.
-        If (FolderBeforeCombo.SelectedIndex = FolderAfterCombo.SelectedIndex) Then f0 = True
-        If (FileBeforeCombo.SelectedIndex = FileAfterCombo.SelectedIndex) Then f1 = True
+        If (FolderBeforeCombo.SelectedIndex = FolderAfterCombo.SelectedIndex) Then folderUnchanged = True
+        If (FileBeforeCombo.SelectedIndex = FileAfterCombo.SelectedIndex) Then fileUnchanged = True
         ' OK needs a real change on at least one side.
-        If (f0 = True) AndAlso (f1 = True) Then
+        If (folderUnchanged = True) AndAlso (fileUnchanged = True) Then
             Me.OkButton.Enabled = False
         Else
             Me.OkButton.Enabled = True

@@ -68,10 +68,10 @@ Public Class MergeDialog
         With CType(sender, ComboBox)
             ' Index 0 is the only mode that joins both descriptions, so the prefixes and separator
             ' are used only there.
-            Dim fr As Boolean = (.SelectedIndex = 0) '// 選択された場合 = 連結の時だけ追加文字列入力可能
-            Me.NewPrefixTextBox.Enabled = fr
-            Me.AddedPrefixTextBox.Enabled = fr
-            Me.SeparatorTextBox.Enabled = fr
+            Dim isJoin As Boolean = (.SelectedIndex = 0) '// 選択された場合 = 連結の時だけ追加文字列入力可能
+            Me.NewPrefixTextBox.Enabled = isJoin
+            Me.AddedPrefixTextBox.Enabled = isJoin
+            Me.SeparatorTextBox.Enabled = isJoin
         End With
     End Sub
 End Class

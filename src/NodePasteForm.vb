@@ -31,8 +31,8 @@ Public Class NodePasteForm
 
 	Private Sub ActionButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PasteButton.Click, FullPathButton.Click, CancelActionButton.Click
 		'-----------------------------------------------------------------------
-		Dim s As String
-		Dim ir As MsgBoxResult
+		Dim confirmText As String
+		Dim answer As MsgBoxResult
 
 		' The index comes from the last character of each button's designer Name ("btn0", "btn1",
 		' "btn2"): 0 paste, 1 full path, 2 cancel. Renaming a button so it no longer ends in a
@@ -46,11 +46,11 @@ Public Class NodePasteForm
 		If PositionMode >= 1 Then
 			'選択した兄弟/子
 			If NewNameTextBox.Text <> EditName OrElse OriginalName <> EditName Then
-				s = "変更するフォルダ名は" & vbCrLf & _
+				confirmText = "変更するフォルダ名は" & vbCrLf & _
 					EditName & vbCrLf & _
 					"でよろしいですか？"
-				ir = MsgBox(s, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "フォルダ名の確認")
-				If ir = MsgBoxResult.No Then
+				answer = MsgBox(confirmText, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "フォルダ名の確認")
+				If answer = MsgBoxResult.No Then
 					If NewNameTextBox.Text.Length = 0 Then
 						NewNameTextBox.Text = EditName
 					End If
@@ -126,13 +126,13 @@ Public Class NodePasteForm
 	End Sub
 
 	Private Sub SamePathRadio_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SamePathRadio.CheckedChanged
-		Dim enbl As Boolean
+		Dim canRename As Boolean
 
 		' In same-path mode the target is CurrentPath itself, so renaming is disabled.
-		enbl = Not CBool(SamePathRadio.Checked)
-		NewNameTextBox.Enabled = enbl
-		ResetButton.Enabled = enbl
-		SetButton.Enabled = enbl
+		canRename = Not SamePathRadio.Checked
+		NewNameTextBox.Enabled = canRename
+		ResetButton.Enabled = canRename
+		SetButton.Enabled = canRename
 
 		If SamePathRadio.Checked Then
 			TargetPathTextBox.Text = CurrentPath
@@ -268,31 +268,31 @@ chkchr:
 	''</remarks>
 	Public Function MakeUniqueName(ByVal s As String) As String
 		'-----------------------------------------------------------------------
-		Dim na As String
-		Dim xn As Integer
-		Dim s0 As String
+		Dim candidate As String
+		Dim suffixNumber As Integer
+		Dim baseName As String
 
-		na = s
-		s0 = s
-		xn = 2
+		candidate = s
+		baseName = s
+		suffixNumber = 2
 
 		Do
 			' List entries must be upper case and wrapped in slashes. Load upper-cases the lists,
 			' so matching ignores case. For example, "Docs" is searched as "/DOCS/".
-			s = "/" & na.ToUpper & "/"    'パスを変更しているため、その分もここはスラッシュを足しておかないとだめ。
+			s = "/" & candidate.ToUpper & "/"    'パスを変更しているため、その分もここはスラッシュを足しておかないとだめ。
 			If PositionMode = 1 Then
 				If SiblingNameList.IndexOf(s) = -1 Then
-					Return na
+					Return candidate
 				End If
 			Else
 				If ChildNameList.IndexOf(s) = -1 Then
-					Return na
+					Return candidate
 				End If
 			End If
 			' The suffix is added to the unchanged name, giving "Docs(2)", then "Docs(3)", and
 			' never "Docs(2)(3)".
-			na = s0 & "(" & xn.ToString() & ")"
-			xn += 1
+			candidate = baseName & "(" & suffixNumber.ToString() & ")"
+			suffixNumber += 1
 		Loop
 	End Function
 End Class

@@ -172,8 +172,8 @@ Partial Public Class PageEditor
         If TypeOf txtC Is TextBox Then
             ' / yields a Double, and assigning it to an Integer rounds to the nearest even
             ' value. Example: width 101 gives 50.5, which becomes 50.
-            Dim lpH As Integer = txtC.Width / 2, lpV As Integer = txtC.Height / 2
-            a_CM.Show(txtC, New Point(lpH, lpV))
+            Dim centerX As Integer = txtC.Width / 2, centerY As Integer = txtC.Height / 2
+            a_CM.Show(txtC, New Point(centerX, centerY))
         End If
     End Sub
 
@@ -190,14 +190,14 @@ Partial Public Class PageEditor
     End Sub
 
     Private Sub CopyAppendMenuItem_Click(ByVal wb1 As Object, ByVal wb2 As System.EventArgs) Handles CopyAppendMenuItem.Click  '追記コピー
-        Dim lps As String = txtFcs.SelectedText
-        If lps.Length = 0 Then Exit Sub
+        Dim clipText As String = txtFcs.SelectedText
+        If clipText.Length = 0 Then Exit Sub
         Dim data As IDataObject = Clipboard.GetDataObject()
         ' Existing clipboard text goes first, so the clipboard ends up holding the old text
         ' followed by the selection.
-        If data IsNot Nothing AndAlso data.GetDataPresent(DataFormats.UnicodeText) Then lps = CStr(data.GetData(DataFormats.UnicodeText)) & lps
+        If data IsNot Nothing AndAlso data.GetDataPresent(DataFormats.UnicodeText) Then clipText = CStr(data.GetData(DataFormats.UnicodeText)) & clipText
         ' True keeps the text on the clipboard after the application exits.
-        Clipboard.SetDataObject(lps, True)
+        Clipboard.SetDataObject(clipText, True)
     End Sub
 
     Private Sub PasteMenuItem_Click(ByVal wb1 As Object, ByVal wb2 As System.EventArgs) Handles PasteMenuItem.Click   '貼り付け
@@ -260,31 +260,31 @@ Partial Public Class PageEditor
     End Function
 
     Public Sub RenamePage(ByVal wb1 As Object, ByVal wb2 As System.EventArgs) Handles RenamePageMenuItem.Click  'ページのタイトル変更
-        Dim frmT As New PageTitleForm
-        frmT.TopMost = frmMain.TopMost
+        Dim titleForm As New PageTitleForm
+        titleForm.TopMost = frmMain.TopMost
         Dim lps As String
         Dim tgTp As TabPage = tcTE.SelectedTab
-        Dim bmR As DialogResult
-        Dim txtT As TextBox = frmT.TitleTextBox
-        frmT.Text = "ページのタイトル変更"
+        Dim result As DialogResult
+        Dim titleBox As TextBox = titleForm.TitleTextBox
+        titleForm.Text = "ページのタイトル変更"
         ' Tab text is "N:title", with N the 1-based position. The prefix is skipped by its
         ' digit count plus the colon; for example, "10:memo" at index 9 drops 3 characters.
         lps = tgTp.Text.Substring((tcTE.SelectedIndex + 1).ToString.Length + 1)
-        txtT.Text = lps
-        bmR = frmT.ShowDialog()
-        If bmR <> DialogResult.OK Then
-            frmT.Dispose()
+        titleBox.Text = lps
+        result = titleForm.ShowDialog()
+        If result <> DialogResult.OK Then
+            titleForm.Dispose()
         Else
-            If txtT.Text <> lps Then
-                lps = txtT.Text
+            If titleBox.Text <> lps Then
+                lps = titleBox.Text
                 tgTp.Text = (tcTE.SelectedIndex + 1).ToString & ":" & lps
                 IsDirty = 1
             End If
-            frmT.Dispose()
+            titleForm.Dispose()
             ' A title starting with # makes the page read-only, and OPEstxtP applies the same
             ' rule.
             CType(tgTp.Controls(0), TextBox).ReadOnly = (lps.Length >= 1 AndAlso lps.Chars(0) = "#"c)
-            txtT = Nothing
+            titleBox = Nothing
         End If
     End Sub
 
@@ -538,20 +538,20 @@ Partial Public Class PageEditor
     End Sub
 
     Private Sub ConvertMenuItem_DropDownOpening(ByVal wb1 As Object, ByVal wb2 As System.EventArgs) Handles ConvertMenuItem.DropDownOpening '書式メニュー
-        Dim lpD As Integer = 0
+        Dim showBoxMenu As Integer = 0
         UseMenuItem.Enabled = (tcTE.TabCount > 0)
         Dim frm As MainForm = frmMain
         ' The box submenu shows for any control on a movable page or for a registered control
         ' on a fixed page, and only for a text box, tree view or list view.
         If tcTE.SelectedIndex >= FixedPageCount Then
-            lpD = 1
+            showBoxMenu = 1
         Else
             Dim lpN As String = frm.GetActiveControl().Name
             For Each ctl As Control In atrUse()
-                If ctl.Name = lpN Then lpD = 1 : Exit For
+                If ctl.Name = lpN Then showBoxMenu = 1 : Exit For
             Next
         End If
-        If lpD = 1 Then
+        If showBoxMenu = 1 Then
             If TypeOf frm.GetActiveControl() Is TextBox Then
                 BoxMenuItem.Text = "現在のテキストボックス(&P)"
                 inFIni = 1
@@ -563,10 +563,10 @@ Partial Public Class PageEditor
                 BoxMenuItem.Text = "現在のリストビュー(&P)"
                 inFIni = 3
             Else
-                lpD = 0
+                showBoxMenu = 0
             End If
         End If
-        BoxMenuItem.Visible = (lpD = 1)
+        BoxMenuItem.Visible = (showBoxMenu = 1)
         frm = Nothing
     End Sub
 
@@ -606,9 +606,9 @@ Partial Public Class PageEditor
 
     Private Sub UseLevelMenuItem_Click(ByVal wb1 As Object, ByVal wb2 As System.EventArgs) Handles UseLevel3MenuItem.Click, UseLevel2MenuItem.Click, UseLevel1MenuItem.Click  '一括リセット
         ' Tag 0 gives 3, Tag 1 gives 2 and Tag 2 gives 1. A Tag of 3 or more does nothing.
-        Dim lpd As Integer = 3 - DirectCast(CType(wb1, ToolStripMenuItem).Tag, Integer)
-        If lpd > 0 Then
-            ApplyStyleToPages(lpd)
+        Dim level As Integer = 3 - DirectCast(CType(wb1, ToolStripMenuItem).Tag, Integer)
+        If level > 0 Then
+            ApplyStyleToPages(level)
             IsDirty = 1
         End If
     End Sub
@@ -956,14 +956,14 @@ Partial Public Class PageEditor
         End If
     End Sub
 
-    Private Function bnClb(ByVal str0 As String) As Boolean  'クリップボード調査
-        Dim bnTK As Boolean
+    Private Function bnClb(ByVal formatName As String) As Boolean  'クリップボード調査
+        Dim isPresent As Boolean
         Try
-            bnTK = Clipboard.GetDataObject.GetDataPresent(str0)
+            isPresent = Clipboard.GetDataObject.GetDataPresent(formatName)
         Catch
-            bnTK = False
+            isPresent = False
         End Try
-        Return bnTK
+        Return isPresent
     End Function
 
     ''' <summary>

@@ -112,7 +112,7 @@ Public Class RenameForm2
                 AddHandler _symbolButtons(index).Click, New System.EventHandler(AddressOf SymbolButton_Click)
                 AddHandler _symbolButtons(index).Enter, New System.EventHandler(AddressOf SymbolButton_Enter)
                 ' Index 2 with "◆" gives "◆&C", so Alt+C toggles it.
-                _symbolButtons(index).Text = CType(ch.ToString, String) & "&" & ChrW(Asc("A"c) + index)
+                _symbolButtons(index).Text = ch.ToString & "&" & ChrW(Asc("A"c) + index)
             Else
                 _symbolButtons(index).Visible = False
                 letterLabels(index).Visible = False
@@ -192,22 +192,22 @@ Public Class RenameForm2
         Dim isCheckOnly As Boolean = (mode = 0)
 
         Dim buttons() As Windows.Forms.Control = New System.Windows.Forms.Control(15) {SymbolButton0, SymbolButton1, SymbolButton2, SymbolButton3, SymbolButton4, SymbolButton5, SymbolButton6, SymbolButton7, SymbolButton8, SymbolButton9, SymbolButtonA, SymbolButtonB, SymbolButtonC, SymbolButtonD, SymbolButtonE, SymbolButtonF}
-        Dim SW As Integer = 1
+        Dim validFlag As Integer = 1
         Dim seen As String = ""
         For count As Integer = 0 To prefix.Length - 1
             ' Any repeated character fails; "★★" gives 0.
             If seen.IndexOf(prefix.Chars(count)) = -1 Then
                 seen &= prefix.Chars(count)
             Else
-                SW = 0
+                validFlag = 0
                 Exit For
             End If
         Next
 
-        If SW = 1 Then
+        If validFlag = 1 Then
             For count As Integer = 0 To prefix.Length - 1
                 If Me._titleCharSet.IndexOf(prefix.Chars(count)) = -1 Then
-                    SW = 0
+                    validFlag = 0
                     Exit For
                 End If
             Next
@@ -215,9 +215,9 @@ Public Class RenameForm2
 
         ' Mode 0 only reports; any other mode also sets _checkMode and the button states.
         If isCheckOnly Then
-            ValidatePrefix = SW
+            ValidatePrefix = validFlag
         Else
-            Me._checkMode = SW
+            Me._checkMode = validFlag
             For Each btn As Windows.Forms.Control In buttons
                 Dim symbol As Char = btn.Text.Chars(0)
                 If Me._checkMode = 1 Then

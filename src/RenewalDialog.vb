@@ -38,11 +38,11 @@ Public Class RenewalDialog
 
         Dim n As Integer
         'デフォルトオプションの表示
-        Dim tap() As Integer = {4, 4, 4, 3, 3, 2, 1, 1}
+        Dim defaultOptions() As Integer = {4, 4, 4, 3, 3, 2, 1, 1}
         For Each tp As TabPage In TreeTabs.TabPages
             For Each con As Control In tp.Controls
                 ' A Tag of Nothing converts to 0 here and so never matches.
-                If CInt(con.Tag) = tap(n) + 10 Then
+                If CInt(con.Tag) = defaultOptions(n) + 10 Then
                     DirectCast(con, RadioButton).Checked = True
                     Exit For
                 End If

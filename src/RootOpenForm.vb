@@ -13,7 +13,7 @@ Public Class RootOpenForm
     End Sub
     Private Sub Form_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim prntCtl As Control
-        Dim btnTrgt As Control
+        Dim firstButton As Control
         Dim ButtonText() As String
         Dim ButtonHeight As Integer
         Dim TopPoint As Integer
@@ -95,7 +95,7 @@ Public Class RootOpenForm
                 CType(prntCtl, Button).Visible = False
             ElseIf ButtonCount >= 1 Then
                 If ButtonCount = 1 Then
-                    btnTrgt = prntCtl
+                    firstButton = prntCtl
                 End If
                 ' The last shown button becomes the Escape target and its tag is rewritten to "0",
                 ' so picking it or pressing Escape returns 0 instead of its number.
@@ -113,9 +113,9 @@ Public Class RootOpenForm
             Me.Height = Me.Height - (intButtonStatStandard - intButtonStat) * OpenAsNewButton.Height
         End If
         Me.ResumeLayout()
-        If btnTrgt Is Nothing Then
+        If firstButton Is Nothing Then
         Else
-            Cursor.Position = btnTrgt.PointToScreen(New Point(CInt(btnTrgt.Width / 2), CInt(btnTrgt.Height / 2)))
+            Cursor.Position = firstButton.PointToScreen(New Point(CInt(firstButton.Width / 2), CInt(firstButton.Height / 2)))
         End If
     End Sub
     Private Sub ButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenAsNewButton.Click, ChangeDriveButton.Click, FixedPathButton.Click, KeepRootButton.Click

@@ -42,7 +42,7 @@ Public Class RootPathDialog
         With Me.DriveCombo
             .Items.Clear()
             Dim ds As String() = Environment.GetLogicalDrives
-            Dim ni As Integer = -1
+            Dim driveIndex As Integer = -1
             Dim k As Integer
             For k = Asc("A") To Asc("A") + 25
                 Dim s As String = ChrW(k)
@@ -57,14 +57,14 @@ Public Class RootPathDialog
                     End If
                 Next
                 .Items.Add(st)
-                ' Only an upper-case drive letter matches an item. Otherwise ni stays -1 and
-                ' no drive is selected.
-                If ni = -1 AndAlso s = sPath.Chars(0) Then
-                    ni = k - Asc("A")
+                ' Only an upper-case drive letter matches an item. Otherwise driveIndex stays -1
+                ' and no drive is selected.
+                If driveIndex = -1 AndAlso s = sPath.Chars(0) Then
+                    driveIndex = k - Asc("A")
                 End If
             Next
-            .SelectedIndex = ni
-            LastDriveIndex = ni
+            .SelectedIndex = driveIndex
+            LastDriveIndex = driveIndex
         End With
         Me.PathTextBox.Text = SelectedPath
         Me.PathTextBox.Select()

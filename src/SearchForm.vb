@@ -77,12 +77,12 @@ Public Class SearchForm
     End Sub
 
     Private Sub SearchTextBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SearchTextBox.TextChanged
-        Dim If_flg_0 As Boolean
-        If_flg_0 = (SearchTextBox.Text.Length > 0)
-        NextButton.Enabled = If_flg_0
-        PrevButton.Enabled = If_flg_0
-        SearchTopButton.Enabled = If_flg_0
-        SearchListButton.Enabled = (Not TreeFolderRadio.Checked AndAlso If_flg_0)
+        Dim hasText As Boolean
+        hasText = (SearchTextBox.Text.Length > 0)
+        NextButton.Enabled = hasText
+        PrevButton.Enabled = hasText
+        SearchTopButton.Enabled = hasText
+        SearchListButton.Enabled = (Not TreeFolderRadio.Checked AndAlso hasText)
     End Sub
 
     ''' <summary>
@@ -104,10 +104,10 @@ Public Class SearchForm
     ''' current list). The text is saved before any check, so it is kept even when the pattern is
     ''' rejected.
     ''' </summary>
-    Private Sub CorD(ByVal iscord As Integer)
-        Me.Tag = iscord
+    Private Sub CorD(ByVal buttonCode As Integer)
+        Me.Tag = buttonCode
         StoreVar()
-        If TreeSearchEngine.SearchMethod = ENU_STR.FIND_LIKE AndAlso iscord <> 0 Then
+        If TreeSearchEngine.SearchMethod = ENU_STR.FIND_LIKE AndAlso buttonCode <> 0 Then
             ' A trial match throws when the Like pattern is malformed. The form then stays open on
             ' the text box. Closing (0) skips this check.
             Try

@@ -51,11 +51,11 @@ Public Class SpecialExtractDialog
 
     Private Sub rdo_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileWithDescriptionRadio.CheckedChanged, FolderWithDescriptionRadio.CheckedChanged, BothWithDescriptionRadio.CheckedChanged, RemoveFolderWithoutFilesRadio.CheckedChanged, RemoveEmptyFolderRadio.CheckedChanged
         'デフォルトの抽出条件のジャンプ指標
-        Dim wdea As RadioButton = CType(sender, RadioButton)
-        Dim wdeb As Boolean = wdea.Checked
+        Dim radio As RadioButton = CType(sender, RadioButton)
+        Dim wdeb As Boolean = radio.Checked
         ' Also raised for the radio being unchecked, which must not change the state.
         If wdeb = True Then
-            SelectedMode = DirectCast(wdea.Tag, Integer)
+            SelectedMode = DirectCast(radio.Tag, Integer)
             wdeb = SelectedMode >= 3
             If wdeb = True Then
                 'ファイルを持たないフォルダを取り除く/説明がなくファイルを持たないフォルダを取り除く
@@ -72,9 +72,9 @@ Public Class SpecialExtractDialog
                 wdeb = (SelectedMode = 0)
                 If wdeb = True Then SkipEmptyFoldersCheck.Enabled = True Else SkipEmptyFoldersCheck.Enabled = False
                 'ファイルの場合あるいはすべての場合
-                ExtractAllFilesCheck.Enabled = CBool(SelectedMode = 0 OrElse SelectedMode = 2)
+                ExtractAllFilesCheck.Enabled = (SelectedMode = 0 OrElse SelectedMode = 2)
                 'フォルダの場合あるいはすべての場合
-                ExtractAllInFolderCheck.Enabled = CBool(SelectedMode = 1 OrElse SelectedMode = 2)
+                ExtractAllInFolderCheck.Enabled = (SelectedMode = 1 OrElse SelectedMode = 2)
             End If
         End If
     End Sub

@@ -40,19 +40,19 @@ Public Class TextImportForm
 			.Items.Clear()
 
 			For ii As Integer = 0 To itmFile.Length - 1
-				Dim iss As String = itmFile(ii)
-				Dim pp As Integer = iss.IndexOf(","c)
+				Dim line As String = itmFile(ii)
+				Dim commaIndex As Integer = line.IndexOf(","c)
 				' Each CR-separated line must be "code,label" with an integer code, or this
 				' throws.
-				Dim sv As Integer = Integer.Parse((iss.Substring(0, pp)))
-				Dim ss As String = "0000" & iss.Substring(0, pp)
+				Dim sv As Integer = Integer.Parse((line.Substring(0, commaIndex)))
+				Dim ss As String = "0000" & line.Substring(0, commaIndex)
 				' Each code takes four characters, e.g. 7 becomes "0007", so item i is read back
 				' at offset i*4.
 				codeNumber &= ss.Substring(ss.Length - 4)
 				If sv > 2 Then
-					.Items.Add(iss.Substring(pp + 1) & " (テキストページ)")
+					.Items.Add(line.Substring(commaIndex + 1) & " (テキストページ)")
 				Else
-					.Items.Add(iss.Substring(pp + 1))
+					.Items.Add(line.Substring(commaIndex + 1))
 				End If
 			Next
 
