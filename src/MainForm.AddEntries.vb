@@ -46,9 +46,9 @@ Partial Public Class MainForm
         Else
             opstr = "//"
         End If
-        Dim anst As Char
-        Dim apax As New AddItemForm
-        With apax
+        Dim resultCode As Char
+        Dim addForm As New AddItemForm
+        With addForm
             .TopMost = Me.TopMost
             If Utilities.DirectoryExists(cdir) Then
                 .ExistsLabel.Text = "このフォルダは実在しています"
@@ -62,14 +62,14 @@ Partial Public Class MainForm
             .ItemHeadingLabel.Text = Utilities.GetDirectoryName(TreeSearchEngine.FolderTree.SelectedNode.Text)
             .TitleTextBox.Text = "【" & System.DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") & "】"
             .ShowDialog()
-            anst = CChar(apax.Tag)
+            resultCode = CChar(addForm.Tag)
             ' Any result other than "C" takes the dialog text as the new entries, one per line.
             ' "Z" leaves with nothing changed.
-            If anst <> "C"c Then opstr = .TitleTextBox.Text
-            apax.Dispose()
+            If resultCode <> "C"c Then opstr = .TitleTextBox.Text
+            addForm.Dispose()
         End With
 
-        If anst = "Z"c Then Exit Sub
+        If resultCode = "Z"c Then Exit Sub
         Dim ar() As String
         Dim adlim(0) As String
         adlim(0) = vbNewLine
@@ -79,20 +79,20 @@ Partial Public Class MainForm
         Dim n As Integer = ar.Length
         If n = 0 Then Exit Sub
         opstr = ""
-        Dim osign As String
+        Dim recordPrefix As String
         ' "D" adds the entries as folders with RangeEndChar, placed after the existing folder
         ' items. Other results add them as files with RangeStartChar after all items.
-        If anst = "D"c Then '置き換え
-            osign = NorveRaFormat.OpenStartChar & NorveRaFormat.RangeEndChar
+        If resultCode = "D"c Then '置き換え
+            recordPrefix = NorveRaFormat.OpenStartChar & NorveRaFormat.RangeEndChar
         Else
-            osign = NorveRaFormat.OpenStartChar & NorveRaFormat.RangeStartChar
+            recordPrefix = NorveRaFormat.OpenStartChar & NorveRaFormat.RangeStartChar
         End If
         Dim bp As Integer
         For Each s As String In ar
             ' bp ends as the offset of the last new entry inside opstr. Adding absb's length
             ' before the append turns it into that entry's position in absb.
             bp = opstr.Length
-            opstr &= osign & s & NorveRaFormat.SeparatorChar
+            opstr &= recordPrefix & s & NorveRaFormat.SeparatorChar
         Next
         Dim st As Integer = CInt(TreeSearchEngine.ItemList.Tag)
         Dim nc As Integer = TreeSearchEngine.ItemList.Items.Count
@@ -119,7 +119,7 @@ Partial Public Class MainForm
             Dim chep As Integer = CInt(TreeSearchEngine.ItemList.Items(st - 1).Tag) - sp2
             absb(chep) = NorveRaFormat.OpenStartChar
         End If
-        If anst = "D"c Then
+        If resultCode = "D"c Then
             bp += absb.Length '先頭
             absb.Append(opstr)
             '削除範囲最終が選択最終と異なった時は最後のタグを調整
@@ -161,12 +161,12 @@ Partial Public Class MainForm
         ' appear only once.
         NorveRaFormat.DataText = NorveRaFormat.DataText.Substring(0, sp2) & absb.ToString & NorveRaFormat.DataText.Substring(ep)
 
-        Dim asel As Integer = TreeSearchEngine.ActivePageIndex
+        Dim pageIndex As Integer = TreeSearchEngine.ActivePageIndex
         Call ReplaceTreeNode(TreeExporter.SourceRoot, absb.Length, 1)
         TreeExporter.SourceRoot = Nothing
 
         '項目指定
-        MainTabs.SelectedIndex = asel
+        MainTabs.SelectedIndex = pageIndex
 
         'アイテム選択
         TreeSearchEngine.ItemList.SelectedItems.Clear()
@@ -184,12 +184,12 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub adfilebtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles DenaryMenuItem.Click, NonaryMenuItem.Click
-        Dim ast As String = DirectCast(sender, ToolStripItem).Text
-        Dim ai As Integer = 0
+        Dim menuText As String = DirectCast(sender, ToolStripItem).Text
+        Dim folderMode As Integer = 0
         ' A menu text starting with "フォルダ" selects folder mode 1, and anything else selects file
         ' mode 0.
-        If ast.Substring(0, 4) = "フォルダ" Then ai = 1
-        Call AddNewEntry(ai)
+        If menuText.Substring(0, 4) = "フォルダ" Then folderMode = 1
+        Call AddNewEntry(folderMode)
     End Sub
 
     Private Sub adsbtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles UndenaryMenuItem.Click
@@ -210,20 +210,20 @@ Partial Public Class MainForm
         If ToolButton24.Enabled = False Then Exit Sub
         Call RefreshSelection()
         TreeSearchEngine.FolderTree.Select()
-        Dim asnd As TreeNode = GetActiveNode()
+        Dim activeNode As TreeNode = GetActiveNode()
 
         '出力データー文字列を入力（新規）
-        Dim cdtm As String = "【" & System.DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") & "】"
+        Dim entryName As String = "【" & System.DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") & "】"
         Dim i As Integer = 1
-        Dim bs As String = cdtm
+        Dim baseName As String = entryName
 
-        ' bs keeps the bare name so suffixes replace each other: "name", "name(2)", "name(3)",
+        ' baseName keeps the bare name so suffixes replace each other: "name", "name(2)", "name(3)",
         ' never "name(2)(3)".
-        Do While CheckNodePath(asnd, cdtm, fmd) <> 0
+        Do While CheckNodePath(activeNode, entryName, fmd) <> 0
             i += 1
-            cdtm = bs & "(" & i.ToString & ")"
+            entryName = baseName & "(" & i.ToString & ")"
         Loop
-        If InsertNewEntry(cdtm, asnd, fmd) <> 0 Then Exit Sub
+        If InsertNewEntry(entryName, activeNode, fmd) <> 0 Then Exit Sub
 
 
         ' A new folder follows the existing folders, so it is the selected node's last child. fpri
@@ -438,7 +438,7 @@ Partial Public Class MainForm
 
     Private Sub adeditbtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OctonaryMenuItem.Click
         Dim chsp, sp, ep, chel, chan As Integer
-        Dim aname, aosg, aukt As String
+        Dim oldName, aosg, newName As String
         Dim adrs As DialogResult
         If TreeSearchEngine.ActivePageIndex >= 3 Then Exit Sub
         Dim apln As TreeNode = Nothing
@@ -453,7 +453,7 @@ Partial Public Class MainForm
             sp = CInt(TreeSearchEngine.ItemList.Tag)
             ' achan is 0 for a file item, 1 for a folder item and -1 for a tree node.
             If ep < sp Then achan = 1
-            aname = TreeSearchEngine.ItemList.SelectedItems(0).SubItems(0).Text
+            oldName = TreeSearchEngine.ItemList.SelectedItems(0).SubItems(0).Text
             apln = TreeSearchEngine.FolderTree.SelectedNode
             If TreeSearchEngine.ActivePageIndex >= 1 Then
                 ' On other pages the tree is a view, and the data offset finds the matching node
@@ -473,7 +473,7 @@ Partial Public Class MainForm
                 apln = FindNodeByOffset(CType(apln.Tag, NodeTag).Index)
             End If
 
-            aname = apln.Text
+            oldName = apln.Text
             ep = apln.Index
             achan = -1
             ' The parent and index are kept so that apln.Nodes(ep) finds the node again after the
@@ -485,7 +485,7 @@ Partial Public Class MainForm
         End If
         '連結フォルダーチェック
         If achan <> 0 Then
-            If aname.IndexOf(NorveRaFormat.DirectorySeparator) <> -1 Then
+            If oldName.IndexOf(NorveRaFormat.DirectorySeparator) <> -1 Then
                 Utilities.ShowInformation("連結フォルダ名は変更できません", "オブジェクト名の変更")
                 Exit Sub
             End If
@@ -497,7 +497,7 @@ Partial Public Class MainForm
         If Not adps.EndsWith("\") Then
             adps &= "\"
         End If
-        adps &= aname
+        adps &= oldName
 
         If achan <> 0 Then
             If achan = -1 Then
@@ -511,7 +511,7 @@ Partial Public Class MainForm
             aos = Utilities.CheckFile(adps)
             aosg = "項目(ファイル)"
         End If
-        Dim adbsg As String = aosg & "='" & aname & "'"
+        Dim adbsg As String = aosg & "='" & oldName & "'"
         If aos = 0 Then
             adbsg &= "(実在しています)"
         Else
@@ -519,7 +519,7 @@ Partial Public Class MainForm
         End If
         Dim abox As String = ""
         Dim atle As String = aosg & "名の変更"
-        Dim wname As String = aname
+        Dim wname As String = oldName
         ' abox holds the last error message, and the prompt is appended to it on each pass.
         Do
             abox &= "新しい" & aosg & "名を入力してください"
@@ -542,46 +542,46 @@ Partial Public Class MainForm
                     adform.Dispose()
                     Exit Sub
                 End If
-                aukt = .TitleBox.Text
+                newName = .TitleBox.Text
                 adform.Dispose()
             End With
-            aukt = aukt.Trim()
+            newName = newName.Trim()
 
             ' An empty or unchanged name leaves without any change.
-            If aukt.Length = 0 OrElse wname = aukt Then
+            If newName.Length = 0 OrElse wname = newName Then
                 Exit Sub
             End If
 
             ' 大文字小文字を無視して比較する
-            If String.Compare(wname, aukt, True) = 0 Then
+            If String.Compare(wname, newName, True) = 0 Then
                 Exit Do
             End If
 
 
-            chel = CheckNodePath(apln, aukt, achan)
+            chel = CheckNodePath(apln, newName, achan)
             If chel = 0 Then
                 Exit Do
             End If
 
             ' A name of 179 or more characters shows the length message in place of
             ' CheckNodePath's code, quoting only its first 20 characters.
-            If aukt.Length >= 179 Then
-                abox = "名前の文字数は178以下にします:" & aukt.Substring(0, 20) & "..." & vbNewLine
+            If newName.Length >= 179 Then
+                abox = "名前の文字数は178以下にします:" & newName.Substring(0, 20) & "..." & vbNewLine
                 chel = -4
             End If
             If chel = -1 Then
-                abox = "名前に不正文字が使用されています: " & aukt & vbNewLine
+                abox = "名前に不正文字が使用されています: " & newName & vbNewLine
             End If
             If chel = -2 Then
-                abox = "同名の既存項目があります: " & aukt & vbNewLine
+                abox = "同名の既存項目があります: " & newName & vbNewLine
             End If
             ' For a file the clash is with a real folder of that name, and for a folder it is with
             ' a real file.
             If chel = -3 Then
                 If achan = 0 Then
-                    abox = "同名フォルダが実在しています: " & aukt & vbNewLine
+                    abox = "同名フォルダが実在しています: " & newName & vbNewLine
                 Else
-                    abox = "同名ファイルの実在しています: " & aukt & vbNewLine
+                    abox = "同名ファイルの実在しています: " & newName & vbNewLine
                 End If
             End If
         Loop
@@ -594,10 +594,10 @@ Partial Public Class MainForm
             apln = apln.Nodes(ep)
             ' Tab titles show up to 16 characters in full. A 20-character name shows its first 15
             ' followed by "...".
-            If aukt.Length > 16 Then
-                aosg = aukt.Substring(0, 15) & "..."
+            If newName.Length > 16 Then
+                aosg = newName.Substring(0, 15) & "..."
             Else
-                aosg = aukt
+                aosg = newName
             End If
             If FolderTree.GetNodeCount(False) >= 1 AndAlso FolderTree.Nodes(0).Tag Is apln.Tag Then
                 SecondTabPage.Text = "2:" & aosg
@@ -639,28 +639,28 @@ Partial Public Class MainForm
 
         ' Renaming "abc" to "abcde" gives +2, and the stored counts of the enclosing nodes are
         ' shifted by that amount.
-        Dim acrc As Integer = aukt.Length - aname.Length
+        Dim lengthDelta As Integer = newName.Length - oldName.Length
         If achan = -1 Then
-            If acrc <> 0 Then Call AdjustCountsUpward(apln, NorveRaFormat.GetNextPreorderNode(apln), acrc)
+            If lengthDelta <> 0 Then Call AdjustCountsUpward(apln, NorveRaFormat.GetNextPreorderNode(apln), lengthDelta)
         Else
-            If acrc <> 0 Then
+            If lengthDelta <> 0 Then
                 If achan = 1 Then
-                    Call AdjustCountsUpward(apln, NorveRaFormat.GetNextPreorderNode(apln), acrc)
+                    Call AdjustCountsUpward(apln, NorveRaFormat.GetNextPreorderNode(apln), lengthDelta)
                 Else
                     '上位
-                    Call AdjustCountsUpward(apln.Parent, NorveRaFormat.NextSiblingOrUp(apln), acrc)
+                    Call AdjustCountsUpward(apln.Parent, NorveRaFormat.NextSiblingOrUp(apln), lengthDelta)
                 End If
             End If
         End If
 
         If achan = 0 Then
-            Call UpdateListItems(chsp, acrc, chan, acmt, 1, aukt)
+            Call UpdateListItems(chsp, lengthDelta, chan, acmt, 1, newName)
         Else
-            Call UpdateListItems(chsp, acrc, chan, acmt, 0, aukt)
+            Call UpdateListItems(chsp, lengthDelta, chan, acmt, 0, newName)
         End If
         ' The name sits at chsp + 2, after the marker and the character following it. Exactly
-        ' aname.Length characters are replaced, so the rest of the text shifts by acrc.
-        NorveRaFormat.DataText = NorveRaFormat.DataText.Substring(0, chsp + 2) & aukt & NorveRaFormat.DataText.Substring(chsp + 2 + aname.Length)
+        ' oldName.Length characters are replaced, so the rest of the text shifts by lengthDelta.
+        NorveRaFormat.DataText = NorveRaFormat.DataText.Substring(0, chsp + 2) & newName & NorveRaFormat.DataText.Substring(chsp + 2 + oldName.Length)
         NorveRaFormat.DataLength = NorveRaFormat.DataText.Length - 1
         Utilities.PendingIndex = 1
     End Sub

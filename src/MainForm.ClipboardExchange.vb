@@ -936,13 +936,13 @@ ProcEnd:
         If TreeExporter.PendingText.Length = 0 Then
             TreeExporter.ItemPrefix = CStr(NorveRaFormat.TerminatorChar)
         Else
-            TreeExporter.ItemPrefix = CStr(NorveRaFormat.TerminatorChar & TreeExporter.PendingText & vbCrLf)
+            TreeExporter.ItemPrefix = NorveRaFormat.TerminatorChar & TreeExporter.PendingText & vbCrLf
         End If
 
         If TreeExporter.DescriptionJoiner.Length = 0 Then
             TreeExporter.BranchPrefix = CStr(NorveRaFormat.TerminatorChar)
         Else
-            TreeExporter.BranchPrefix = CStr(NorveRaFormat.TerminatorChar & TreeExporter.DescriptionJoiner & vbCrLf)
+            TreeExporter.BranchPrefix = NorveRaFormat.TerminatorChar & TreeExporter.DescriptionJoiner & vbCrLf
         End If
 
         If TreeExporter.AddLabel.Length = 0 Then

@@ -31,16 +31,16 @@ Partial Public Class MainForm
             OpenObject(retName)
 
         Else
-            Dim occ As Integer = retName.LastIndexOf(NorveRaFormat.DirectorySeparator)
+            Dim separatorIndex As Integer = retName.LastIndexOf(NorveRaFormat.DirectorySeparator)
 
-            If occ <= 0 Then Exit Sub
+            If separatorIndex <= 0 Then Exit Sub
 
             _selectedPath = retName
-            ParentFolderPath = retName.Substring(0, occ)
+            ParentFolderPath = retName.Substring(0, separatorIndex)
             IsFolderSelected = 1
             IsFileSelected = 0
             _fileNames = Nothing
-            _folderNames = New String() {retName.Substring(occ + 1)}
+            _folderNames = New String() {retName.Substring(separatorIndex + 1)}
             If NorveRaFormat.DataText.Length = 0 Then
                 ' 初期ディレクトリーが設定されていない場合
                 LoadDirectory(Nothing, Nothing)
@@ -57,13 +57,13 @@ Partial Public Class MainForm
     ' アイコンと説明書式の適用
     Private Sub HandleReplaceIconClicked(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MenuItem11.Click
         Dim pSlt As Integer
-        Dim dc As Integer
+        Dim selectedCount As Integer
         Dim dummy As Integer
         Dim nForm As IconChangeDialog
-        Dim tNode As TreeNode
-        Dim f1, f2 As Boolean
+        Dim targetNode As TreeNode
+        Dim changeFolders, changeFiles As Boolean
 
-        pSlt = GetMoveState(dc, pSlt)
+        pSlt = GetMoveState(selectedCount, pSlt)
 
         '  0=項目が選択されていない
         '  1=一つの項目が選択されている（ツリービュー）
@@ -73,15 +73,15 @@ Partial Public Class MainForm
 
         If pSlt = 2 Then
             ' リストビュー中で選択されているなら
-            tNode = TreeSearchEngine.FolderTree.SelectedNode.Nodes(TreeSearchEngine.ItemList.SelectedIndices(0))
-            TreeSearchEngine.FolderTree.SelectedNode = tNode
+            targetNode = TreeSearchEngine.FolderTree.SelectedNode.Nodes(TreeSearchEngine.ItemList.SelectedIndices(0))
+            TreeSearchEngine.FolderTree.SelectedNode = targetNode
             TreeSearchEngine.FolderTree.Select()
         Else
             ' ツリービュー中で選択されているなら
-            tNode = TreeSearchEngine.FolderTree.SelectedNode
+            targetNode = TreeSearchEngine.FolderTree.SelectedNode
         End If
 
-        TreeExporter.SourceRoot = FindNodeByOffset(CType(tNode.Tag, NodeTag).Index)
+        TreeExporter.SourceRoot = FindNodeByOffset(CType(targetNode.Tag, NodeTag).Index)
         If BuildClipboardText(0, 2) = 0 Then Exit Sub
 
         nForm = New IconChangeDialog
@@ -95,58 +95,58 @@ Partial Public Class MainForm
 
         ' A folder target of 16 (無変更) or 14 (E, 対象外) leaves the folders alone, as the dialog's
         ' OK rule has it.
-        f1 = TreeSearchEngine.ItemBlockSize <> 16 AndAlso TreeSearchEngine.ItemBlockSize <> 14
-        f2 = TreeSearchEngine.PageSize <> 16
+        changeFolders = TreeSearchEngine.ItemBlockSize <> 16 AndAlso TreeSearchEngine.ItemBlockSize <> 14
+        changeFiles = TreeSearchEngine.PageSize <> 16
 
-        If TreeSearchEngine.ColumnOffset = TreeSearchEngine.ItemBlockSize Then f1 = False
-        If TreeSearchEngine.ScrollPosition = TreeSearchEngine.PageSize Then f2 = False
+        If TreeSearchEngine.ColumnOffset = TreeSearchEngine.ItemBlockSize Then changeFolders = False
+        If TreeSearchEngine.ScrollPosition = TreeSearchEngine.PageSize Then changeFiles = False
 
-        If f1 = False AndAlso f2 = False Then Exit Sub
+        If changeFolders = False AndAlso changeFiles = False Then Exit Sub
 
         System.Windows.Forms.Application.DoEvents()
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 
-        Dim a1 As Boolean = TreeSearchEngine.ColumnOffset = 16
-        Dim a2 As Char = ChrW(96 + TreeSearchEngine.ColumnOffset)
-        Dim a3 As Boolean = TreeSearchEngine.ScrollPosition = 16
-        Dim a4 As Char = ChrW(64 + TreeSearchEngine.ScrollPosition)
+        Dim allFolders As Boolean = TreeSearchEngine.ColumnOffset = 16
+        Dim folderBeforeChar As Char = ChrW(96 + TreeSearchEngine.ColumnOffset)
+        Dim allFiles As Boolean = TreeSearchEngine.ScrollPosition = 16
+        Dim fileBeforeChar As Char = ChrW(64 + TreeSearchEngine.ScrollPosition)
 
-        Dim hc1 As Integer = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar)
-        Dim hc2 As Integer = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar, hc1 + 1)
+        Dim firstSeparatorPos As Integer = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar)
+        Dim secondSeparatorPos As Integer = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar, firstSeparatorPos + 1)
 
-        Dim hc As Integer = TreeExporter.OutputText.Substring(0, hc2).LastIndexOf(NorveRaFormat.TerminatorChar)
+        Dim scanPos As Integer = TreeExporter.OutputText.Substring(0, secondSeparatorPos).LastIndexOf(NorveRaFormat.TerminatorChar)
 
-        If hc = -1 Then hc = hc2
+        If scanPos = -1 Then scanPos = secondSeparatorPos
 
-        TreeExporter.OutputText = TreeExporter.OutputText.Substring(hc1, 3) & TreeSearchEngine.FolderTree.SelectedNode.Text & TreeExporter.OutputText.Substring(hc)
-        hc = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar, 1) - 1
+        TreeExporter.OutputText = TreeExporter.OutputText.Substring(firstSeparatorPos, 3) & TreeSearchEngine.FolderTree.SelectedNode.Text & TreeExporter.OutputText.Substring(scanPos)
+        scanPos = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar, 1) - 1
 
         TreeExporter.ResetOutputBuilder()
         TreeExporter.OutputBuilder.Append(TreeExporter.OutputText)
 
         NorveRaFormat.ComputeRangeMarker()
 
-        Dim a16 As Char = ChrW(96 + TreeSearchEngine.ItemBlockSize)
-        Dim a15 As Char = ChrW(64 + TreeSearchEngine.PageSize)
+        Dim folderAfterChar As Char = ChrW(96 + TreeSearchEngine.ItemBlockSize)
+        Dim fileAfterChar As Char = ChrW(64 + TreeSearchEngine.PageSize)
 
         Do
-            hc = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar, hc + 1)
-            If hc >= TreeExporter.OutputText.Length - 1 Then Exit Do
+            scanPos = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar, scanPos + 1)
+            If scanPos >= TreeExporter.OutputText.Length - 1 Then Exit Do
 
-            If NorveRaFormat.IsBranchCode(TreeExporter.OutputText.Chars(hc + 2)) Then
-                If f1 AndAlso TreeExporter.OutputText.Chars(hc + 2) <> TreeExporter.WildcardChar Then
-                    If a1 Then
-                        TreeExporter.OutputBuilder.Chars(hc + 2) = a16
+            If NorveRaFormat.IsBranchCode(TreeExporter.OutputText.Chars(scanPos + 2)) Then
+                If changeFolders AndAlso TreeExporter.OutputText.Chars(scanPos + 2) <> TreeExporter.WildcardChar Then
+                    If allFolders Then
+                        TreeExporter.OutputBuilder.Chars(scanPos + 2) = folderAfterChar
                     Else
-                        If TreeExporter.OutputText.Chars(hc + 2) = a2 Then TreeExporter.OutputBuilder.Chars(hc + 2) = a16
+                        If TreeExporter.OutputText.Chars(scanPos + 2) = folderBeforeChar Then TreeExporter.OutputBuilder.Chars(scanPos + 2) = folderAfterChar
                     End If
                 End If
             Else
-                If f2 Then
-                    If a3 Then
-                        TreeExporter.OutputBuilder.Chars(hc + 2) = a15
+                If changeFiles Then
+                    If allFiles Then
+                        TreeExporter.OutputBuilder.Chars(scanPos + 2) = fileAfterChar
                     Else
-                        If TreeExporter.OutputText.Chars(hc + 2) = a4 Then TreeExporter.OutputBuilder.Chars(hc + 2) = a15
+                        If TreeExporter.OutputText.Chars(scanPos + 2) = fileBeforeChar Then TreeExporter.OutputBuilder.Chars(scanPos + 2) = fileAfterChar
                     End If
                 End If
             End If
@@ -164,23 +164,23 @@ Partial Public Class MainForm
             TreeExporter.OutputText = TreeExporter.OutputBuilder.ToString
             TreeExporter.ResetOutputBuilder()
 
-            Dim mD As Integer = CType(TreeExporter.SourceRoot.Tag, NodeTag).Index
-            Dim idx As Integer = NorveRaFormat.ComputeNodeOffset(TreeExporter.SourceRoot, mD, dummy, -1)
+            Dim nodeStart As Integer = CType(TreeExporter.SourceRoot.Tag, NodeTag).Index
+            Dim nodeEnd As Integer = NorveRaFormat.ComputeNodeOffset(TreeExporter.SourceRoot, nodeStart, dummy, -1)
 
-            If idx = -1 Then idx = NorveRaFormat.DataText.Length
+            If nodeEnd = -1 Then nodeEnd = NorveRaFormat.DataText.Length
 
             CaptureSelectionLabels()
             CaptureSnapshot()
 
-            NorveRaFormat.DataText = NorveRaFormat.DataText.Substring(0, mD) & TreeExporter.OutputText.Substring(1) & NorveRaFormat.DataText.Substring(idx)
+            NorveRaFormat.DataText = NorveRaFormat.DataText.Substring(0, nodeStart) & TreeExporter.OutputText.Substring(1) & NorveRaFormat.DataText.Substring(nodeEnd)
 
-            Dim l1 As Integer = TreeExporter.OutputText.Length - TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar, 4) - 1
+            Dim newLength As Integer = TreeExporter.OutputText.Length - TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar, 4) - 1
             TreeExporter.OutputText = ""
 
-            Dim xx As Integer = TreeSearchEngine.ActivePageIndex
+            Dim activePage As Integer = TreeSearchEngine.ActivePageIndex
 
-            ReplaceTreeNode(TreeExporter.SourceRoot, l1, 1)
-            MainTabs.SelectedIndex = xx
+            ReplaceTreeNode(TreeExporter.SourceRoot, newLength, 1)
+            MainTabs.SelectedIndex = activePage
 
             ' TreeViewの選択状態設定
             TreeSearchEngine.FolderTree.Select()
@@ -195,8 +195,8 @@ Partial Public Class MainForm
         Dim nForm As ResetDialog
         Dim allLevels, keepWild, setIcon, setDesc As Boolean
         Dim descChr, icoChr As Char
-        Dim l1, endPos, rmode As Integer
-        Dim tNode As TreeNode
+        Dim separatorPos, endPos, rmode As Integer
+        Dim targetNode As TreeNode
 
         lSltn = GetMoveState(startPos, lSltn)
 
@@ -204,15 +204,15 @@ Partial Public Class MainForm
 
         If lSltn = 2 Then
             ' リストビュー中で選択されていた場合
-            tNode = TreeSearchEngine.FolderTree.SelectedNode.Nodes(TreeSearchEngine.ItemList.SelectedIndices(0))
-            TreeSearchEngine.FolderTree.SelectedNode = tNode
+            targetNode = TreeSearchEngine.FolderTree.SelectedNode.Nodes(TreeSearchEngine.ItemList.SelectedIndices(0))
+            TreeSearchEngine.FolderTree.SelectedNode = targetNode
             TreeSearchEngine.FolderTree.Select()
         Else
             ' ツリービュー中で選択されていた場合
-            tNode = TreeSearchEngine.FolderTree.SelectedNode
+            targetNode = TreeSearchEngine.FolderTree.SelectedNode
         End If
 
-        TreeExporter.SourceRoot = FindNodeByOffset(CType(tNode.Tag, NodeTag).Index)
+        TreeExporter.SourceRoot = FindNodeByOffset(CType(targetNode.Tag, NodeTag).Index)
         If BuildClipboardText(0, 2) = 0 Then
             Exit Sub
         End If
@@ -233,9 +233,9 @@ Partial Public Class MainForm
         rmode = TreeSearchEngine.AddedCount
 
         startPos = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar)
-        l1 = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar, startPos + 1)
-        lSltn = TreeExporter.OutputText.Substring(0, l1).LastIndexOf(NorveRaFormat.TerminatorChar)
-        If lSltn = -1 Then lSltn = l1
+        separatorPos = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar, startPos + 1)
+        lSltn = TreeExporter.OutputText.Substring(0, separatorPos).LastIndexOf(NorveRaFormat.TerminatorChar)
+        If lSltn = -1 Then lSltn = separatorPos
         TreeExporter.OutputText = TreeExporter.OutputText.Substring(startPos, 3) & TreeExporter.SourceRoot.Text & TreeExporter.OutputText.Substring(lSltn)
 
         If rmode = 0 OrElse rmode = 2 Then
@@ -296,8 +296,8 @@ Partial Public Class MainForm
                         TreeExporter.OutputBuilder.Append(TreeExporter.OutputText.Substring(startPos))
                         Exit Do
                     End If
-                    l1 = TreeExporter.OutputText.LastIndexOf(NorveRaFormat.SeparatorChar, lSltn)
-                    If NorveRaFormat.IsBranchCode(TreeExporter.OutputText.Chars(l1 + 2)) Then
+                    separatorPos = TreeExporter.OutputText.LastIndexOf(NorveRaFormat.SeparatorChar, lSltn)
+                    If NorveRaFormat.IsBranchCode(TreeExporter.OutputText.Chars(separatorPos + 2)) Then
                         TreeExporter.OutputBuilder.Append(TreeExporter.OutputText.Substring(startPos, lSltn - startPos))
                         startPos = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar, lSltn)
                         lSltn = TreeExporter.OutputText.IndexOf(NorveRaFormat.TerminatorChar, startPos)
@@ -311,8 +311,8 @@ Partial Public Class MainForm
                         TreeExporter.OutputBuilder.Append(TreeExporter.OutputText.Substring(startPos))
                         Exit Do
                     End If
-                    l1 = TreeExporter.OutputText.LastIndexOf(NorveRaFormat.SeparatorChar, lSltn)
-                    If NorveRaFormat.IsBranchCode(TreeExporter.OutputText.Chars(l1 + 2)) Then
+                    separatorPos = TreeExporter.OutputText.LastIndexOf(NorveRaFormat.SeparatorChar, lSltn)
+                    If NorveRaFormat.IsBranchCode(TreeExporter.OutputText.Chars(separatorPos + 2)) Then
                         lSltn = TreeExporter.OutputText.IndexOf(NorveRaFormat.TerminatorChar, lSltn + 1)
                     Else
                         TreeExporter.OutputBuilder.Append(TreeExporter.OutputText.Substring(startPos, lSltn - startPos))

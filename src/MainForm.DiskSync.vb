@@ -37,7 +37,7 @@ Partial Public Class MainForm
                                  ByVal e As System.EventArgs) _
                                  Handles OptionsItem.Click
         Dim aprItms() As Integer
-        Dim sAppr() As Integer
+        Dim diskMatched() As Integer
         Dim objItms() As IO.FileInfo
         Dim rItm As Integer
         Dim nacLn As Integer
@@ -56,7 +56,7 @@ Partial Public Class MainForm
         Dim chNmbr As Char
         Dim objFInfo As IO.FileInfo
         Dim objDInfo As IO.DirectoryInfo
-        Dim XRIF_NrelForm As FolderRebuildDialog
+        Dim rebuildDialog As FolderRebuildDialog
         Dim nRitm, nSlct, nFls, nPx2, nPr, nxtSlsh, nW, nPrv, nCount, fUsr, nPos As Integer
         Dim nSlctItms, nItms As Integer
         Dim StrBuildNew As Text.StringBuilder
@@ -86,9 +86,9 @@ Partial Public Class MainForm
         wrkDCr(nFls + nItms)
         ReDim wrkSize(nFls + nItms)
 
-        ' sAppr marks disk files already matched, so two catalog entries with the same name never
+        ' diskMatched marks disk files already matched, so two catalog entries with the same name never
         ' claim one file.
-        If (nFls > 0) Then ReDim sAppr(nFls - 1)
+        If (nFls > 0) Then ReDim diskMatched(nFls - 1)
         If (nItms > 0) Then
             For rItm = 0 To nItms - 1
                 If (nFls > 0) Then
@@ -96,12 +96,12 @@ Partial Public Class MainForm
                     ' Names are compared in upper case, so entries differing only in case match.
                     fcFindElm = TreeSearchEngine.ItemList.Items(rItm + nSlctItms).Text.ToUpper
                     For Each objFInfo In objItms
-                        If (sAppr(nRitm) = 0) Then
+                        If (diskMatched(nRitm) = 0) Then
                             If (fcFindElm = objFInfo.Name.ToUpper) Then
                                 wrkAttr(rItm) = 1
                                 wrkName(rItm) = objFInfo.Name
                                 Call ReadFileTimesAndSize(objFInfo, wrkDF, wrkDCr, wrkSize, rItm)
-                                sAppr(nRitm) = 1
+                                diskMatched(nRitm) = 1
                                 nFls = nFls - 1
                                 GoTo Fnds
                             End If
@@ -125,7 +125,7 @@ Fnds:
         If (nFls > 0) Then
             nRitm = 0
             For Each objFInfo In objItms
-                If (sAppr(nRitm) = 0) Then
+                If (diskMatched(nRitm) = 0) Then
                     wrkAttr(rItm) = 1
                     wrkName(rItm) = objFInfo.Name
                     wrkInd(rItm) = 225
@@ -140,8 +140,8 @@ Fnds:
         ReDim Preserve wrkName(aw - 1), wrkInd(aw - 1), wrkAttr(aw - 1), wrkDF(aw - 1), wrkDCr(aw - 1), wrkSize(aw - 1)
         ReDim wrkTree(aw)
 
-        XRIF_NrelForm = New FolderRebuildDialog
-        With XRIF_NrelForm
+        rebuildDialog = New FolderRebuildDialog
+        With rebuildDialog
             .TopMost = Me.TopMost
             .LoadItems(aw, nItms, wrkTree, wrkInd, wrkName, wrkAttr, wrkDF, wrkDCr, wrkSize, 0)
             .HighlightLabel.Text = BuildNodeLabel(fcStrt, (nFls >= 0))
@@ -149,11 +149,11 @@ Fnds:
             If (fcStrt(fcStrt.Length - 1) <> "\"c) Then .BasePath = .BasePath & "\"
 
             ' Cancel leaves the catalog text and tree unchanged.
-            If (XRIF_NrelForm.ShowDialog = DialogResult.Cancel) Then
+            If (rebuildDialog.ShowDialog = DialogResult.Cancel) Then
                 .Dispose()
                 Exit Sub
             End If
-            nQfl = XRIF_NrelForm.RegisteredCount
+            nQfl = rebuildDialog.RegisteredCount
             .Dispose()
         End With
         Application.DoEvents()
@@ -369,7 +369,7 @@ Fnds:
     Private Sub SynchronizeDirectories(ByVal sender As System.Object, _
                                        ByVal e As System.EventArgs) Handles SettingsItem.Click
         Dim aprItms() As Integer
-        Dim observeApprd() As Integer
+        Dim diskMatched() As Integer
         Dim objItms() As IO.DirectoryInfo
         Dim rItm As Integer
         Dim nacLn As Integer
@@ -387,7 +387,7 @@ Fnds:
         Dim aw, nQfl As Integer
         Dim chNmbr As Char
         Dim objFlItms, objDInfo2, objDInfo As IO.DirectoryInfo
-        Dim XRIF_NrelForm As FolderRebuildDialog
+        Dim rebuildDialog As FolderRebuildDialog
         Dim nFls2, nRitm, nSod, nFls, nW, nPx2, nLen, nFnd, chAdj, nPrv, nCount, nHitCnt, nEnd As Integer
         Dim nsClm As TreeNode
         Dim nItms As Integer
@@ -420,7 +420,7 @@ Fnds:
              D_FLT(nFls + nItms), D_CrFLT(nFls + nItms)
             If sCheckRoot(sCheckRoot.Length - 1) <> NorveRaFormat.DirectorySeparator Then sCheckRoot = sCheckRoot & NorveRaFormat.DirectorySeparator
 
-            If (nFls > 0) Then ReDim observeApprd(nFls - 1)
+            If (nFls > 0) Then ReDim diskMatched(nFls - 1)
 
             If nItms > 0 Then
                 For Each nsClm In TreeExporter.SourceRoot.Nodes
@@ -436,9 +436,9 @@ Fnds:
                     If nSod >= 1 Then fcFindElm = fcFindElm.Substring(0, nSod)
                     If (nFls > 0) Then
                         For Each objFlItms In objItms
-                            If (observeApprd(nRitm) = 0) Then
+                            If (diskMatched(nRitm) = 0) Then
                                 If (fcFindElm = objFlItms.Name.ToUpper) Then
-                                    observeApprd(nRitm) = 1
+                                    diskMatched(nRitm) = 1
                                     nFls = nFls - 1
                                     ' A single-level match takes the disk spelling. A multi-level
                                     ' one keeps the node text.
@@ -502,7 +502,7 @@ Fnds:
             If (nFls > 0) Then
                 nRitm = 0
                 For Each objFlItms In objItms
-                    If (observeApprd(nRitm) = 0) Then
+                    If (diskMatched(nRitm) = 0) Then
                         wrkAttr(rItm) = 1
                         wrkName(rItm) = objFlItms.Name
                         wrkImage(rItm) = 224
@@ -518,16 +518,16 @@ Fnds:
             D_FLT(aw - 1), D_CrFLT(aw - 1)
             ReDim wrkTree(aw)
 
-            XRIF_NrelForm = New FolderRebuildDialog
-            With XRIF_NrelForm
+            rebuildDialog = New FolderRebuildDialog
+            With rebuildDialog
                 .TopMost = Me.TopMost
                 .LoadItems(aw, nItms, wrkTree, wrkImage, wrkName, wrkAttr, D_FLT, D_CrFLT, Nothing, 1)
                 .HighlightLabel.Text = BuildNodeLabel(LastRootPath, (nFls >= 0))
-                If (XRIF_NrelForm.ShowDialog = DialogResult.Cancel) Then
+                If (rebuildDialog.ShowDialog = DialogResult.Cancel) Then
                     .Dispose()
                     Exit Sub
                 End If
-                nQfl = XRIF_NrelForm.RegisteredCount
+                nQfl = rebuildDialog.RegisteredCount
                 .Dispose()
             End With
             Application.DoEvents()

@@ -94,11 +94,11 @@ Partial Public Class MainForm
         OpenDocumentDialog(0, "")
     End Sub
     Public Sub OpenRecentFile(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim p As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
+        Dim clickedItem As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
         Dim fname As String
         ' The menu text after its first four characters is the shortcut name in the user's Recent
         ' folder.
-        fname = Environment.GetFolderPath(Environment.SpecialFolder.Recent) + "\" + p.Text.Substring(4) + ".lnk"
+        fname = Environment.GetFolderPath(Environment.SpecialFolder.Recent) + "\" + clickedItem.Text.Substring(4) + ".lnk"
         Select Case ResolveShortcutTarget(fname)
             Case 0
                 Utilities.ShowInformation(fname + vbCrLf + "存在していません", "最近使用したファイル")
@@ -127,10 +127,10 @@ Partial Public Class MainForm
         ' While a text page is being edited, the save runs with the tree focused and focus then
         ' returns to the same text box.
         If EditState = 2 Then
-            Dim txtobj As TextBox = CType(GetActiveControl(), TextBox)
+            Dim editBox As TextBox = CType(GetActiveControl(), TextBox)
             TreeSearchEngine.FolderTree.Select()
             SaveAs(4)
-            txtobj.Select() 'テキストコントロールにフォーカスを戻す
+            editBox.Select() 'テキストコントロールにフォーカスを戻す
         Else
             SaveAs(4) '名前を付けて保存
         End If

@@ -7,17 +7,17 @@ Partial Public Class MainForm
     '   page:ページ
     '   first,second:1番目と2番目の整数
     Private Sub InsertEntry(ByVal path As String, ByVal selStart As Integer, ByVal selLength As Integer, ByVal page As Integer, ByVal first As Integer, ByVal second As Integer)
-        Dim cnf As Integer = page * 2
+        Dim stateIndex As Integer = page * 2
         Dim slot As Integer = -1
         Dim pos As Integer
         ' -2 marks a locked page: nothing is recorded.
-        If _historyA(cnf) = -2 Then
+        If _historyA(stateIndex) = -2 Then
             Return
         End If
         ' A path already recorded keeps its slot; the search runs newest first like FindEntry.
-        If _historyA(cnf) >= 0 Then
-            For ic As Integer = 0 To _historyA(cnf + 1) - 1
-                pos = (_historyA(cnf) - ic + 20) Mod 20
+        If _historyA(stateIndex) >= 0 Then
+            For ic As Integer = 0 To _historyA(stateIndex + 1) - 1
+                pos = (_historyA(stateIndex) - ic + 20) Mod 20
                 If _historyNames(page * 20 + pos) = path Then
                     slot = pos
                     Exit For
@@ -27,10 +27,10 @@ Partial Public Class MainForm
         ' Otherwise the slot after the newest one is taken (19 wraps to 0, -1 gives 0), and the
         ' count grows up to 20.
         If slot = -1 Then
-            slot = (_historyA(cnf) + 1) Mod 20
-            _historyA(cnf) = slot
-            If _historyA(cnf + 1) < 20 Then
-                _historyA(cnf + 1) += 1
+            slot = (_historyA(stateIndex) + 1) Mod 20
+            _historyA(stateIndex) = slot
+            If _historyA(stateIndex + 1) < 20 Then
+                _historyA(stateIndex + 1) += 1
             End If
             _historyNames(page * 20 + slot) = path
         End If

@@ -83,8 +83,8 @@ Partial Public Class MainForm
         Dim basePath As String = ""
         Dim lvl As Integer
         Dim nod As TreeNode
-        Dim ix As Integer
-        Dim s As String
+        Dim firstIndex As Integer
+        Dim headerComment As String
         Dim buf As String()
 
         ' From page index 3 on, or with no selection, nothing is exported.
@@ -94,10 +94,10 @@ Partial Public Class MainForm
 
 
         TreeSearchEngine.FolderTree.Select()
-        ix = ParseDepthLine(TreeSearchEngine.ContentBox.Text)
+        firstIndex = ParseDepthLine(TreeSearchEngine.ContentBox.Text)
 
 
-        s = "<!-- "
+        headerComment = "<!-- "
 
         If TreeSearchEngine.ActivePageIndex = 0 Then
             nod = TreeSearchEngine.FolderTree.SelectedNode
@@ -113,11 +113,11 @@ Partial Public Class MainForm
         ' local links.
         If ftype = 1 Then
             lvl = 0
-            s = s & "絶対パスでオブジェクトを参照しています。このファイルはどこに配置してもかまいません。 -->"
+            headerComment = headerComment & "絶対パスでオブジェクトを参照しています。このファイルはどこに配置してもかまいません。 -->"
 
         ElseIf ftype = 2 Then
             lvl = 2
-            s = s & "ドライブを除く絶対パスでオブジェクトを参照しています。このファイルはオブジェクトの存在するドライブのどこに配置してもかまいません。 -->"
+            headerComment = headerComment & "ドライブを除く絶対パスでオブジェクトを参照しています。このファイルはオブジェクトの存在するドライブのどこに配置してもかまいません。 -->"
 
         ElseIf ftype = 3 Then
             ' In relative mode lvl is the length of the selected folder's path, plus one to skip
@@ -128,33 +128,33 @@ Partial Public Class MainForm
             If lvl >= 4 Then
                 lvl = lvl + 1
             End If
-            s = s & "相対パスでオブジェクトを参照しています。このファイルはルートに対応した " & BuildNodePath(nod, False)
-            s = s & " フォルダ内に配置します。 -->"
+            headerComment = headerComment & "相対パスでオブジェクトを参照しています。このファイルはルートに対応した " & BuildNodePath(nod, False)
+            headerComment = headerComment & " フォルダ内に配置します。 -->"
         Else
             lvl = -1
-            s = s & "フォルダとファイルは無効にします。 -->"
+            headerComment = headerComment & "フォルダとファイルは無効にします。 -->"
         End If
 
 
         ' Clears earlier output so only this export is captured.
         TreeExporter.ResetOutputBuilder()
 
-        Dim avtive_title_num As Integer
-        avtive_title_num = ix
-        WriteAnchoredTree(nod, lvl, avtive_title_num, 0)
+        Dim titleIndex As Integer
+        titleIndex = firstIndex
+        WriteAnchoredTree(nod, lvl, titleIndex, 0)
 
         ' Records the first menu index this export used and the last one; after the walk
-        ' avtive_title_num is one past the last. Example: starting at 1 with four folders that
+        ' titleIndex is one past the last. Example: starting at 1 with four folders that
         ' have content gives "used_num: 1 - 4".
         Dim title_idx As String = "<!-- used_num: " & _
-            (ix).ToString & " - " & (avtive_title_num - 1).ToString & " -->"
+            (firstIndex).ToString & " - " & (titleIndex - 1).ToString & " -->"
         ' Starting at index 1 produces a whole page with the menu header and closing body tags.
         ' Any other start produces a fragment without them.
-        If ix = 1 Then
+        If firstIndex = 1 Then
             buf = New String(9) {}
             buf(0) = BuildTreeMenuHtml(18, nod.Text)
             buf(1) = vbCrLf
-            buf(2) = s
+            buf(2) = headerComment
             buf(3) = vbCrLf
             buf(4) = title_idx
             buf(5) = vbCrLf + "<ul class=a>" + vbCrLf
@@ -166,7 +166,7 @@ Partial Public Class MainForm
         Else
 
             buf = New String(7) {}
-            buf(0) = s
+            buf(0) = headerComment
             buf(1) = vbCrLf
             buf(2) = title_idx
             buf(3) = vbCrLf + "<ul class=a>" + vbCrLf
@@ -327,15 +327,15 @@ Partial Public Class MainForm
             Loop
         End If
 
-        Dim totalb As Integer = nod.GetNodeCount(False)
-        If totalb > 0 Then
+        Dim subfolderCount As Integer = nod.GetNodeCount(False)
+        If subfolderCount > 0 Then
             If found = 0 Then
                 TreeExporter.OutputBuilder.Append("<ul>" + vbCrLf)
                 found = 1
             End If
             Dim ix As Integer
 
-            For ix = 0 To totalb - 1
+            For ix = 0 To subfolderCount - 1
                 WriteTreeList(nod.Nodes(ix), lvl, depth + 1)
             Next
         End If
@@ -412,11 +412,11 @@ Partial Public Class MainForm
         End If
 
         Dim dnum As Integer = CType(nod.Tag, NodeTag).HitCount
-        Dim i_tot_fs As Integer = nod.GetNodeCount(False)
+        Dim subfolderCount As Integer = nod.GetNodeCount(False)
         Dim fill_pos As Integer
         ' Only folders with entries or subfolders get a toggle link and a <ul>. Others are written
         ' as a single line and return without using a title_index.
-        If (dnum > 0) OrElse (i_tot_fs > 0) Then
+        If (dnum > 0) OrElse (subfolderCount > 0) Then
             TreeExporter.OutputBuilder.Append(hfile + " <a href=""javaScript:treeMenu(" + title_index.ToString)
             ' Same placeholder scheme as in WriteAnchoredTree: the nine blanks later receive the
             ' index one past this subtree's last menu.
@@ -480,7 +480,7 @@ Partial Public Class MainForm
                 ' prev_dnum is the position this entry was read from. When extended ranges are on
                 ' and the low four bits of the character there equal 4, the entry is written as
                 ' plain text with no marker or link.
-                If NorveRaFormat.UseExtendedRanges AndAlso (AscW(NorveRaFormat.DataText(prev_dnum)) And 15) = 4 Then
+                If NorveRaFormat.UseExtendedRanges AndAlso (AscW(NorveRaFormat.DataText(prev_dnum)) And NorveRaFormat.LowNibbleMask) = 4 Then
                     wk = HttpUtility.HtmlEncode(dsp).Replace(" ", "&nbsp;") + hfile
                 Else
                     dsp = hclass + "【" + HttpUtility.HtmlEncode(dsp).Replace(" ", "&nbsp;") + "】</a>" + hfile
@@ -494,9 +494,9 @@ Partial Public Class MainForm
             Loop
         End If
 
-        If i_tot_fs > 0 Then
+        If subfolderCount > 0 Then
             Dim ix As Integer
-            For ix = 0 To i_tot_fs - 1
+            For ix = 0 To subfolderCount - 1
                 WriteCollapsibleTree(nod.Nodes(ix), lvl, title_index)
             Next
         End If
@@ -534,7 +534,7 @@ Partial Public Class MainForm
             p = BuildNodePath(nod, False).Substring(lvl)
         End If
 
-        Dim subpth As String = p
+        Dim linkTarget As String = p
         Dim hclass As String = "□"
         Dim swPath_is_url As Integer = 0
         Dim hfname As String = ""
@@ -552,19 +552,19 @@ Partial Public Class MainForm
                 Dim ti As Integer
                 ti = hfile.IndexOf(vbCrLf, sdx_a)
                 If ti = -1 Then
-                    subpth = hfile.Substring(sdx_a + 3).Trim()
+                    linkTarget = hfile.Substring(sdx_a + 3).Trim()
                 Else
-                    subpth = (hfile.Substring(sdx_a + 3, ti - sdx_a - 3)).Trim()
+                    linkTarget = (hfile.Substring(sdx_a + 3, ti - sdx_a - 3)).Trim()
                 End If
-                If subpth.Length >= 3 AndAlso _
-                    subpth(0) = "["c Then
+                If linkTarget.Length >= 3 AndAlso _
+                    linkTarget(0) = "["c Then
                     swPath_is_url = 1
-                    subpth = subpth.Substring(3).Trim()
+                    linkTarget = linkTarget.Substring(3).Trim()
                 End If
-                If subpth.Length = 0 Then
+                If linkTarget.Length = 0 Then
                     swPath_is_url = 0    ''普通終端dir
                 Else
-                    If swPath_is_url = 0 AndAlso subpth.IndexOf(":"c) <> 1 Then
+                    If swPath_is_url = 0 AndAlso linkTarget.IndexOf(":"c) <> 1 Then
                         swPath_is_url = 1
                     End If
                 End If
@@ -592,7 +592,7 @@ Partial Public Class MainForm
         End If
         hfile = hclass + "<span class=a>" + "【" + HttpUtility.HtmlEncode(nod.Text).Replace(" ", "&nbsp;") + "】</span>"
         If no_link = 0 OrElse swPath_is_url = 1 Then
-            hfile = "<a href=""" + HttpUtility.HtmlEncode(subpth) + """>" + hfile + "</a> "
+            hfile = "<a href=""" + HttpUtility.HtmlEncode(linkTarget) + """>" + hfile + "</a> "
         Else
             hfile = hfile & " "
         End If
@@ -602,22 +602,22 @@ Partial Public Class MainForm
         End If
 
         Dim i_udirs As Integer = CType(nod.Tag, NodeTag).HitCount
-        Dim i_tot_fs As Integer = nod.GetNodeCount(False)
-        Dim wanc As Char
+        Dim subfolderCount As Integer = nod.GetNodeCount(False)
+        Dim markChar As Char
         ' A folder text starting with "<0" writes one <br> per consecutive "0", checking at most
         ' 100 characters. Example: "<000" gives three. Any text starting with "<" also drops the
         ' folder's description.
         If hfname.Length >= 2 AndAlso _
             hfname(0) = "<"c Then
-            wanc = hfname(1)
-            If wanc = "0"c Then
+            markChar = hfname(1)
+            If markChar = "0"c Then
 
-                Dim je As Integer = hfname.Length - 1
-                If je > 100 Then
-                    je = 100
+                Dim lastIndex As Integer = hfname.Length - 1
+                If lastIndex > 100 Then
+                    lastIndex = 100
                 End If
                 Dim ix As Integer
-                For ix = 1 To je
+                For ix = 1 To lastIndex
                     If hfname(ix) = "0"c Then
                         TreeExporter.OutputBuilder.Append("<br>")
                     Else
@@ -628,8 +628,8 @@ Partial Public Class MainForm
             End If
             hfpath = "<br>"
         End If
-        If (i_udirs > 0) OrElse (i_tot_fs > 0) Then
-            Dim locl_titidx As Integer = title_index
+        If (i_udirs > 0) OrElse (subfolderCount > 0) Then
+            Dim folderMenuIndex As Integer = title_index
             ' The "P" anchors, named by menu number, are the targets of the "#P" parent links.
             TreeExporter.OutputBuilder.Append("<a name=""P" + title_index.ToString + """/>" + hfile + _
                 "<a class=a href=""javaScript:treeMenu(" + title_index.ToString)
@@ -656,12 +656,12 @@ Partial Public Class MainForm
             title_index = title_index + 1
 
             Dim sisters As Integer = 0
-            Dim hfa As String = ""
+            Dim indentSpaces As String = ""
             Dim dnum As Integer = i_udirs
 
             If i_udirs > 0 Then
                 Dim prev_dnum As Integer = dnum
-                Dim iphax As String = ""
+                Dim entryDescription As String = ""
                 Do
 
                     wk = NorveRaFormat.ReadNodeEntryNoTerm(dnum)
@@ -678,7 +678,7 @@ Partial Public Class MainForm
                         wk = hfname
 
                         SplitTextLine(hfile, key, storr)
-                        iphax = hfile
+                        entryDescription = hfile
                         Dim sdx_a As Integer = hfile.IndexOf("*||")
                         If sdx_a <> -1 Then
                             Dim ti As Integer = hfile.IndexOf(vbCrLf, sdx_a)
@@ -729,25 +729,25 @@ Partial Public Class MainForm
 
 
                     sisters = sisters + 1
-                    hfa = ""
+                    indentSpaces = ""
                     ' An entry text of "<=" followed by a character c and a run of c gives one
                     ' &nbsp; per repeat after the first c, and the entry's description is dropped.
                     ' Example: "<=---x" gives two &nbsp;. A control character is not taken as c.
                     ' The indent only appears when the entry is written as plain text below.
-                    If iphax.Length >= 4 AndAlso _
-                        iphax.Substring(0, 2) = "<=" Then
-                        wanc = iphax(2)
-                        If Char.IsControl(wanc) = False Then
-                            Dim je As Integer = iphax.Length - 1
+                    If entryDescription.Length >= 4 AndAlso _
+                        entryDescription.Substring(0, 2) = "<=" Then
+                        markChar = entryDescription(2)
+                        If Char.IsControl(markChar) = False Then
+                            Dim lastIndex As Integer = entryDescription.Length - 1
                             Dim ix As Integer
-                            For ix = 3 To je
-                                If wanc = iphax(ix) Then
-                                    hfa = hfa + "&nbsp;"
+                            For ix = 3 To lastIndex
+                                If markChar = entryDescription(ix) Then
+                                    indentSpaces = indentSpaces + "&nbsp;"
                                 Else
                                     Exit For
                                 End If
                             Next
-                            iphax = ""
+                            entryDescription = ""
                             hfile = "<br>"
                         End If
                     End If
@@ -755,18 +755,18 @@ Partial Public Class MainForm
                     ' checking at most 100 characters, instead of the entry itself. Example:
                     ' "<00x" gives two. Text handled by "<=" above is cleared, so it never reaches
                     ' this check.
-                    If iphax.Length >= 2 AndAlso _
-                        iphax(0) = "<"c AndAlso iphax(1) = "0"c Then
-                        wanc = iphax(1)
-                        If wanc = "0"c Then
+                    If entryDescription.Length >= 2 AndAlso _
+                        entryDescription(0) = "<"c AndAlso entryDescription(1) = "0"c Then
+                        markChar = entryDescription(1)
+                        If markChar = "0"c Then
 
-                            Dim je As Integer = iphax.Length - 1
-                            If je > 100 Then
-                                je = 100
+                            Dim lastIndex As Integer = entryDescription.Length - 1
+                            If lastIndex > 100 Then
+                                lastIndex = 100
                             End If
                             Dim ix As Integer
-                            For ix = 1 To je
-                                If iphax(ix) = "0"c Then
+                            For ix = 1 To lastIndex
+                                If entryDescription(ix) = "0"c Then
                                     TreeExporter.OutputBuilder.Append("<br>" + vbCrLf)
                                 Else
                                     Exit For
@@ -775,17 +775,17 @@ Partial Public Class MainForm
                         End If
                     Else
                         If NorveRaFormat.UseExtendedRanges _
-                        AndAlso (AscW(NorveRaFormat.DataText(prev_dnum + 1)) And 15) = 4 Then
-                            hfname = "<span>" + hfa +
+                        AndAlso (AscW(NorveRaFormat.DataText(prev_dnum + 1)) And NorveRaFormat.LowNibbleMask) = 4 Then
+                            hfname = "<span>" + indentSpaces +
                                 HttpUtility.HtmlEncode(wk).Replace(" ", "&nbsp;") + "</span>"
                         ElseIf sisters Mod 5 = 0 Then
-                            hfname = hfname + " <a class=b href=""#P" + locl_titidx.ToString + """>◆親へ</a>"
+                            hfname = hfname + " <a class=b href=""#P" + folderMenuIndex.ToString + """>◆親へ</a>"
                         End If
                         TreeExporter.OutputBuilder.Append(hfname + hfile + vbCrLf)
                     End If
 
                     prev_dnum = dnum
-                    iphax = ""
+                    entryDescription = ""
                     If dnum = 0 Then
                         Exit Do
                     End If
@@ -793,18 +793,18 @@ Partial Public Class MainForm
             End If
 
 
-            If i_tot_fs > 0 Then
+            If subfolderCount > 0 Then
                 Dim ix As Integer
-                For ix = 0 To i_tot_fs - 1
+                For ix = 0 To subfolderCount - 1
                     ' Numbering continues after the file entries. Every fifth item gets the
                     ' positive parent index, so a leaf folder there shows its "◆親へ" link; the
                     ' others get the negative one. Example: 3 entries then 4 subfolders make the
                     ' subfolders items 4 to 7, and only the second subfolder is linked.
                     sisters = sisters + 1
                     If (sisters Mod 5) = 0 Then
-                        dnum = locl_titidx
+                        dnum = folderMenuIndex
                     Else
-                        dnum = -locl_titidx
+                        dnum = -folderMenuIndex
                     End If
 
 

@@ -49,9 +49,9 @@ End Function
 Private Function BuildTreeMenuHtml(ByVal nPadding As Integer, ByVal title As String) As String
 ' treeMenu(M, N) toggles block aM; when opening, it closes a(M+1) to a(N-1), and an N more than
 ' 300 past M closes nothing.
-Dim strx() As String = {"<HTML>" & vbCrLf & "<HEAD>" & vbCrLf & "<TITLE>", title, "</TITLE>" & vbCrLf & "<SCRIPT language=""JavaScript"">" & vbCrLf & "<!--" & vbCrLf & "function treeMenu(M, N) {" & vbCrLf & "  if(N > M + 300) N = M+1;" & vbCrLf & "  tMenu = document.all['a' + M].style;" & vbCrLf & "  if(tMenu.display == 'block') tMenu.display = 'none';" & vbCrLf & "  else{ if(M == 0)M++;" & vbCrLf & "    for(i=M+1;i<N;i++) if (document.all['a' + i].style.display == 'block') document.all['a' + i].style.display = 'none';" & vbCrLf & "    tMenu.display = 'block';" & vbCrLf & "  }" & vbCrLf & "}" & vbCrLf & "//-->" & vbCrLf & "</SCRIPT>" & vbCrLf & "</HEAD>" & vbCrLf & vbCrLf & "<style type='text/css'>" & vbCrLf & "<!--" & vbCrLf & "ul.a {" & vbCrLf & "padding-left: 0px;" & vbCrLf & "margin-left: 0px;" & vbCrLf & "}" & vbCrLf & "ul {" & vbCrLf & "padding-left: ", nPadding.ToString(), "px;" & vbCrLf & "margin-left: 0px;" & vbCrLf & "}" & vbCrLf & "span.a { font-weight:bold; }" & vbCrLf & "span.b { font-weight:normal; }" & vbCrLf & "a.a { color:green; font-weight:bold; }" & vbCrLf & "a.b { color:orange; font-weight:normal; }" & vbCrLf & "-->" & vbCrLf & "</style>" & vbCrLf & vbCrLf & "<body>" & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & "" & vbCrLf & ""}
+Dim parts() As String = {"<HTML>" & vbCrLf & "<HEAD>" & vbCrLf & "<TITLE>", title, "</TITLE>" & vbCrLf & "<SCRIPT language=""JavaScript"">" & vbCrLf & "<!--" & vbCrLf & "function treeMenu(M, N) {" & vbCrLf & "  if(N > M + 300) N = M+1;" & vbCrLf & "  tMenu = document.all['a' + M].style;" & vbCrLf & "  if(tMenu.display == 'block') tMenu.display = 'none';" & vbCrLf & "  else{ if(M == 0)M++;" & vbCrLf & "    for(i=M+1;i<N;i++) if (document.all['a' + i].style.display == 'block') document.all['a' + i].style.display = 'none';" & vbCrLf & "    tMenu.display = 'block';" & vbCrLf & "  }" & vbCrLf & "}" & vbCrLf & "//-->" & vbCrLf & "</SCRIPT>" & vbCrLf & "</HEAD>" & vbCrLf & vbCrLf & "<style type='text/css'>" & vbCrLf & "<!--" & vbCrLf & "ul.a {" & vbCrLf & "padding-left: 0px;" & vbCrLf & "margin-left: 0px;" & vbCrLf & "}" & vbCrLf & "ul {" & vbCrLf & "padding-left: ", nPadding.ToString(), "px;" & vbCrLf & "margin-left: 0px;" & vbCrLf & "}" & vbCrLf & "span.a { font-weight:bold; }" & vbCrLf & "span.b { font-weight:normal; }" & vbCrLf & "a.a { color:green; font-weight:bold; }" & vbCrLf & "a.b { color:orange; font-weight:normal; }" & vbCrLf & "-->" & vbCrLf & "</style>" & vbCrLf & vbCrLf & "<body>" & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & "" & vbCrLf & ""}
 
-Return String.Concat(strx)
+Return String.Concat(parts)
 End Function
 
 ''' <summary>
@@ -76,15 +76,15 @@ End Function
 
 Private Sub EnumerateChildWindows(ByVal nwinHdl As Integer, ByVal nDepth As Integer, ByRef r1 As WindowApi.WindowInfo)
 Dim nwini As Integer
-Dim cls As WindowApi.TextBuffer, txtB As String = Nothing
+Dim cls As WindowApi.TextBuffer, stateText As String = Nothing
 Dim txtAdd As String
 Dim indent As String = New String("."c, nDepth)
 
 Dim txt As String
-Dim nCharCount2 As Integer
+Dim textLength As Integer
 
 ''"Edit"のウインドウを元にタイトル文字を探す
-Dim nwin1 As Integer = nwinHdl
+Dim currentWindow As Integer = nwinHdl
 nwini = nwinHdl
 
 Dim PE As New WindowApi.WindowInfo
@@ -92,16 +92,16 @@ Dim PE As New WindowApi.WindowInfo
 PE.Size = Marshal.SizeOf(PE)
 
 Do
-  WindowApi.GetClassName(nwin1, cls, 300)
+  WindowApi.GetClassName(currentWindow, cls, 300)
  If cls.Text.Length > 0 Then
 
   If _keyIndex = 1 Then
-       If WindowApi.IsWindowVisible(nwin1) Then txtB = " 可視" Else txtB = " 不可視"
-       If WindowApi.GetWindowInfo(nwin1, PE) <> 0 Then
+       If WindowApi.IsWindowVisible(currentWindow) Then stateText = " 可視" Else stateText = " 不可視"
+       If WindowApi.GetWindowInfo(currentWindow, PE) <> 0 Then
 
-        txtB &= " 位置(" & PE.WindowLeft.ToString & "," & PE.WindowTop.ToString & ")"
-        txtB &= " 相対位置(" & (PE.WindowLeft - r1.ClientLeft).ToString & "," & (PE.WindowTop - r1.ClientTop).ToString & ")"
-        txtB &= " サイズ(" & (PE.WindowRight - PE.WindowLeft).ToString & "," & (PE.WindowBottom - PE.WindowTop).ToString & ")"
+        stateText &= " 位置(" & PE.WindowLeft.ToString & "," & PE.WindowTop.ToString & ")"
+        stateText &= " 相対位置(" & (PE.WindowLeft - r1.ClientLeft).ToString & "," & (PE.WindowTop - r1.ClientTop).ToString & ")"
+        stateText &= " サイズ(" & (PE.WindowRight - PE.WindowLeft).ToString & "," & (PE.WindowBottom - PE.WindowTop).ToString & ")"
        Else
         PE = New WindowApi.WindowInfo : PE.Size = Marshal.SizeOf(PE)
        End If
@@ -113,20 +113,20 @@ Do
        TreeExporter.OutputBuilder.Append(vbCrLf & indent & PE.WindowTop.ToString("X3") & PE.WindowLeft.ToString("X3") & " " & cls.Text)
 
        cls.Text = ""
-       WindowApi.GetWindowText(nwin1, cls, 300)
+       WindowApi.GetWindowText(currentWindow, cls, 300)
        txt = ""
        txtAdd = ""
 
-        nCharCount2 = cls.Text.Length
+        textLength = cls.Text.Length
         ' Text of up to 40 characters is shown inline; empty or longer text is fetched again by
         ' WM_GETTEXT into the large buffer, since GetWindowText stops at 300.
-        If nCharCount2 > 0 AndAlso nCharCount2 <= 40 Then
+        If textLength > 0 AndAlso textLength <= 40 Then
             txt = cls.Text   '' 1行目に全部書いている場合はそのまま表示
         Else
             _childTextBuffer.Remove(0, _childTextBuffer.Length)
-            WindowApi.SendMessageXX(nwin1, 13, 1000000, _childTextBuffer)   '' WM_GETTEXT
+            WindowApi.SendMessageXX(currentWindow, 13, 1000000, _childTextBuffer)   '' WM_GETTEXT
 
-            If nCharCount2 > 0 OrElse _childTextBuffer.Length > 0 Then
+            If textLength > 0 OrElse _childTextBuffer.Length > 0 Then
                 If _childTextBuffer.Length = 0 Then
                     txtAdd = vbCrLf & cls.Text
                 Else
@@ -145,17 +145,17 @@ Do
             txt = txt.Replace(vbCrLf, vbLf).Replace(vbLf & ".", vbLf & " .").Replace(vbLf, vbCrLf)
         End If
 
-        ' txtB begins " 可視" or " 不可視", so the character at index 1 is "可" only for visible
+        ' stateText begins " 可視" or " 不可視", so the character at index 1 is "可" only for visible
         ' windows; visible ones get 【】 brackets and hidden ones ［］.
-        If txtB.Chars(1) = "可"c Then
-            TreeExporter.OutputBuilder.Append(vbCrLf & "【" & txt & "】" & txtB & txtAdd)
+        If stateText.Chars(1) = "可"c Then
+            TreeExporter.OutputBuilder.Append(vbCrLf & "【" & txt & "】" & stateText & txtAdd)
         Else
-            TreeExporter.OutputBuilder.Append(vbCrLf & "［" & txt & "］" & txtB & txtAdd)
+            TreeExporter.OutputBuilder.Append(vbCrLf & "［" & txt & "］" & stateText & txtAdd)
         End If
 
   Else
        If cls.Text = "Edit" Then
-        WindowApi.SendMessageX(nwin1, 13, 300, cls)   '' WM_GETTEXT
+        WindowApi.SendMessageX(currentWindow, 13, 300, cls)   '' WM_GETTEXT
         ' Only text with "://" at index 4 or later counts as an address, so the scheme must be at
         ' least four characters long.
         If cls.Text.Length > 0 AndAlso cls.Text.IndexOf("://") >= 4 Then
@@ -169,41 +169,41 @@ Do
        End If
   End If
  End If
-    If WindowApi.GetWindow(nwin1, 5) <> 0 Then EnumerateChildWindows(WindowApi.GetWindow(nwin1, 5), nDepth + 1, PE)   '' GW_CHILD
+    If WindowApi.GetWindow(currentWindow, 5) <> 0 Then EnumerateChildWindows(WindowApi.GetWindow(currentWindow, 5), nDepth + 1, PE)   '' GW_CHILD
     If _keyIndex >= 100 Then Exit Do 'URLを取得済み
     ' At depth 1 only the given window and its children are walked, never its siblings.
     If nDepth = 1 Then Exit Do
 
-    nwin1 = WindowApi.GetWindow(nwin1, 2)   '' GW_HWNDNEXT
+    currentWindow = WindowApi.GetWindow(currentWindow, 2)   '' GW_HWNDNEXT
     ' Stops when the sibling chain ends or wraps back to the starting window.
-    If nwin1 = 0 OrElse nwin1 = nwini Then Exit Do 'nwini=指定以外も一周してしまう場合の対策
+    If currentWindow = 0 OrElse currentWindow = nwini Then Exit Do 'nwini=指定以外も一周してしまう場合の対策
 Loop
 End Sub
 
 'IEから現在のタイトルとURLを取得してコピー
 Private Sub CopyIeUrl()
-Dim nMax, nwini As Integer, ti As String
+Dim nMax, nwini As Integer, windowTitle As String
 Dim title As String = " - Windows Internet Explorer"
 Dim pli As Integer, PE As WindowApi.WindowInfo
-Dim A As New ArrayList()
-WindowApi.CollectWindows(A)
+Dim windows As New ArrayList()
+WindowApi.CollectWindows(windows)
 
 ' _keyIndex 0 makes EnumerateChildWindows look for the address instead of listing windows.
 _copiedUrls = "" : _keyIndex = 0
 
 ''URLリンクの取得
-For nMax = 0 To A.Count \ 3 - 1
-    pli = CInt(A.Item(nMax * 3 + 2))
+For nMax = 0 To windows.Count \ 3 - 1
+    pli = CInt(windows.Item(nMax * 3 + 2))
     If pli >= 0 AndAlso pli <= 4 Then
-       nwini = CInt(A.Item(nMax * 3 + 1))
+       nwini = CInt(windows.Item(nMax * 3 + 1))
        If nwini <> Me.Handle.ToInt32 Then '自分自身のウインドウは除く
-          ti = CStr(A.Item(nMax * 3))
+          windowTitle = CStr(windows.Item(nMax * 3))
 
-          If ti.EndsWith(title) Then
+          If windowTitle.EndsWith(title) Then
              PE = New WindowApi.WindowInfo : PE.Size = Marshal.SizeOf(PE) 'Size にセットしないとぜんぶ０返し
              EnumerateChildWindows(nwini, 1, PE)
              ' The result has the form "page title || address".
-             If _copiedUrls.Length > 0 Then _copiedUrls = ti.Substring(0, ti.Length - title.Length) & " || " & _copiedUrls
+             If _copiedUrls.Length > 0 Then _copiedUrls = windowTitle.Substring(0, windowTitle.Length - title.Length) & " || " & _copiedUrls
              Exit For
           End If
        End If
@@ -216,12 +216,12 @@ If _copiedUrls.Length = 0 Then
 End If
 
 ' JumpCommandText is swapped in only for InsertCommandText and then put back.
-Dim ki As String = TreeSearchEngine.JumpCommandText
+Dim savedJumpText As String = TreeSearchEngine.JumpCommandText
 TreeSearchEngine.JumpCommandText = _copiedUrls
 
  InsertCommandText(Nothing, Nothing)
 
-TreeSearchEngine.JumpCommandText = ki
+TreeSearchEngine.JumpCommandText = savedJumpText
 
 _copiedUrls = ""
 End Sub
@@ -303,7 +303,7 @@ LastRootPath = ResolveSelectionText()
     TreeExporter.OmitDirectories = 0
     TreeExporter.SkipChildren = 0
 
-    Dim ka As String = BuildStatusMessage(i, os2)
+    Dim statusText As String = BuildStatusMessage(i, os2)
 
     Utilities.MessageTitle = "ツリーの再構築"
 
@@ -312,7 +312,7 @@ LastRootPath = ResolveSelectionText()
 
     ' Command and LeafCount are set before Start so the worker sees them.
     Utilities.WorkerThread = New System.Threading.Thread(AddressOf TreeExporter.ExecuteCommand)
-    StatusLabel.Text = ka
+    StatusLabel.Text = statusText
     TreeExporter.Command = 10
     TreeExporter.LeafCount = 1
     Utilities.WorkerThread.Start()

@@ -358,7 +358,7 @@ Partial Public Class MainForm
 			End If
 		End If
 		TreeSearchEngine.ItemList.SelectedIndices.Clear()
-		TreeSearchEngine.ItemList.Items(CInt(index)).Selected = True
+		TreeSearchEngine.ItemList.Items(index).Selected = True
 
 		EnsureListItemVisible()
 
@@ -450,7 +450,7 @@ Partial Public Class MainForm
 			index = TreeSearchEngine.ItemList.Items.Count - 1
 		End If
 		TreeSearchEngine.ItemList.SelectedIndices.Clear()
-		TreeSearchEngine.ItemList.Items(CInt(index)).Selected = True
+		TreeSearchEngine.ItemList.Items(index).Selected = True
 
 		EnsureListItemVisible()
 

@@ -9,21 +9,21 @@ Partial Public Class MainForm
         ' Each subset owns 20 name slots and 20 groups of 4 integers; subset 1, for example,
         ' starts at name 20 and integer 80.
         Dim subPtr As Integer = subset * 20 * 4
-        Dim cnf As Integer = subset * 2
+        Dim pairIndex As Integer = subset * 2
         Dim addr As Integer = subset * 20
         Dim pos As Integer
         ' _historyA holds a pair per subset: the newest slot and the number of used slots. A
         ' start of -1 or lower means the subset is empty, and index is set to -1.
-        Dim startp As Integer = _historyA(cnf)
-        Dim cnt As Integer = _historyA(cnf + 1)
-        If startp <= -1 Then
+        Dim newestSlot As Integer = _historyA(pairIndex)
+        Dim usedCount As Integer = _historyA(pairIndex + 1)
+        If newestSlot <= -1 Then
             index = -1
             Return -1
         End If
         ' Slots are searched newest first, wrapping from 0 back to 19; e.g. start 2 with 5
         ' entries visits 2, 1, 0, 19, 18.
-        For ic As Integer = 0 To cnt - 1
-            pos = startp - ic
+        For ic As Integer = 0 To usedCount - 1
+            pos = newestSlot - ic
             If pos < 0 Then
                 pos = pos + 20
             End If
@@ -96,36 +96,36 @@ Partial Public Class MainForm
 
     'テーブルの内容を出力する
     Private Sub AppendDebugDump()
-        Dim subPtr, cnf, addr, ent, pnt, num As Integer
+        Dim subPtr, pairIndex, addr, newestSlot, usedCount, slotBase As Integer
         Dim buf As String = ""
 
-        For bc As Integer = 0 To 2
-            subPtr = bc * 20 * 4
-            cnf = bc * 2
-            addr = bc * 20
-            ent = _historyA(cnf)
-            pnt = _historyA(cnf + 1)
-            If ent = -1 Then
-                pnt = 0
+        For subset As Integer = 0 To 2
+            subPtr = subset * 20 * 4
+            pairIndex = subset * 2
+            addr = subset * 20
+            newestSlot = _historyA(pairIndex)
+            usedCount = _historyA(pairIndex + 1)
+            If newestSlot = -1 Then
+                usedCount = 0
             End If
-            buf = buf & "===== " & bc.ToString() & " =====" & vbCrLf
-            If pnt >= 1 Then
+            buf = buf & "===== " & subset.ToString() & " =====" & vbCrLf
+            If usedCount >= 1 Then
                 ' Each subset is listed newest first: from the start slot down to 0, then,
                 ' once all 20 slots are used, from 19 down to the slot after the start.
-                For cnt As Integer = ent To 0 Step -1
-                    num = subPtr + cnt * 4
-                    buf = buf & cnt.ToString() & "  " & _historyNames(addr + cnt)
+                For slot As Integer = newestSlot To 0 Step -1
+                    slotBase = subPtr + slot * 4
+                    buf = buf & slot.ToString() & "  " & _historyNames(addr + slot)
                     For i As Integer = 0 To 3
-                        buf = buf & " " & _cellValues(num + i).ToString()
+                        buf = buf & " " & _cellValues(slotBase + i).ToString()
                     Next
                     buf = buf & vbCrLf
                 Next
-                If pnt = 20 Then
-                    For cnt As Integer = 19 To ent + 1 Step -1
-                        num = subPtr + cnt * 4
-                        buf = buf & cnt.ToString() & "  " & _historyNames(addr + cnt)
+                If usedCount = 20 Then
+                    For slot As Integer = 19 To newestSlot + 1 Step -1
+                        slotBase = subPtr + slot * 4
+                        buf = buf & slot.ToString() & "  " & _historyNames(addr + slot)
                         For i As Integer = 0 To 3
-                            buf = buf & " " & _cellValues(num + i).ToString()
+                            buf = buf & " " & _cellValues(slotBase + i).ToString()
                         Next
                         buf = buf & vbCrLf
                     Next
@@ -262,10 +262,10 @@ Partial Public Class MainForm
 
     Public Sub FinishOperation(ByVal sw As Integer)
 
-        Dim i, sb1, st1 As Integer
-        Dim xa As String
-        Dim mva As FormWindowState
-        Dim ch As Integer
+        Dim i, sb1, viewResult As Integer
+        Dim savedHeader As String
+        Dim savedState As FormWindowState
+        Dim blockLength As Integer
         ' Join makes sure the worker has finished with its results before they are read below.
         Utilities.WorkerThread.Join()
         ' MaxDepth 1 means the job was cancelled and the cancel or closing handler has already
@@ -303,10 +303,10 @@ Partial Public Class MainForm
                 ' The output is moved into DataText and cleared, so it is held only once.
                 NorveRaFormat.DataText = TreeExporter.OutputText
                 TreeExporter.OutputText = ""
-                st1 = ApplyViewMode(_selectedNodeIndex, _clipboardIndex)
+                viewResult = ApplyViewMode(_selectedNodeIndex, _clipboardIndex)
                 ' A negative result ends the run without restoring the selection or showing a
                 ' message.
-                If st1 < 0 Then
+                If viewResult < 0 Then
                     ClearDetailText()
                     Return
                 End If
@@ -342,10 +342,10 @@ Partial Public Class MainForm
                 ' The block starts with "Dir31", characters 1 to 10 of the header buffer and
                 ' 245 spaces, ahead of the tree text.
                 TreeExporter.OutputText = "Dir31" & NorveRaFormat.HeaderBuffer.ToString().Substring(1, 10) & New String(" "c, 245) & TreeExporter.OutputText
-                ch = TreeExporter.OutputText.Length()
+                blockLength = TreeExporter.OutputText.Length()
                 ' The length is prepended as 8 hex digits, e.g. a 300-character block gets
                 ' "0000012C" in front.
-                TreeExporter.OutputText = ch.ToString("X8") & TreeExporter.OutputText
+                TreeExporter.OutputText = blockLength.ToString("X8") & TreeExporter.OutputText
                 WriteSharedMemory(TreeExporter.OutputText)
                 ' sb1 now includes the 8-digit prefix, so the reader is given the full size
                 ' written to shared memory.
@@ -364,9 +364,9 @@ Partial Public Class MainForm
             ' ErrorCount is 1 and HeaderText is saved only while CommitPathEdit runs; both are
             ' restored right after it.
             TreeExporter.ErrorCount = 1
-            xa = TreeExporter.HeaderText
+            savedHeader = TreeExporter.HeaderText
             sb1 = CommitPathEdit()
-            TreeExporter.HeaderText = xa
+            TreeExporter.HeaderText = savedHeader
             TreeExporter.ErrorCount = 0
             ' 0 restores the selection and page; 1 adds the note that nothing changed.
             If sb1 = 0 Then
@@ -418,9 +418,9 @@ Partial Public Class MainForm
             ' For 9 no text is shown; minimizing and restoring the previous state takes the
             ' place of the message.
             If sb1 = 9 Then
-                mva = Me.WindowState
+                savedState = Me.WindowState
                 Me.WindowState = FormWindowState.Minimized
-                Me.WindowState = mva
+                Me.WindowState = savedState
             Else
                 Utilities.ShowInfo(TreeExporter.TextPrefix)
             End If
@@ -474,15 +474,15 @@ Partial Public Class MainForm
     Private Overloads Sub OnFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Dim xc As String
         Dim hkey1 As Microsoft.Win32.RegistryKey = Nothing
-        Dim cm As Integer
+        Dim jobRunning As Integer
         ' Closing during a running job repeats the cancel sequence of CancelOperation, but
         ' here a failed Suspend keeps the window open.
         If Utilities.WorkerThread Is Nothing OrElse Utilities.WorkerThread.ThreadState <> Threading.ThreadState.Running Then
-            cm = 0
+            jobRunning = 0
         Else
-            cm = 1
+            jobRunning = 1
         End If
-        If cm Then
+        If jobRunning Then
             Try
                 Utilities.WorkerThread.Suspend()
             Catch
@@ -589,15 +589,15 @@ Partial Public Class MainForm
         _arrangeMenu.ShowCheckMargin = True
         'Tbb_W
         _contextMenuD.Items.Clear()
-        Dim wm() As String = "前面へ(&0)|左(&1)|右(&2)|上(&3)|下(&4)|左上(&5)|右上(&6)|左下(&7)|右下(&8)|最大化(&9)|最小化(&S)|キャンセル(&C)".Split("|"c)
+        Dim arrangeCaptions() As String = "前面へ(&0)|左(&1)|右(&2)|上(&3)|下(&4)|左上(&5)|右上(&6)|左下(&7)|右下(&8)|最大化(&9)|最小化(&S)|キャンセル(&C)".Split("|"c)
         i = 0
-        For Each iy As String In wm
-            Dim buf As String = iy
+        For Each caption As String In arrangeCaptions
+            Dim buf As String = caption
             ' Each item's Tag is its index 0 to 11, which is also its CreateIcon kind; kind 11
             ' gives the cancel item a blank icon.
-            Dim xd As System.Windows.Forms.ToolStripItem = _contextMenuD.Items.Add(buf, Nothing, AddressOf HandleTabMenuClick)
-            xd.Image = CreateIcon(i)
-            xd.Tag = i
+            Dim arrangeItem As System.Windows.Forms.ToolStripItem = _contextMenuD.Items.Add(buf, Nothing, AddressOf HandleTabMenuClick)
+            arrangeItem.Image = CreateIcon(i)
+            arrangeItem.Tag = i
             i = i + 1
         Next
         '実行開始の画面配置
@@ -637,17 +637,17 @@ Partial Public Class MainForm
             New ToolStripMenuItem("すべてのツールバーを上部一列に配置(&4)"),
             New ToolStripMenuItem("キャンセル(&C)")})
             i = 0
-            For Each ik As ToolStripItem In _contextMenuA.Items
+            For Each menuEntry As ToolStripItem In _contextMenuA.Items
                 ' Index 7 opens the bar submenu; items from 8 on run RunToolMenuCommand, which
                 ' can tell them apart by the Tag set to their index.
                 If i >= 7 Then
                     If i = 7 Then
                         DirectCast(_contextMenuA.Items(i), System.Windows.Forms.ToolStripMenuItem).DropDown = _contextMenuG
                     Else
-                        AddHandler ik.Click, AddressOf RunToolMenuCommand
+                        AddHandler menuEntry.Click, AddressOf RunToolMenuCommand
                     End If
                 End If
-                ik.Tag = i
+                menuEntry.Tag = i
                 i = i + 1
             Next
             AddHandler _contextMenuA.Opening, AddressOf OnContextMenuOpening

@@ -558,11 +558,11 @@ Eme:
         Dim fis As IO.FileStream
         Dim buf As String       '親フォルダ
         Dim nam As String
-        Dim fr1 As String       '実行文字列
-        Dim bu3 As String       'フルパス
+        Dim commandText As String       '実行文字列
+        Dim fullPath As String       'フルパス
         Dim sli() As String     '<->リスト　分解した文字格納
         Dim ext As String       '拡張子
-        Dim lia As String       '拡張子(大文字)
+        Dim upperExt As String       '拡張子(大文字)
         Dim fol As System.IO.FileInfo
         Dim apb As Integer
         Dim ers As String
@@ -575,19 +575,19 @@ Eme:
         If startIndex <= 0 OrElse startIndex = nam.Length - 1 Then Return 0
 
         ext = nam.Substring(startIndex + 1)
-        lia = ext.ToUpper
-        fr1 = ""
-        apb = TreeSearchEngine.ReadExecutionText(fr1)
+        upperExt = ext.ToUpper
+        commandText = ""
+        apb = TreeSearchEngine.ReadExecutionText(commandText)
         If apb = 0 Then Return 0
 
         If nam.IndexOf("=!") >= 0 Then
-            bu3 = ExpandDrivePath(nam)
-            If bu3 = nam Then Return 0
+            fullPath = ExpandDrivePath(nam)
+            If fullPath = nam Then Return 0
             Try
-                fol = New System.IO.FileInfo(bu3)
+                fol = New System.IO.FileInfo(fullPath)
                 buf = fol.DirectoryName
                 nam = fol.Name
-                If buf.Length = 0 OrElse bu3.Length = 0 Then Return 0
+                If buf.Length = 0 OrElse fullPath.Length = 0 Then Return 0
             Catch
                 Return 0
             End Try
@@ -597,36 +597,36 @@ Eme:
         End If
 
         If buf.Length = 3 Then
-            bu3 = buf & nam
+            fullPath = buf & nam
         Else
-            bu3 = buf & "\" & nam
+            fullPath = buf & "\" & nam
         End If
-        If Utilities.DirectoryExists(buf) = False OrElse Utilities.FileExists(bu3) Then Return 0
+        If Utilities.DirectoryExists(buf) = False OrElse Utilities.FileExists(fullPath) Then Return 0
 
-        If fr1.Length <= 3 Then Return 0
-        If fr1.Substring(0, 3) = "<->" Then
+        If commandText.Length <= 3 Then Return 0
+        If commandText.Substring(0, 3) = "<->" Then
             startIndex = 3
         Else
-            startIndex = fr1.IndexOf(ControlChars.NewLine & "<->")
+            startIndex = commandText.IndexOf(ControlChars.NewLine & "<->")
             If startIndex = -1 Then Return 0
             startIndex += 5
         End If
-        endIndex = fr1.IndexOf(ControlChars.NewLine, startIndex)
-        If endIndex = -1 Then endIndex = fr1.Length
+        endIndex = commandText.IndexOf(ControlChars.NewLine, startIndex)
+        If endIndex = -1 Then endIndex = commandText.Length
         If endIndex = startIndex Then Return 0
-        fr1 = fr1.Substring(startIndex, endIndex - startIndex).Trim
-        If fr1.Length = 0 Then Return 0
+        commandText = commandText.Substring(startIndex, endIndex - startIndex).Trim
+        If commandText.Length = 0 Then Return 0
         apb = 0
-        sli = fr1.ToUpper.Split(","c)
+        sli = commandText.ToUpper.Split(","c)
         For Each part As String In sli
             ers = part.Trim
-            If lia = ers Then
+            If upperExt = ers Then
                 apb = 2 : Exit For
             End If
         Next
         If apb = 0 Then Return 0
 
-        msg = bu3 & ControlChars.NewLine & _
+        msg = fullPath & ControlChars.NewLine & _
          "は実在していないファイルです。" & _
          ControlChars.NewLine & "親フォルダが実在しているので4ページの" & _
          "<->設定に従って" & ControlChars.NewLine & _
@@ -636,7 +636,7 @@ Eme:
         End If
 
         Try
-            fis = New IO.FileStream(bu3, IO.FileMode.CreateNew)
+            fis = New IO.FileStream(fullPath, IO.FileMode.CreateNew)
             fis.Close()
         Catch
         End Try

@@ -6,7 +6,7 @@ Partial Public Class MainForm
         ' 一本道の下層ノードを一つのノードに結合する処理
 
         ' [対象判定]
-        Dim p_up As Integer = 0
+        Dim chainLength As Integer = 0
         If TreeExporter.SourceRoot.Parent Is Nothing Then Exit Sub
         Dim t_up1 As TreeNode = TreeExporter.SourceRoot
         Dim t_up2 As TreeNode
@@ -19,56 +19,56 @@ Partial Public Class MainForm
             Else
                 Exit Do
             End If
-            t_up1 = t_up1.Parent : p_up += 1 : t_up2 = Nothing
+            t_up1 = t_up1.Parent : chainLength += 1 : t_up2 = Nothing
         Loop
         Dim t_upTarget As TreeNode = t_up1
 
         t_up1 = TreeExporter.SourceRoot
-        ' Walk down the same way. A parent, SourceRoot and one child give p_up = 2, and the +1
-        ' below makes 3 nodes.
+        ' Walk down the same way. A parent, SourceRoot and one child give chainLength = 2, and the
+        ' +1 below makes 3 nodes.
         Do
             t_up2 = t_up1
             If t_up2.GetNodeCount(False) = 1 AndAlso CType(t_up2.Tag, NodeTag).HitCount <= 0 Then
             Else
                 Exit Do
             End If
-            t_up1 = t_up2.FirstNode : p_up += 1 : t_up2 = Nothing
+            t_up1 = t_up2.FirstNode : chainLength += 1 : t_up2 = Nothing
         Loop
-        If p_up = 0 Then Exit Sub
-        p_up += 1
+        If chainLength = 0 Then Exit Sub
+        chainLength += 1
 
         ' [文字列作成]
-        Dim str_up4 As String = ""
+        Dim suffixBlocks As String = ""
         Dim t_upWork As TreeNode = t_upTarget
-        Dim str_up1 As String = BuildNodePath(t_upWork, False)
-        ' This is where the target's own name starts in its full path. Substring(upPosi) later
+        Dim chainPath As String = BuildNodePath(t_upWork, False)
+        ' This is where the target's own name starts in its full path. Substring(nameStart) later
         ' leaves only the joined chain names, e.g. "a/b/c".
-        Dim upPosi As Integer = str_up1.Length - t_upWork.Text.Length
-        Dim str_up2 As String = "/" & p_up.ToString & "> "
-        Dim up3 As String
-        For up1 As Integer = 1 To p_up
+        Dim nameStart As Integer = chainPath.Length - t_upWork.Text.Length
+        Dim headerTail As String = "/" & chainLength.ToString & "> "
+        Dim levelSuffix As String
+        For level As Integer = 1 To chainLength
             t_up2 = t_upWork
-            up3 = GetNodeSuffix(t_upWork)
-            If up3.Length > 0 Then
+            levelSuffix = GetNodeSuffix(t_upWork)
+            If levelSuffix.Length > 0 Then
                 ' Each level that has a suffix adds a block headed "<i/n> " plus the path down to
                 ' that level.
-                If str_up4.Length > 0 Then str_up4 &= Chr(13) & Chr(10)
-                str_up4 = str_up4 & "<" & up1.ToString & str_up2 & str_up1 & Chr(13) & Chr(10) & up3
+                If suffixBlocks.Length > 0 Then suffixBlocks &= Chr(13) & Chr(10)
+                suffixBlocks = suffixBlocks & "<" & level.ToString & headerTail & chainPath & Chr(13) & Chr(10) & levelSuffix
             End If
             ' Leaving the loop before stepping keeps t_upWork on the bottom node, whose Index and
             ' children are used below.
-            If up1 = p_up Then Exit For
-            t_upWork = t_up2.FirstNode : str_up1 &= NorveRaFormat.DirectorySeparator & t_upWork.Text : t_up2 = Nothing
+            If level = chainLength Then Exit For
+            t_upWork = t_up2.FirstNode : chainPath &= NorveRaFormat.DirectorySeparator & t_upWork.Text : t_up2 = Nothing
         Next
-        str_up1 = str_up1.Substring(upPosi)
+        chainPath = chainPath.Substring(nameStart)
 
         ' [名称行・文字列の登録]
-        Dim p_up1 As Integer = CType(t_upWork.Tag, NodeTag).Index
-        Dim p_up2 As Integer = CType(t_upTarget.Tag, NodeTag).Index
-        Dim p_Name As Integer = NorveRaFormat.DataText.IndexOf(NorveRaFormat.SeparatorChar, p_up1)
+        Dim bottomIndex As Integer = CType(t_upWork.Tag, NodeTag).Index
+        Dim topIndex As Integer = CType(t_upTarget.Tag, NodeTag).Index
+        Dim separatorPos As Integer = NorveRaFormat.DataText.IndexOf(NorveRaFormat.SeparatorChar, bottomIndex)
         ' This is the same short-entry rule as GetNodeSuffix: two or fewer characters before the
         ' separator leaves the entry untouched.
-        If p_Name <= p_up1 + 2 Then Exit Sub
+        If separatorPos <= bottomIndex + 2 Then Exit Sub
 
         CaptureSelectionLabels()
         CaptureSnapshot()
@@ -82,29 +82,29 @@ Partial Public Class MainForm
 
         ' The merged entry keeps the target's lead character and the bottom node's mark, then the
         ' joined name, the terminator and the bottom node's suffix.
-        Dim outLine As String = NorveRaFormat.DataText(p_up2) & NorveRaFormat.DataText(p_up1 + 1) & str_up1
-        Dim p_nxt3 As Integer = p_Name - p_up2
-        Dim t_nxt4 As String = NorveRaFormat.DataText.Substring(p_up1, p_Name - p_up1)
-        Dim p_nxt1 As Integer = t_nxt4.IndexOf(NorveRaFormat.TerminatorChar)
-        If p_nxt1 <> -1 Then
-            t_nxt4 = t_nxt4.Substring(p_nxt1 + 1)
+        Dim outLine As String = NorveRaFormat.DataText(topIndex) & NorveRaFormat.DataText(bottomIndex + 1) & chainPath
+        Dim spanLength As Integer = separatorPos - topIndex
+        Dim bottomSuffix As String = NorveRaFormat.DataText.Substring(bottomIndex, separatorPos - bottomIndex)
+        Dim terminatorPos As Integer = bottomSuffix.IndexOf(NorveRaFormat.TerminatorChar)
+        If terminatorPos <> -1 Then
+            bottomSuffix = bottomSuffix.Substring(terminatorPos + 1)
         Else
-            t_nxt4 = ""
+            bottomSuffix = ""
         End If
-        outLine &= NorveRaFormat.TerminatorChar & t_nxt4
-        Dim p_nxt2 As Integer = p_nxt3 - outLine.Length
-        outLine &= Space(p_nxt2)
-        ' DataText keeps its length. outLine is padded up to p_nxt3, the span from the chain's
+        outLine &= NorveRaFormat.TerminatorChar & bottomSuffix
+        Dim padLength As Integer = spanLength - outLine.Length
+        outLine &= Space(padLength)
+        ' DataText keeps its length. outLine is padded up to spanLength, the span from the chain's
         ' first entry to the bottom entry's separator, so Index offsets held by other nodes stay
-        ' valid. The upper entries' suffixes are dropped here and live on only in str_up4.
-        NorveRaFormat.DataText = NorveRaFormat.DataText.Substring(0, p_up2) & outLine & NorveRaFormat.DataText.Substring(p_Name)
+        ' valid. The upper entries' suffixes are dropped here and live on only in suffixBlocks.
+        NorveRaFormat.DataText = NorveRaFormat.DataText.Substring(0, topIndex) & outLine & NorveRaFormat.DataText.Substring(separatorPos)
 
         ' [ノードの操作]
         TreeSearchEngine.FolderTree.BeginUpdate()
         With t_upTarget
             .ImageIndex = t_upWork.ImageIndex
             .SelectedImageIndex = t_upWork.SelectedImageIndex
-            .Text = str_up1
+            .Text = chainPath
             '-----
             .FirstNode.Remove()
             CType(.Tag, NodeTag).HitCount = CType(t_upWork.Tag, NodeTag).HitCount
@@ -125,7 +125,7 @@ Partial Public Class MainForm
         TreeSearchEngine.FolderTree.SelectedNode = t_upTarget
         TreeSearchEngine.FolderTree.EndUpdate()
         TreeSearchEngine.ContentBox.Select()
-        TreeSearchEngine.ContentBox.Text = str_up4
+        TreeSearchEngine.ContentBox.Text = suffixBlocks
         EditState = 2
 
         ' [表示の復元]
@@ -148,12 +148,12 @@ Partial Public Class MainForm
         ' [対象節の名称決定文を返す]
 
         Dim p As Integer = CType(t.Tag, NodeTag).Index
-        Dim t_aBrat As Integer = NorveRaFormat.DataText.IndexOf(NorveRaFormat.SeparatorChar, p)
-        If t_aBrat <= p + 2 Then Return ""
-        Dim t_astr As String = NorveRaFormat.DataText.Substring(p, t_aBrat - p)
-        Dim t_aPosi As Integer = t_astr.IndexOf(NorveRaFormat.TerminatorChar)
-        If t_aPosi = -1 Then Return ""
-        Return t_astr.Substring(t_aPosi + 1)
+        Dim separatorPos As Integer = NorveRaFormat.DataText.IndexOf(NorveRaFormat.SeparatorChar, p)
+        If separatorPos <= p + 2 Then Return ""
+        Dim entryText As String = NorveRaFormat.DataText.Substring(p, separatorPos - p)
+        Dim terminatorPos As Integer = entryText.IndexOf(NorveRaFormat.TerminatorChar)
+        If terminatorPos = -1 Then Return ""
+        Return entryText.Substring(terminatorPos + 1)
     End Function
 
     Private Sub SplitNodeClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ThemeItem.Click
@@ -161,60 +161,60 @@ Partial Public Class MainForm
         ' 区切り文字を含むノードを下層のノードに分割する処理
 
         ' [設定の取得]
-        Dim t_numImage As Char = ChrW(AscW(NorveRaFormat.RangeEndChar) + If(NorveRaFormat.UseExtendedRanges, NorveRaFormat.LowNibbleMask - 1, 0))
-        Dim t_news As Integer = 0 + If(NorveRaFormat.UseExtendedRanges, NorveRaFormat.LowNibbleMask - 1, 0) * NorveRaFormat.ImageStride
-        Dim t_olds As Integer = 8 + If(NorveRaFormat.UseExtendedRanges, NorveRaFormat.LowNibbleMask - 1, 0) * NorveRaFormat.ImageStride
+        Dim markChar As Char = ChrW(AscW(NorveRaFormat.RangeEndChar) + If(NorveRaFormat.UseExtendedRanges, NorveRaFormat.LowNibbleMask - 1, 0))
+        Dim newImageIndex As Integer = 0 + If(NorveRaFormat.UseExtendedRanges, NorveRaFormat.LowNibbleMask - 1, 0) * NorveRaFormat.ImageStride
+        Dim newSelectedImageIndex As Integer = 8 + If(NorveRaFormat.UseExtendedRanges, NorveRaFormat.LowNibbleMask - 1, 0) * NorveRaFormat.ImageStride
 
         ' [現行の文字列の情報]
-        Dim t_P1 As Integer = CType(TreeExporter.SourceRoot.Tag, NodeTag).Index
-        Dim t_P3 As Integer = NorveRaFormat.DataText.IndexOf(NorveRaFormat.SeparatorChar, t_P1)
+        Dim entryIndex As Integer = CType(TreeExporter.SourceRoot.Tag, NodeTag).Index
+        Dim separatorPos As Integer = NorveRaFormat.DataText.IndexOf(NorveRaFormat.SeparatorChar, entryIndex)
         ' The entry needs at least five characters before the separator: two lead characters plus
         ' a name like "x/y".
-        If t_P3 <= t_P1 + 4 Then Exit Sub
-        Dim t_P8 As Integer = t_P3 - t_P1
-        Dim t_P4 As String = NorveRaFormat.DataText.Substring(t_P1, t_P8)
-        Dim t_P5 As Char = t_P4(1)
-        Dim t_P6 As Integer = t_P4.IndexOf(NorveRaFormat.TerminatorChar)
-        If t_P6 <> -1 Then t_P4 = t_P4.Substring(t_P6) Else t_P4 = ""
-        Dim str_dw1 As String = TreeExporter.SourceRoot.Text
+        If separatorPos <= entryIndex + 4 Then Exit Sub
+        Dim entryLength As Integer = separatorPos - entryIndex
+        Dim oldSuffix As String = NorveRaFormat.DataText.Substring(entryIndex, entryLength)
+        Dim oldMark As Char = oldSuffix(1)
+        Dim terminatorPos As Integer = oldSuffix.IndexOf(NorveRaFormat.TerminatorChar)
+        If terminatorPos <> -1 Then oldSuffix = oldSuffix.Substring(terminatorPos) Else oldSuffix = ""
+        Dim nodeText As String = TreeExporter.SourceRoot.Text
 
         ' [文字列の組み立て]
-        Dim str_dws() As String = (str_dw1).Split(NorveRaFormat.DirectorySeparator)
-        Dim num_dw1 As Integer = str_dws.Length
-        If num_dw1 <= 1 Then Exit Sub
-        Dim lst_dw1(num_dw1 - 1) As TreeNode
+        Dim segments() As String = (nodeText).Split(NorveRaFormat.DirectorySeparator)
+        Dim segmentCount As Integer = segments.Length
+        If segmentCount <= 1 Then Exit Sub
+        Dim chainNodes(segmentCount - 1) As TreeNode
 
 
-        Dim num_dw2 As Integer
-        Dim tx_dw1 As String
+        Dim segmentIndex As Integer
+        Dim newText As String
 
-        For num_dw2 = 0 To num_dw1 - 2
-            lst_dw1(num_dw2) = New TreeNode(str_dws(num_dw2))
-            lst_dw1(num_dw2).ImageIndex = t_news
-            lst_dw1(num_dw2).SelectedImageIndex = t_olds
+        For segmentIndex = 0 To segmentCount - 2
+            chainNodes(segmentIndex) = New TreeNode(segments(segmentIndex))
+            chainNodes(segmentIndex).ImageIndex = newImageIndex
+            chainNodes(segmentIndex).SelectedImageIndex = newSelectedImageIndex
         Next
-        lst_dw1(0).Tag = New NodeTag(t_P1)
+        chainNodes(0).Tag = New NodeTag(entryIndex)
         ' The first entry keeps the old lead character and the later ones start with
-        ' DashMarkerChar. All but the last use the t_numImage mark and end in SeparatorChar.
-        tx_dw1 = NorveRaFormat.DataText.Substring(t_P1, 1) & t_numImage & str_dws(0) & NorveRaFormat.SeparatorChar
-        For num_dw2 = 1 To num_dw1 - 2
+        ' DashMarkerChar. All but the last use the markChar mark and end in SeparatorChar.
+        newText = NorveRaFormat.DataText.Substring(entryIndex, 1) & markChar & segments(0) & NorveRaFormat.SeparatorChar
+        For segmentIndex = 1 To segmentCount - 2
             ' Each Index is taken before its entry is appended, so it points to that entry's first
             ' character.
-            lst_dw1(num_dw2).Tag = New NodeTag(t_P1 + tx_dw1.Length)
-            tx_dw1 &= NorveRaFormat.DashMarkerChar & t_numImage & str_dws(num_dw2) & NorveRaFormat.SeparatorChar
+            chainNodes(segmentIndex).Tag = New NodeTag(entryIndex + newText.Length)
+            newText &= NorveRaFormat.DashMarkerChar & markChar & segments(segmentIndex) & NorveRaFormat.SeparatorChar
         Next
-        Dim t_dw6 As Integer = t_P1 + tx_dw1.Length
-        ' After the loop above, num_dw2 equals num_dw1 - 1 even when the body never ran, so this
-        ' is the last piece. It keeps the old mark t_P5 and the old suffix t_P4, which starts at
-        ' the terminator.
-        tx_dw1 &= NorveRaFormat.DashMarkerChar & t_P5 & str_dws(num_dw2) & t_P4
-        Dim t_dw7 As Integer = tx_dw1.Length - t_P8
-        Dim t_dw8 As Integer
-        If t_P4.Length = 0 Then
-            t_dw8 = -1
-            If t_dw7 = 1 Then Exit Sub
+        Dim lastEntryIndex As Integer = entryIndex + newText.Length
+        ' After the loop above, segmentIndex equals segmentCount - 1 even when the body never ran, so
+        ' this is the last piece. It keeps the old mark oldMark and the old suffix oldSuffix, which
+        ' starts at the terminator.
+        newText &= NorveRaFormat.DashMarkerChar & oldMark & segments(segmentIndex) & oldSuffix
+        Dim lengthDelta As Integer = newText.Length - entryLength
+        Dim spaceAdjust As Integer
+        If oldSuffix.Length = 0 Then
+            spaceAdjust = -1
+            If lengthDelta = 1 Then Exit Sub
         Else
-            t_dw8 = 0
+            spaceAdjust = 0
         End If
 
         ' [操作の開始]
@@ -226,38 +226,38 @@ Partial Public Class MainForm
         TreeSearchEngine.FolderTree.Select()
         TreeSearchEngine.FolderTree.SelectedNode = TreeExporter.SourceRoot
         ClearTabs(3)
-        Dim p_OldImage As Integer = CType(TreeExporter.SourceRoot, TreeNode).ImageIndex
-        Dim p_OldSelectImage As Integer = CType(TreeExporter.SourceRoot, TreeNode).SelectedImageIndex
+        Dim p_OldImage As Integer = TreeExporter.SourceRoot.ImageIndex
+        Dim p_OldSelectImage As Integer = TreeExporter.SourceRoot.SelectedImageIndex
 
         TreeSearchEngine.ContentBox.Select()
         With TreeSearchEngine.ContentBox
-            ' The content box grows by the same t_dw7 spaces, or one fewer when the entry has no
-            ' terminator. This runs while SourceRoot is still selected and before DataText is
+            ' The content box grows by the same lengthDelta spaces, or one fewer when the entry has
+            ' no terminator. This runs while SourceRoot is still selected and before DataText is
             ' rewritten.
-            .Text = .Text & Space(t_dw7 + t_dw8)
+            .Text = .Text & Space(lengthDelta + spaceAdjust)
         End With
         EditState = 2
         TreeSearchEngine.FolderTree.Select()
 
         '文字列の反映
-        NorveRaFormat.DataText = NorveRaFormat.DataText.Substring(0, t_P1) & tx_dw1 & NorveRaFormat.DataText.Substring(t_P3 + t_dw7)
+        NorveRaFormat.DataText = NorveRaFormat.DataText.Substring(0, entryIndex) & newText & NorveRaFormat.DataText.Substring(separatorPos + lengthDelta)
 
         '行選択の反映
         TreeSearchEngine.FolderTree.BeginUpdate()
-        Dim num_dw4 As Integer = TreeExporter.SourceRoot.Index
-        Dim t_dw4 As TreeNode = TreeExporter.SourceRoot.Parent
+        Dim oldIndex As Integer = TreeExporter.SourceRoot.Index
+        Dim parentNode As TreeNode = TreeExporter.SourceRoot.Parent
         TreeExporter.SourceRoot.Remove()
-        ' SourceRoot becomes the last node of the new chain and moves to t_dw6, the last entry's
-        ' offset, so its children and NodeTag stay with it.
-        CType(TreeExporter.SourceRoot.Tag, NodeTag).Index = t_dw6
-        lst_dw1(num_dw1 - 1) = TreeExporter.SourceRoot
-        TreeExporter.SourceRoot.Text = str_dws(num_dw1 - 1)
+        ' SourceRoot becomes the last node of the new chain and moves to lastEntryIndex, the last
+        ' entry's offset, so its children and NodeTag stay with it.
+        CType(TreeExporter.SourceRoot.Tag, NodeTag).Index = lastEntryIndex
+        chainNodes(segmentCount - 1) = TreeExporter.SourceRoot
+        TreeExporter.SourceRoot.Text = segments(segmentCount - 1)
         ' The chain is linked bottom-up, then its head goes back in at SourceRoot's old index
         ' under the old parent.
-        For num_dw2 = num_dw1 - 1 To 1 Step -1
-            lst_dw1(num_dw2 - 1).Nodes.Add(lst_dw1(num_dw2))
+        For segmentIndex = segmentCount - 1 To 1 Step -1
+            chainNodes(segmentIndex - 1).Nodes.Add(chainNodes(segmentIndex))
         Next
-        t_dw4.Nodes.Insert(num_dw4, lst_dw1(0))
+        parentNode.Nodes.Insert(oldIndex, chainNodes(0))
         TreeExporter.SourceRoot.ImageIndex = p_OldImage
         TreeExporter.SourceRoot.SelectedImageIndex = p_OldSelectImage
         TreeSearchEngine.FolderTree.SelectedNode = TreeExporter.SourceRoot
@@ -689,7 +689,7 @@ Partial Public Class MainForm
         Dim p_aFg As Boolean = (TreeExporter.SpanEnd = 0 AndAlso NorveRaFormat.UseExtendedRanges)
         If p_aFg Then
             ' This mark goes on every new upper entry, the same value SplitNodeClick uses as
-            ' t_numImage.
+            ' markChar.
             TreeExporter.WildcardChar = ChrW(AscW(NorveRaFormat.RangeEndChar) + (NorveRaFormat.LowNibbleMask - 1))
         Else
             TreeExporter.WildcardChar = NorveRaFormat.RangeEndChar

@@ -712,16 +712,16 @@ Partial Public Class MainForm
 
     Private Sub SwapPanes()
 
-        Dim i As Integer, j As Integer, k As Integer, l As Integer
-        Dim m As Boolean, n As Boolean, o As Boolean
+        Dim contentSelStart As Integer, contentSelLength As Integer, detailSelStart As Integer, detailSelLength As Integer
+        Dim contentEnabled As Boolean, detailEnabled As Boolean, o As Boolean
         Dim p As System.Drawing.Color
         Dim q As System.Drawing.Font
-        Dim r As String, s As String
+        Dim detailText As String, contentText As String
         Dim u As System.Drawing.Color
         Dim w As System.Windows.Forms.TextBox, x As System.Windows.Forms.TextBox
         Dim y As System.Windows.Forms.TextBox, z As System.Windows.Forms.TextBox
         Dim aa As System.Windows.Forms.TextBox
-        Dim ab As System.Drawing.Color
+        Dim contentBackColor As System.Drawing.Color
 
         If TreeSearchEngine.ActivePageIndex >= 3 Then
 
@@ -768,39 +768,39 @@ Partial Public Class MainForm
                 ' Both boxes are read completely before either is written, so neither loses its
                 ' text or selection. SelectionStart is set before SelectionLength.
                 y = TreeSearchEngine.ContentBox
-                s = y.Text
-                m = y.Enabled
-                i = y.SelectionStart
-                j = y.SelectionLength
+                contentText = y.Text
+                contentEnabled = y.Enabled
+                contentSelStart = y.SelectionStart
+                contentSelLength = y.SelectionLength
                 y = Nothing
 
                 w = TreeSearchEngine.DetailBox
-                r = w.Text
-                n = w.Enabled
-                k = w.SelectionStart
-                l = w.SelectionLength
+                detailText = w.Text
+                detailEnabled = w.Enabled
+                detailSelStart = w.SelectionStart
+                detailSelLength = w.SelectionLength
                 w = Nothing
 
                 x = TreeSearchEngine.ContentBox
-                x.Text = r
-                x.Enabled = n
-                x.SelectionStart = k
-                x.SelectionLength = l
+                x.Text = detailText
+                x.Enabled = detailEnabled
+                x.SelectionStart = detailSelStart
+                x.SelectionLength = detailSelLength
                 x = Nothing
 
                 y = TreeSearchEngine.DetailBox
-                y.Text = s
-                y.Enabled = m
-                y.SelectionStart = i
-                y.SelectionLength = j
+                y.Text = contentText
+                y.Enabled = contentEnabled
+                y.SelectionStart = contentSelStart
+                y.SelectionLength = contentSelLength
                 y = Nothing
 
             End If
 
             '背景色交換
-            ab = TreeSearchEngine.ContentBox.BackColor
+            contentBackColor = TreeSearchEngine.ContentBox.BackColor
             TreeSearchEngine.ContentBox.BackColor = TreeSearchEngine.DetailBox.BackColor
-            TreeSearchEngine.DetailBox.BackColor = ab
+            TreeSearchEngine.DetailBox.BackColor = contentBackColor
 
             z = TreeSearchEngine.ContentBox
             p = Nothing

@@ -18,8 +18,8 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        Dim cc_temp As Integer = -1
-        Dim ch_str As String
+        Dim cursorKind As Integer = -1
+        Dim currentPath As String
 
         ' Bit 1 of the page flag picks a cursor kind from characters 2 and 7 of
         ' _activeControlName, which must be at least 8 characters long. A nonzero CrossMode swaps
@@ -29,33 +29,33 @@ Partial Public Class MainForm
                 Case "o"c
                     If (TreeSearchEngine.ViewState.ActiveSide = 0) Then
                         If (_activeControlName(7) = "1"c) Then
-                            cc_temp = 1
+                            cursorKind = 1
                         Else
-                            cc_temp = 2
+                            cursorKind = 2
                         End If
                     Else
                         If (_activeControlName(7) = "1"c) Then
-                            cc_temp = 2
+                            cursorKind = 2
                         Else
-                            cc_temp = 1
+                            cursorKind = 1
                         End If
                     End If
                 Case "s"c
-                    cc_temp = 4
+                    cursorKind = 4
             End Select
         End If
 
         'コントロールカーソルの変更有無の判定処理
-        If (_confirmedIndexes(TreeSearchEngine.ActivePageIndex) <> _currentIndexes(TreeSearchEngine.ActivePageIndex)) OrElse (_bookmarkIndices(TreeSearchEngine.ActivePageIndex) <> cc_temp) Then
+        If (_confirmedIndexes(TreeSearchEngine.ActivePageIndex) <> _currentIndexes(TreeSearchEngine.ActivePageIndex)) OrElse (_bookmarkIndices(TreeSearchEngine.ActivePageIndex) <> cursorKind) Then
             ' An entry is recorded only when the current and confirmed indexes differ or the
             ' bookmark kind changed. An empty path records nothing.
-            ch_str = GetCurrentPath()
-            If (ch_str.Length <> 0) Then
+            currentPath = GetCurrentPath()
+            If (currentPath.Length <> 0) Then
                 ' An index of -1 is recorded as 0.
                 If (_currentIndexes(TreeSearchEngine.ActivePageIndex) = -1) Then
                     _currentIndexes(TreeSearchEngine.ActivePageIndex) = 0
                 End If
-                AddEntry(ch_str, TreeSearchEngine.ActivePageIndex, _currentIndexes(TreeSearchEngine.ActivePageIndex), cc_temp)
+                AddEntry(currentPath, TreeSearchEngine.ActivePageIndex, _currentIndexes(TreeSearchEngine.ActivePageIndex), cursorKind)
             End If
         End If
 
@@ -141,9 +141,9 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        Dim su_select_int As Integer
-        Dim st_select_length As Integer
-        Dim sw_str As String
+        Dim selectionStart As Integer
+        Dim selectionLength As Integer
+        Dim entryPath As String
         Dim tb As TextBox
 
         If (ViewMode = 1) Then
@@ -151,28 +151,28 @@ Partial Public Class MainForm
         Else
             tb = TreeSearchEngine.DetailBox
         End If
-        su_select_int = tb.SelectionStart
-        st_select_length = tb.SelectionLength
+        selectionStart = tb.SelectionStart
+        selectionLength = tb.SelectionLength
 
-        sw_str = GetCurrentPath()
-        If (sw_str.Length <> 0) Then
+        entryPath = GetCurrentPath()
+        If (entryPath.Length <> 0) Then
 
             ' In the detail box, the entry is the selected file under the current folder: a
             ' separator is added if missing, then the item's caption. With no selected item,
             ' nothing is written.
             If (ViewMode = 2) Then
-                If (sw_str(sw_str.Length - 1) <> NorveRaFormat.DirectorySeparator) Then
-                    sw_str += CStr(NorveRaFormat.DirectorySeparator)
+                If (entryPath(entryPath.Length - 1) <> NorveRaFormat.DirectorySeparator) Then
+                    entryPath += CStr(NorveRaFormat.DirectorySeparator)
                 End If
                 If (TreeSearchEngine.ItemList.SelectedItems.Count > 0) Then
-                    sw_str += TreeSearchEngine.ItemList.SelectedItems(0).Text
+                    entryPath += TreeSearchEngine.ItemList.SelectedItems(0).Text
                 Else
-                    sw_str = ""
+                    entryPath = ""
                 End If
             End If
 
-            If (sw_str.Length <> 0) Then
-                InsertEntry(sw_str, su_select_int, st_select_length, TreeSearchEngine.ActivePageIndex, -2, -1)
+            If (entryPath.Length <> 0) Then
+                InsertEntry(entryPath, selectionStart, selectionLength, TreeSearchEngine.ActivePageIndex, -2, -1)
             End If
         End If
 
@@ -246,9 +246,9 @@ Partial Public Class MainForm
                 End If
 
                 Dim i_newIndex As Integer = .SelectedTabKind
-                Dim i_master_index_name As Integer = .CheckedOption
+                Dim checkedOption As Integer = .CheckedOption
                 ' CheckedOption 0 means no job was chosen, so no job runs.
-                If (i_master_index_name = 0) Then
+                If (checkedOption = 0) Then
                     .Dispose()
                 Else
                     ' All options must be copied before Dispose below.
@@ -293,7 +293,7 @@ Partial Public Class MainForm
                     ' BuildStatusMessage also sets ViewMode, DisplayMode, TextPrefix and
                     ' TextSuffix on TreeExporter and reads UseCollapsedPaths, so it must follow
                     ' the option copies above.
-                    s_bottom_message_str = BuildStatusMessage(i_newIndex, i_master_index_name)
+                    s_bottom_message_str = BuildStatusMessage(i_newIndex, checkedOption)
                     Utilities.MessageTitle = "ツリーの再構築"
                     EnterBusyState()
                     TreeExporter.MaxDepth = 0
@@ -325,141 +325,141 @@ Partial Public Class MainForm
     Private Function BuildStatusMessage(ByVal i_ExecuteKind As Integer, ByVal i_LabelName As Integer) As String
         TreeExporter.ViewMode = i_ExecuteKind
         TreeExporter.DisplayMode = i_LabelName
-        Dim s_voyage As String = Nothing
-        Dim msg_param As String = Nothing
+        Dim runningMessage As String = Nothing
+        Dim subject As String = Nothing
         Select Case i_ExecuteKind
             Case 1
                 Select Case i_LabelName
                     Case 1
-                        msg_param = "ファイル"
+                        subject = "ファイル"
                     Case 2
-                        msg_param = "フォルダ"
+                        subject = "フォルダ"
                     Case 3
-                        msg_param = "フォルダ"
+                        subject = "フォルダ"
                     Case 4
-                        msg_param = "ファイルとフォルダ"
+                        subject = "ファイルとフォルダ"
                     Case 5
-                        msg_param = "ファイルとフォルダ"
+                        subject = "ファイルとフォルダ"
                 End Select
-                s_voyage = "未登録の" + msg_param
-                TreeExporter.TextPrefix = s_voyage + "を追加しました"
-                s_voyage += "をツリーに追加登録しています"
+                runningMessage = "未登録の" + subject
+                TreeExporter.TextPrefix = runningMessage + "を追加しました"
+                runningMessage += "をツリーに追加登録しています"
             Case 2
                 Select Case i_LabelName
                     Case 1
-                        msg_param = "ファイル"
+                        subject = "ファイル"
                     Case 2
-                        msg_param = "フォルダ"
+                        subject = "フォルダ"
                     Case 3
-                        msg_param = "フォルダ"
+                        subject = "フォルダ"
                     Case 4
-                        msg_param = "ファイルとフォルダ"
+                        subject = "ファイルとフォルダ"
                     Case 5
-                        msg_param = "ファイルとフォルダ"
+                        subject = "ファイルとフォルダ"
                     Case 6
-                        msg_param = "ファイルとフォルダ"
+                        subject = "ファイルとフォルダ"
                     Case 7
-                        msg_param = "ファイルとフォルダ"
+                        subject = "ファイルとフォルダ"
                 End Select
-                TreeExporter.TextPrefix = msg_param + "を更新しました"
-                s_voyage = msg_param + "を更新しています"
+                TreeExporter.TextPrefix = subject + "を更新しました"
+                runningMessage = subject + "を更新しています"
             Case 3
                 Select Case i_LabelName
                     Case 1
-                        msg_param = "実在しないファイル"
+                        subject = "実在しないファイル"
                     Case 2
-                        msg_param = "実在しないフォルダ"
+                        subject = "実在しないフォルダ"
                     Case 3
-                        msg_param = "実在しないフォルダとファイル"
+                        subject = "実在しないフォルダとファイル"
                     Case 4
-                        msg_param = "ファイル"
+                        subject = "ファイル"
                     Case 5
-                        msg_param = "2階層以上のフォルダ"
+                        subject = "2階層以上のフォルダ"
                     Case 6
-                        msg_param = "ファイルとフォルダ"
+                        subject = "ファイルとフォルダ"
                 End Select
-                TreeExporter.TextPrefix = msg_param + "を削除しました"
-                s_voyage = msg_param + "をツリーから削除しています"
+                TreeExporter.TextPrefix = subject + "を削除しました"
+                runningMessage = subject + "をツリーから削除しています"
             Case 4
                 Select Case i_LabelName
                     Case 1
-                        msg_param = "単一ノードだけの"
+                        subject = "単一ノードだけの"
                     Case 2
-                        msg_param = "フォルダだけで構成される"
+                        subject = "フォルダだけで構成される"
                     Case 3
-                        msg_param = "フォルダとファイルで構成される"
+                        subject = "フォルダとファイルで構成される"
                     Case 4
-                        msg_param = "ファイルだけの1階層"
+                        subject = "ファイルだけの1階層"
                     Case 5
-                        msg_param = "フォルダだけの1階層"
+                        subject = "フォルダだけの1階層"
                     Case 6
-                        msg_param = "フォルダとファイルの1階層"
+                        subject = "フォルダとファイルの1階層"
                 End Select
-                TreeExporter.TextPrefix = msg_param + "ツリーを新規に作成しました"
-                s_voyage = msg_param + "ツリーを新規に作成しています"
+                TreeExporter.TextPrefix = subject + "ツリーを新規に作成しました"
+                runningMessage = subject + "ツリーを新規に作成しています"
             Case 5
                 Select Case i_LabelName
                     Case 1
-                        msg_param = "フォルダと説明付きのファイルを持つ"
+                        subject = "フォルダと説明付きのファイルを持つ"
                     Case 2
-                        msg_param = ""
+                        subject = ""
                     Case 3
-                        msg_param = "ファイルを持つ"
+                        subject = "ファイルを持つ"
                 End Select
-                msg_param = "説明付きの" + msg_param
-                TreeExporter.TextPrefix = msg_param + "フォルダを抽出しました"
-                s_voyage = msg_param + "フォルダを抽出しています"
+                subject = "説明付きの" + subject
+                TreeExporter.TextPrefix = subject + "フォルダを抽出しました"
+                runningMessage = subject + "フォルダを抽出しています"
             Case 6
                 Select Case i_LabelName
                     Case 1
-                        msg_param = "説明付き"
+                        subject = "説明付き"
                     Case 2
-                        msg_param = "説明なし"
+                        subject = "説明なし"
                     Case 3
-                        msg_param = "実在しない"
+                        subject = "実在しない"
                     Case 4
-                        msg_param = "実在する未登録の"
+                        subject = "実在する未登録の"
                 End Select
-                TreeExporter.TextPrefix = msg_param + "ファイルを抽出しました"
-                s_voyage = msg_param + "ファイルを抽出しています"
+                TreeExporter.TextPrefix = subject + "ファイルを抽出しました"
+                runningMessage = subject + "ファイルを抽出しています"
             Case 7
                 Select Case i_LabelName
                     Case 1
-                        msg_param = "未登録ファイルを追加"
+                        subject = "未登録ファイルを追加"
                         ' Kind 7 wording depends on UseCollapsedPaths, which must already hold the
                         ' dialog's value.
                         If (TreeExporter.UseCollapsedPaths = True) Then
-                            msg_param = "説明付きフォルダに" + msg_param
+                            subject = "説明付きフォルダに" + subject
                         End If
                     Case 2
-                        msg_param = "実在しないファイルを削除"
+                        subject = "実在しないファイルを削除"
                         If (TreeExporter.UseCollapsedPaths = True) Then
-                            msg_param = "説明付きフォルダから" + msg_param
+                            subject = "説明付きフォルダから" + subject
                         End If
                     Case 3, 4
-                        msg_param = "ファイルを更新"
+                        subject = "ファイルを更新"
                         If (TreeExporter.UseCollapsedPaths = True) Then
-                            msg_param = "説明付きフォルダに置かれた" + msg_param
+                            subject = "説明付きフォルダに置かれた" + subject
                         End If
                 End Select
-                TreeExporter.TextPrefix = msg_param + "しました"
-                s_voyage = msg_param + "しています"
+                TreeExporter.TextPrefix = subject + "しました"
+                runningMessage = subject + "しています"
             Case 8
                 Select Case i_LabelName
                     Case 1
-                        msg_param = "実在しない"
+                        subject = "実在しない"
                     Case 2
-                        msg_param = "説明のない"
+                        subject = "説明のない"
                     Case 3
-                        msg_param = "説明付きの"
+                        subject = "説明付きの"
                     Case 4
-                        msg_param = "すべての登録済み"
+                        subject = "すべての登録済み"
                 End Select
-                TreeExporter.TextPrefix = msg_param + "ファイルを削除しました"
-                s_voyage = msg_param + "ファイルを削除しています"
+                TreeExporter.TextPrefix = subject + "ファイルを削除しました"
+                runningMessage = subject + "ファイルを削除しています"
         End Select
-        TreeExporter.TextSuffix = s_voyage
-        Return s_voyage + " Escキーで中断できます"
+        TreeExporter.TextSuffix = runningMessage
+        Return runningMessage + " Escキーで中断できます"
     End Function
 
     ''' <summary>
@@ -630,7 +630,7 @@ Partial Public Class MainForm
 
         ' _expandFlags is cleared while nodes are selected in code and put back at the end; no
         ' exit below may skip that.
-        Dim i_aria As Integer = _expandFlags
+        Dim savedExpandFlags As Integer = _expandFlags
         _expandFlags = 0
 
         MainTabs.SuspendLayout()
@@ -710,7 +710,7 @@ Partial Public Class MainForm
             End If
         End If
 
-        _expandFlags = i_aria
+        _expandFlags = savedExpandFlags
         MainTabs.SelectedIndex = 0
         MainTabs.ResumeLayout()
     End Sub
@@ -739,51 +739,51 @@ Partial Public Class MainForm
     ''' range is selected. Example: 5 items and saved index 7 give index 4, with only index 3 as
     ''' neighbour.
     ''' </summary>
-    Private Sub SelectListItemByName(ByVal xtp_lpi As ListView, ByVal wall_command_line As Integer, ByVal p_caption As String)
+    Private Sub SelectListItemByName(ByVal targetList As ListView, ByVal itemIndex As Integer, ByVal p_caption As String)
         Dim i_next As Integer
         Dim i_prev As Integer
         Dim i As Integer
 
-        If (wall_command_line < 0) Then
-            wall_command_line = 0
+        If (itemIndex < 0) Then
+            itemIndex = 0
         End If
         i_prev = 0
-        i_next = xtp_lpi.Items.Count - 1
+        i_next = targetList.Items.Count - 1
         ' An empty list keeps its selection.
         If (i_next = -1) Then
             Exit Sub
         End If
 
-        If (i_next <= wall_command_line) Then
-            wall_command_line = i_next
+        If (i_next <= itemIndex) Then
+            itemIndex = i_next
             i_next = -1
         Else
-            i_next = wall_command_line + 1
+            i_next = itemIndex + 1
         End If
-        If (i_prev >= wall_command_line) Then
-            wall_command_line = i_prev
+        If (i_prev >= itemIndex) Then
+            itemIndex = i_prev
             i_prev = -1
         Else
-            i_prev = wall_command_line - 1
+            i_prev = itemIndex - 1
         End If
 
         ' p_caption must not be Nothing; the capture code stores "" when nothing is selected.
         p_caption = p_caption.ToUpper()
         ' With a single item, both neighbours are -1 and item 0 is taken without comparing.
         If (i_prev <> i_next) Then
-            If (xtp_lpi.Items(wall_command_line).Text.ToUpper() <> p_caption) Then
-                If (i_next <> -1 AndAlso xtp_lpi.Items(i_next).Text.ToUpper() = p_caption) Then
-                    wall_command_line = i_next
-                ElseIf (i_prev <> -1 AndAlso xtp_lpi.Items(i_prev).Text.ToUpper() = p_caption) Then
-                    wall_command_line = i_prev
+            If (targetList.Items(itemIndex).Text.ToUpper() <> p_caption) Then
+                If (i_next <> -1 AndAlso targetList.Items(i_next).Text.ToUpper() = p_caption) Then
+                    itemIndex = i_next
+                ElseIf (i_prev <> -1 AndAlso targetList.Items(i_prev).Text.ToUpper() = p_caption) Then
+                    itemIndex = i_prev
                 Else
-                    i_next = xtp_lpi.Items.Count - 1
+                    i_next = targetList.Items.Count - 1
                     ' The full scan runs only for three or more items; with two, the neighbour
                     ' checks already cover the list.
                     If (i_next > 1) Then
                         For i = 0 To i_next
-                            If (xtp_lpi.Items(i).Text.ToUpper() = p_caption) Then
-                                wall_command_line = i
+                            If (targetList.Items(i).Text.ToUpper() = p_caption) Then
+                                itemIndex = i
                                 Exit For
                             End If
                         Next
@@ -792,10 +792,10 @@ Partial Public Class MainForm
             End If
         End If
 
-        xtp_lpi.SelectedItems.Clear()
-        xtp_lpi.Items(wall_command_line).Selected = True
-        xtp_lpi.FocusedItem = xtp_lpi.Items(wall_command_line)
-        EnsureItemVisible(xtp_lpi.Items(wall_command_line))
+        targetList.SelectedItems.Clear()
+        targetList.Items(itemIndex).Selected = True
+        targetList.FocusedItem = targetList.Items(itemIndex)
+        EnsureItemVisible(targetList.Items(itemIndex))
     End Sub
 
     Private Sub RestoreDefaultSelection()
@@ -862,14 +862,14 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub SelectListIndex(ByVal xtp_lpi As ListView, ByVal wall_command_line As Integer)
+    Private Sub SelectListIndex(ByVal targetList As ListView, ByVal itemIndex As Integer)
         ' Only indices from 1 up are applied. Index 0 and the -1 stored for no selection leave the
         ' list as it is.
-        If ((wall_command_line >= 1) AndAlso (wall_command_line < xtp_lpi.Items.Count)) Then
-            xtp_lpi.SelectedItems.Clear()
-            xtp_lpi.Items(wall_command_line).Selected = True
-            xtp_lpi.FocusedItem = xtp_lpi.Items(wall_command_line)
-            EnsureItemVisible(xtp_lpi.Items(wall_command_line))
+        If ((itemIndex >= 1) AndAlso (itemIndex < targetList.Items.Count)) Then
+            targetList.SelectedItems.Clear()
+            targetList.Items(itemIndex).Selected = True
+            targetList.FocusedItem = targetList.Items(itemIndex)
+            EnsureItemVisible(targetList.Items(itemIndex))
         End If
     End Sub
 

@@ -9,8 +9,8 @@ Partial Public Class MainForm
     'ノードとその下層を階層化テキストとして出力
     Private Sub AppendNodeTree(ByVal absNode As TreeNode, ByVal indentOffset As Integer, ByVal indent As Integer)
         Dim i As Integer, tabCount As Integer, num As Integer, nodeCount As Integer
-        Dim tmpText0 As String, notice As String, title As String
-        Dim indt As String = New String("."c, indent)
+        Dim memoText As String, notice As String, title As String
+        Dim indentDots As String = New String("."c, indent)
         title = "" : nodeCount = absNode.GetNodeCount(False)
         'オフセットを適用したパスを取得
         If indentOffset >= 3 Then
@@ -24,13 +24,13 @@ Partial Public Class MainForm
         notice = NorveRaFormat.ReadNodeName(CType(absNode.Tag, NodeTag).Index)
         'メモ欄を置換
         tabCount = notice.IndexOf(NorveRaFormat.TerminatorChar) : If tabCount > 0 Then
-            tmpText0 = notice.Substring(tabCount + 1)
+            memoText = notice.Substring(tabCount + 1)
             ' A note line that starts with a dot would be read back as a new entry, so a space is
             ' put before it. The next line does the same for the note's first line.
-            tmpText0 = tmpText0.Replace(ChrW(&HD) & ChrW(&HA) & ChrW(&H2E), ChrW(&HD) & ChrW(&HA) & " " & ChrW(&H2E))
-            If tmpText0.Length > 0 AndAlso tmpText0(0) = ChrW(&H2E) Then : tmpText0 = " " + tmpText0 : End If
-            tmpText0 = ChrW(&HD) & ChrW(&HA) & tmpText0
-        Else : tmpText0 = ""
+            memoText = memoText.Replace(ChrW(&HD) & ChrW(&HA) & ChrW(&H2E), ChrW(&HD) & ChrW(&HA) & " " & ChrW(&H2E))
+            If memoText.Length > 0 AndAlso memoText(0) = ChrW(&H2E) Then : memoText = " " + memoText : End If
+            memoText = ChrW(&HD) & ChrW(&HA) & memoText
+        Else : memoText = ""
         End If
         '階層化マーク挿入
         notice = absNode.Text : tabCount = notice.IndexOf(ChrW(&H5C))
@@ -47,7 +47,7 @@ Partial Public Class MainForm
         End If
         ' Every line starts with CRLF, so the finished text begins with one; ShowImportDialog
         ' strips those two characters.
-        TreeExporter.OutputBuilder.Append(ChrW(&HD) & ChrW(&HA) & indt & notice & tmpText0)
+        TreeExporter.OutputBuilder.Append(ChrW(&HD) & ChrW(&HA) & indentDots & notice & memoText)
         '下層のノードを取得
         If nodeCount > 0 Then
             For i = 0 To nodeCount - 1
@@ -58,39 +58,39 @@ Partial Public Class MainForm
         num = CType(absNode.Tag, NodeTag).HitCount
         'メモ欄の追加内容があればここに挿入
         If num > 0 Then
-            indt += ChrW(&H2E)
+            indentDots += ChrW(&H2E)
             ' The marker is written one level deeper than the node, and the lines after it use the
             ' same depth.
-            TreeExporter.OutputBuilder.Append(ChrW(&HD) & ChrW(&HA) & indt & ChrW(&H28) & ChrW(&H28) & ChrW(&H28) & ChrW(&H2D) & ChrW(&H2D) & ChrW(&H2D) & ChrW(&H29) & ChrW(&H29) & ChrW(&H29))
+            TreeExporter.OutputBuilder.Append(ChrW(&HD) & ChrW(&HA) & indentDots & ChrW(&H28) & ChrW(&H28) & ChrW(&H28) & ChrW(&H2D) & ChrW(&H2D) & ChrW(&H2D) & ChrW(&H29) & ChrW(&H29) & ChrW(&H29))
             Do
                 ' num is passed ByRef, and the loop ends only when it is 0 after a call.
-                TreeExporter.OutputBuilder.Append(ChrW(&HD) & ChrW(&HA) & indt & FormatNodeLine(num))
+                TreeExporter.OutputBuilder.Append(ChrW(&HD) & ChrW(&HA) & indentDots & FormatNodeLine(num))
             Loop While num <> 0
         End If
     End Sub
 
     Private Function FormatNodeLine(ByRef nm As Integer) As String
         Dim num As Integer
-        Dim tmpStr0 As String, p As String
+        Dim tmpStr0 As String, title As String
         Dim index As Integer
         ' Only the low four bits are kept, so the code is 0 to 15 and only half-width characters
         ' are written here.
-        num = AscW(NorveRaFormat.DataText(nm + 1)) And &HF
+        num = AscW(NorveRaFormat.DataText(nm + 1)) And NorveRaFormat.LowNibbleMask
         tmpStr0 = NorveRaFormat.ReadNodeEntryNoTerm(nm)
         index = tmpStr0.IndexOf(NorveRaFormat.TerminatorChar)
         If index > 0 Then
-            p = tmpStr0.Substring(0, index) : tmpStr0 = tmpStr0.Substring(index + 1)
+            title = tmpStr0.Substring(0, index) : tmpStr0 = tmpStr0.Substring(index + 1)
             tmpStr0 = tmpStr0.Replace(ChrW(&HD) & ChrW(&HA) & ChrW(&H2E), ChrW(&HD) & ChrW(&HA) & " " & ChrW(&H2E))
             If tmpStr0.Length > 0 AndAlso tmpStr0(0) = ChrW(&H2E) Then : tmpStr0 = " " + tmpStr0 : End If
             tmpStr0 = ChrW(&HD) & ChrW(&HA) + tmpStr0
-        Else : p = tmpStr0.Substring(0) : tmpStr0 = ""
+        Else : title = tmpStr0.Substring(0) : tmpStr0 = ""
         End If
         If _numberingStyle = 0 Then
-            If p(0) = "." Then : p = "(.)" + p.Substring(1) : End If
+            If title(0) = "." Then : title = "(.)" + title.Substring(1) : End If
         Else
-            p = "[" & "0123456789ABCDEF０１２３４５６７８９ＡＢＣＤＥＦ"(num) & "]" & p
+            title = "[" & "0123456789ABCDEF０１２３４５６７８９ＡＢＣＤＥＦ"(num) & "]" & title
         End If
-        Return p & tmpStr0
+        Return title & tmpStr0
     End Function
 
     Private Sub StartImportThread()
@@ -118,10 +118,10 @@ Partial Public Class MainForm
 
     Private Sub ProcessImportText()
 
-        Dim i As Integer, pos As Integer, tabCount As Integer, tmpint0 As Integer
+        Dim i As Integer, pos As Integer, tabCount As Integer, separatorIndex As Integer
 
         Dim sb As New StringBuilder()
-        Dim originalText0 As String = ""
+        Dim entryTitle As String = ""
         Dim delimiter As String
 
         If _parseState = 0 Then
@@ -144,14 +144,14 @@ Partial Public Class MainForm
                         TreeExporter.OutputBuilder.Append(TreeExporter.OutputText.Substring(pos, TreeExporter.OutputText.Length - pos))
                         Exit Do
                     End If
-                    tmpint0 = TreeExporter.OutputText.LastIndexOf(NorveRaFormat.SeparatorChar, i)
-                    If tmpint0 < pos Then
+                    separatorIndex = TreeExporter.OutputText.LastIndexOf(NorveRaFormat.SeparatorChar, i)
+                    If separatorIndex < pos Then
                         TreeExporter.OutputBuilder.Append(TreeExporter.OutputText.Substring(pos, i - pos))
                     Else
-                        tmpint0 += 1
-                        TreeExporter.OutputBuilder.Append(TreeExporter.OutputText.Substring(pos, tmpint0 - pos))
-                        If tmpint0 < i AndAlso TreeExporter.OutputText.Substring(tmpint0, i - tmpint0).Trim.Length >= 1 Then
-                            TreeExporter.OutputBuilder.Append(TreeExporter.OutputText.Substring(tmpint0, i - tmpint0))
+                        separatorIndex += 1
+                        TreeExporter.OutputBuilder.Append(TreeExporter.OutputText.Substring(pos, separatorIndex - pos))
+                        If separatorIndex < i AndAlso TreeExporter.OutputText.Substring(separatorIndex, i - separatorIndex).Trim.Length >= 1 Then
+                            TreeExporter.OutputBuilder.Append(TreeExporter.OutputText.Substring(separatorIndex, i - separatorIndex))
                         End If
                     End If
                     TreeExporter.OutputBuilder.Append(delimiter) : pos = i + delimiter.Length
@@ -193,23 +193,23 @@ Partial Public Class MainForm
         If _parseState < 0 Then
 
             '階層化整形モード
-            Dim igfix As Integer = _nextLevelOffset
+            Dim baseLevel As Integer = _nextLevelOffset
             '整形開始
             Do
                 ReadNextLine()
-                If _nextLevelOffset > igfix Then
-                    If _nextLevelOffset > igfix + 1 Then : _nextLevelOffset = igfix + 1 : End If
+                If _nextLevelOffset > baseLevel Then
+                    If _nextLevelOffset > baseLevel + 1 Then : _nextLevelOffset = baseLevel + 1 : End If
                     ProcessImportText()
                     If _nextLevelOffset < 0 Then : Exit Sub : End If
                 End If
-                If _nextLevelOffset < igfix Then : Exit Do : End If
+                If _nextLevelOffset < baseLevel Then : Exit Do : End If
             Loop
 
         Else
 
             '非整形モード
 
-            Dim ing As Integer = _nextLevelOffset, rewriteAt As Integer, rewriteTo As Integer
+            Dim baseLevel As Integer = _nextLevelOffset, rewriteAt As Integer, rewriteTo As Integer
 
             ' rewriteAt marks where this level's first entry starts, and rewriteTo follows the
             ' start of its latest sibling. Children appended by the recursive call land after
@@ -231,8 +231,8 @@ Partial Public Class MainForm
                     If _parseState > 0 Then : _parseState += 1 : End If
 
                     'ノードテキストとメモ欄テキストを結合し、改行コードを整理してデータ部に挿入
-                    originalText0 = ExtractTitle(sb, tabCount)
-                    If originalText0.Length = 0 Then : Exit Sub : End If
+                    entryTitle = ExtractTitle(sb, tabCount)
+                    If entryTitle.Length = 0 Then : Exit Sub : End If
 
                     ' The note of the entry just read is the text between its title line and the
                     ' next dot line. FindNextDelimiter fills _currentBody only while fetching that
@@ -244,9 +244,9 @@ Partial Public Class MainForm
                     If _parseState > 0 Then
                         ' Code 3 gives "c" in normal mode and "C" after the marker; code 0 gives
                         ' ChrW(96) and ChrW(64).
-                        TreeExporter.OutputBuilder.Append(NorveRaFormat.OpenStartChar & ChrW(96 + _imageCode) & originalText0)
+                        TreeExporter.OutputBuilder.Append(NorveRaFormat.OpenStartChar & ChrW(96 + _imageCode) & entryTitle)
                     Else
-                        TreeExporter.OutputBuilder.Append(NorveRaFormat.OpenStartChar & ChrW(64 + _imageCode) & originalText0)
+                        TreeExporter.OutputBuilder.Append(NorveRaFormat.OpenStartChar & ChrW(64 + _imageCode) & entryTitle)
                     End If
 
                     'メモ欄テキストの改行コードは置き換えられていないので、ここで整形して挿入
@@ -265,15 +265,15 @@ Partial Public Class MainForm
 
                 End If
 
-                If _nextLevelOffset > ing Then
+                If _nextLevelOffset > baseLevel Then
                     ' A jump down by more than one level is taken as exactly one level deeper.
-                    If _nextLevelOffset > ing + 1 Then : _nextLevelOffset = ing + 1 : End If
+                    If _nextLevelOffset > baseLevel + 1 Then : _nextLevelOffset = baseLevel + 1 : End If
                     ' A negative level is an error code. Each recursion level returns at once, so
                     ' the code reaches ApplyImportAction unchanged.
                     ProcessImportText() : If _nextLevelOffset < 0 Then : Exit Sub : End If
                 End If
 
-                If _nextLevelOffset < ing Then : Exit Do : End If
+                If _nextLevelOffset < baseLevel Then : Exit Do : End If
 
             Loop
 
@@ -295,11 +295,11 @@ Partial Public Class MainForm
 
     '階層化テキストからデータへの変換
     'データの多言語文字の取扱に特別な注意が必要
-    Private Function ExtractTitle(ByRef strbuf As StringBuilder, ByRef tcount As Integer) As String
+    Private Function ExtractTitle(ByRef seenTitles As StringBuilder, ByRef tcount As Integer) As String
 
         Dim i As Integer, offset As Integer
-        Dim notice As String, title As String, tmpstr0 As String
-        Dim tmpAr0() As String
+        Dim notice As String, title As String, result As String
+        Dim segments() As String
 
         _imageCode = 0
 
@@ -324,15 +324,15 @@ Partial Public Class MainForm
         ' title with the marker left in.
         If _parseState >= 0 AndAlso _currentLine.Length >= 8 AndAlso _currentLine.Substring(0, 5) = "<<\>>" Then
             '"<<\>>"に続く文字列が、適正な階層化デリミタが行われた行を構成するか確認する
-            Dim igtmpstr0 As String = _currentLine.Substring(5)
-            tmpAr0 = igtmpstr0.Split(New Char() {ChrW(&H5C)})
-            If tmpAr0.Length = 0 Then
+            Dim pathText As String = _currentLine.Substring(5)
+            segments = pathText.Split(New Char() {ChrW(&H5C)})
+            If segments.Length = 0 Then
                 GoTo NamSubseikeiExit
             Else
-                For Each tstr0 As String In tmpAr0
-                    If tstr0.Length = 0 OrElse tstr0.Length > 178 Then : GoTo NamSubseikeiExit : End If
-                    If tstr0.IndexOfAny(_invalidChars) = -1 Then
-                        If tstr0.Length <> tstr0.Trim.Length Then : GoTo NamSubseikeiExit : End If
+                For Each segment As String In segments
+                    If segment.Length = 0 OrElse segment.Length > 178 Then : GoTo NamSubseikeiExit : End If
+                    If segment.IndexOfAny(_invalidChars) = -1 Then
+                        If segment.Length <> segment.Trim.Length Then : GoTo NamSubseikeiExit : End If
                     Else
                         GoTo NamSubseikeiExit
                     End If
@@ -348,7 +348,7 @@ NamSubseikeiExit:
                 If _currentLine.IndexOfAny(_illegalChars) >= 0 Then
                     ' The error is -100 minus the character code. ApplyImportAction names the code
                     ' only for -100 to -131, that is, codes 0 to 31.
-                    _nextLevelOffset = -100 - AscW(_currentLine(_currentLine.IndexOfAny(_illegalChars))) : tmpstr0 = ""
+                    _nextLevelOffset = -100 - AscW(_currentLine(_currentLine.IndexOfAny(_illegalChars))) : result = ""
 
                     GoTo NamSubExit
 
@@ -369,7 +369,7 @@ NamSubseikeiExit:
         '重複タイトル検出モードか否か
         If tcount > _duplicateCheckLimit Then
 
-            tmpstr0 = _currentLine
+            result = _currentLine
 
         Else
 
@@ -378,22 +378,22 @@ NamSubseikeiExit:
             ' matching inside a longer one.
             notice = NorveRaFormat.TerminatorChar & title & NorveRaFormat.TerminatorChar
 
-            If strbuf.Length = 0 Then
-                strbuf.Append(notice) : tmpstr0 = _currentLine
+            If seenTitles.Length = 0 Then
+                seenTitles.Append(notice) : result = _currentLine
             Else
                 i = 1
                 Do
-                    If strbuf.ToString.LastIndexOf(notice) = -1 Then
-                        strbuf.Append(notice) : tcount += 1
+                    If seenTitles.ToString.LastIndexOf(notice) = -1 Then
+                        seenTitles.Append(notice) : tcount += 1
                         If i = 1 Then
-                            tmpstr0 = _currentLine : Exit Do
+                            result = _currentLine : Exit Do
                         Else
                             ' The first free number is used: with "MEMO" and "MEMO(2)" taken,
                             ' "Memo" becomes "Memo(3)". A title that would get too long is cut so
                             ' the result is exactly 178 characters; for i = 2 that is 172
                             ' characters, "(2)" and "---".
-                            If _currentLine.Length + 2 + i.ToString.Length <= 178 Then : tmpstr0 = _currentLine & ChrW(&H28) & i.ToString & ChrW(&H29)
-                            Else : tmpstr0 = _currentLine.Substring(0, 173 - i.ToString.Length) & ChrW(&H28) & i.ToString & ChrW(&H29) & ChrW(&H2D) & ChrW(&H2D) & ChrW(&H2D) : End If
+                            If _currentLine.Length + 2 + i.ToString.Length <= 178 Then : result = _currentLine & ChrW(&H28) & i.ToString & ChrW(&H29)
+                            Else : result = _currentLine.Substring(0, 173 - i.ToString.Length) & ChrW(&H28) & i.ToString & ChrW(&H29) & ChrW(&H2D) & ChrW(&H2D) & ChrW(&H2D) : End If
                             Exit Do
                         End If
                     Else : tcount = 0
@@ -407,7 +407,7 @@ NamSubseikeiExit:
 
 NamSubExit:
 
-        Return tmpstr0
+        Return result
 
     End Function
 
@@ -552,23 +552,23 @@ NamSubExit:
     Private Sub OnImportClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem383.Click
 
         If TreeSearchEngine.ActivePageIndex < 3 AndAlso TreeSearchEngine.FolderTree.SelectedNode IsNot Nothing Then
-            Dim tmpint0 As Integer, idx As Integer, i As Integer, k As Integer, strmm As String, f0 As TextImportForm
+            Dim tmpint0 As Integer, idx As Integer, i As Integer, k As Integer, sourceList As String, importForm As TextImportForm
             TreeSearchEngine.FolderTree.Select() : LastRootPath = ResolveSelectionText()
-            strmm = "0,ファイル"
+            sourceList = "0,ファイル"
             ' The clipboard is offered only when it holds text. It is checked again after the
             ' dialog, since it can change while the dialog is open. ContainsData also answers an
             ' empty clipboard, for which Mono's GetDataObject is Nothing.
             If System.Windows.Forms.Clipboard.ContainsData(DataFormats.Text) Then
-                strmm = strmm & ChrW(&HD) & "1,クリップボード"
+                sourceList = sourceList & ChrW(&HD) & "1,クリップボード"
             End If
             ' Pages from index 3 on are text pages and are listed by their index.
             i = MainTabs.TabPages.Count - 1
             For k = 3 To i
-                strmm = strmm & ChrW(&HD) & k.ToString() & "," & MainTabs.TabPages(k).Text
+                sourceList = sourceList & ChrW(&HD) & k.ToString() & "," & MainTabs.TabPages(k).Text
             Next
-            f0 = New TextImportForm()
-            With f0
-                ._sourceText = strmm : If TopMost Then : f0.TopMost = True : End If : .ShowDialog()
+            importForm = New TextImportForm()
+            With importForm
+                ._sourceText = sourceList : If TopMost Then : importForm.TopMost = True : End If : .ShowDialog()
                 'ダイアログで適用すべき要素をメンバから受け取る
                 tmpint0 = Integer.Parse(DirectCast(.Tag, String)) : idx = ._selectedTypeIndex : i = ._selectedPageNumber : .Dispose()
             End With
@@ -592,18 +592,18 @@ NamSubExit:
     Private Function OpenImportFile() As Integer
 
         Dim dataFile As String
-        Dim namPath0 As String = ""
+        Dim filePath As String = ""
         If _fileDialog Is Nothing Then
             _fileDialog = New System.Windows.Forms.OpenFileDialog()
             _fileDialog.Filter = "テキストファイル (*.txt)|*.txt|すべてのファイル (*.*)|*.*"
             _fileDialog.FilterIndex = 1 : _fileDialog.InitialDirectory = System.Environment.GetFolderPath(Environment.SpecialFolder.Personal)
-        Else : namPath0 = _fileDialog.FileName : _fileDialog.InitialDirectory = "" : _fileDialog.FileName = ""
+        Else : filePath = _fileDialog.FileName : _fileDialog.InitialDirectory = "" : _fileDialog.FileName = ""
         End If
         If _fileDialog.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then : Return -1 : End If
-        namPath0 = _fileDialog.FileName : Dim sr As StreamReader = Nothing : dataFile = ""
+        filePath = _fileDialog.FileName : Dim sr As StreamReader = Nothing : dataFile = ""
         Try
             ' Encoding.Default reads the file with the system's ANSI code page.
-            sr = New StreamReader(namPath0, System.Text.Encoding.Default) : dataFile = sr.ReadToEnd()
+            sr = New StreamReader(filePath, System.Text.Encoding.Default) : dataFile = sr.ReadToEnd()
         Catch ex As Exception
             ' Returns -2 after the error is shown, and -1 if the dialog was cancelled.
             If Not sr Is Nothing Then : sr.Close() : End If : Utilities.ShowException(ex) : Return -2
@@ -621,8 +621,8 @@ NamSubExit:
     Private Sub ShowImportDialog(ByVal mode As Integer)
 
         Dim num As Integer, position As Integer, strSeek As String
-        Dim ma As ExportDialog, targetPage As Integer
-        Dim rm As Integer, tipst As String, tbx As TextBox
+        Dim dialog As ExportDialog, targetPage As Integer
+        Dim rm As Integer, sourceList As String, pageBox As TextBox
 
         ' Any nonzero argument selects window-text mode, which is mode 0 from here on.
         If mode = 0 Then
@@ -634,21 +634,21 @@ NamSubExit:
         Else : mode = 0
         End If
 
-        tipst = "0,ファイル"
-        tipst += ChrW(&HD) & "1,クリップボード" : tipst += ChrW(&HD) & "2,新規テキストページ (新規ページを末尾に追加します)"
+        sourceList = "0,ファイル"
+        sourceList += ChrW(&HD) & "1,クリップボード" : sourceList += ChrW(&HD) & "2,新規テキストページ (新規ページを末尾に追加します)"
         ' This option is offered only when at least one text page exists, and the label shows that
         ' page's number.
-        If MainTabs.TabPages.Count - 3 >= 1 Then : tipst += ChrW(&HD) & "3," & MainTabs.TabPages.Count.ToString() & ":ページ (末尾のテキストページにテキストを追加します)" : End If
+        If MainTabs.TabPages.Count - 3 >= 1 Then : sourceList += ChrW(&HD) & "3," & MainTabs.TabPages.Count.ToString() & ":ページ (末尾のテキストページにテキストを追加します)" : End If
 
         If mode = 2 Then
             strSeek = TreeSearchEngine.ItemList.SelectedIndices.Count.ToString() & " (リスト側で選択されている項目)"
         ElseIf Not mode = 0 Then
             strSeek = "1 (ツリー側で選択されている単一ノード)"
         End If
-        ma = New ExportDialog()
-        With ma
+        dialog = New ExportDialog()
+        With dialog
             If mode = 0 Then : ._exportMode = 1 : ._rootWindow = Me.Handle.ToInt32 : Else : ._exportMode = 0 : End If
-            ._textSourceList = tipst : ._iconFlag = _numberingStyle : ._countSuffix = strSeek : If TopMost Then : ma.TopMost = True : End If : .ShowDialog()
+            ._textSourceList = sourceList : ._iconFlag = _numberingStyle : ._countSuffix = strSeek : If TopMost Then : dialog.TopMost = True : End If : .ShowDialog()
             'ダイアログで適用すべき要素をメンバから受け取る
             targetPage = Integer.Parse(DirectCast(.Tag, String)) : _numberingStyle = ._iconFlag : position = ._selectedTextCode : num = ._selectedFolderId : .Dispose()
         End With
@@ -670,22 +670,22 @@ NamSubExit:
             Case 2
                 '新規ページを追加
                 Utilities.Options.InsertPage(-1, "0", TreeExporter.OutputText.Substring(2), "")
-                rm = MainTabs.TabPages.Count - 1 : tbx = CType(MainTabs.TabPages(rm).Controls(0), TextBox)
-                tbx.SelectionStart = 0 : tbx.SelectionLength = 0 : tbx.ScrollToCaret() : tbx.SelectionLength = TreeExporter.OutputText.Length - 2
+                rm = MainTabs.TabPages.Count - 1 : pageBox = CType(MainTabs.TabPages(rm).Controls(0), TextBox)
+                pageBox.SelectionStart = 0 : pageBox.SelectionLength = 0 : pageBox.ScrollToCaret() : pageBox.SelectionLength = TreeExporter.OutputText.Length - 2
             Case 3
                 '末尾のページを探し、そこにテキストを追加する
-                rm = MainTabs.TabPages.Count - 1 : tbx = CType(MainTabs.TabPages(rm).Controls(0), TextBox)
-                If tbx.Text.Length = 0 Then
+                rm = MainTabs.TabPages.Count - 1 : pageBox = CType(MainTabs.TabPages(rm).Controls(0), TextBox)
+                If pageBox.Text.Length = 0 Then
                     ' On an empty page the leading line break is dropped; otherwise it separates
                     ' the new text from the old.
-                    tbx.Text += TreeExporter.OutputText.Substring(2)
+                    pageBox.Text += TreeExporter.OutputText.Substring(2)
                 Else
-                    tbx.Text += TreeExporter.OutputText
+                    pageBox.Text += TreeExporter.OutputText
                 End If
                 MainTabs.SelectedIndex = MainTabs.TabPages.Count - 1
-                tbx.SelectionLength = 0 : tbx.SelectionStart = tbx.Text.Length : tbx.ScrollToCaret()
+                pageBox.SelectionLength = 0 : pageBox.SelectionStart = pageBox.Text.Length : pageBox.ScrollToCaret()
                 ' Selects only the appended text, without its leading line break.
-                tbx.SelectionStart = tbx.Text.Length - TreeExporter.OutputText.Length + 2 : tbx.ScrollToCaret() : tbx.SelectionLength = TreeExporter.OutputText.Length - 2
+                pageBox.SelectionStart = pageBox.Text.Length - TreeExporter.OutputText.Length + 2 : pageBox.ScrollToCaret() : pageBox.SelectionLength = TreeExporter.OutputText.Length - 2
             Case 0
                 SaveTextFile()
             Case Else
