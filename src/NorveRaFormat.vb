@@ -155,7 +155,7 @@ Friend Module NorveRaFormat
     ''' from the jm side.
     ''' </summary>
     Public Sub TransferTemplateSlots(ByVal ie As Integer, ByVal anLoc As Boolean, ByVal jm As Integer, ByVal lj As Integer)
-        Dim ej As Char
+        Dim swapChar As Char
         Dim k As Integer = 0
         Do
             If ie = 0 Then
@@ -164,9 +164,9 @@ Friend Module NorveRaFormat
                 If ie = 1 Then
                     HeaderBuffer(jm + k) = HeaderBuffer(lj + k)
                 Else
-                    ej = HeaderBuffer(jm + k)
+                    swapChar = HeaderBuffer(jm + k)
                     HeaderBuffer(jm + k) = HeaderBuffer(lj + k)
-                    HeaderBuffer(lj + k) = ej
+                    HeaderBuffer(lj + k) = swapChar
                 End If
             End If
             k = k + 1
@@ -189,8 +189,8 @@ Friend Module NorveRaFormat
     ' TABCODE=True用の関数
     '
     Public Sub InsertMarkerAfterSeparator(ByRef wd As String)
-        Dim si As Integer = DataText.IndexOf(SeparatorChar)
-        If si > 2 Then wd = wd.Substring(0, si + 1) & DashMarkerChar & RangeEndChar & wd.Substring(si + 1)
+        Dim sepIndex As Integer = DataText.IndexOf(SeparatorChar)
+        If sepIndex > 2 Then wd = wd.Substring(0, sepIndex + 1) & DashMarkerChar & RangeEndChar & wd.Substring(sepIndex + 1)
     End Sub
 
     Public Sub ComputeRangeMarker()
@@ -203,7 +203,7 @@ Friend Module NorveRaFormat
         End If
     End Sub
     Public Sub RebuildHeader()
-        Dim ej As String
+        Dim hexText As String
         Dim nd As TreeNode
         Dim rt As MainForm = Utilities.Workspace
         HexFieldValues(0) = TreeTextA.Length
@@ -231,14 +231,14 @@ Friend Module NorveRaFormat
         rt = Nothing
         k = 0
         Do While k <= 19
-            ej &= HexFieldValues(k).ToString("X8")
+            hexText &= HexFieldValues(k).ToString("X8")
             k = k + 1
         Loop
-        ej = "A" & ej
+        hexText = "A" & hexText
         ' Twenty 8-digit hex fields plus "A" make 161 characters, so the first 95 characters,
         ' including all three marker sets, are kept. Fields 2 to 11 keep earlier values; fields 12
         ' to 19 are 0 when nothing is selected.
-        HeaderBuffer = New StringBuilder(HeaderBuffer.ToString().Substring(0, 256 - ej.Length) & ej)
+        HeaderBuffer = New StringBuilder(HeaderBuffer.ToString().Substring(0, 256 - hexText.Length) & hexText)
     End Sub
     ''' <summary>
     ''' Reads twenty 8-digit hex fields from offset 100, so text must hold at least 260 characters.
@@ -249,11 +249,11 @@ Friend Module NorveRaFormat
     Public Function ParseHeaderFields(ByRef text As String) As Integer
         HexFieldValues = New Integer(19) {}
 
-        Dim sf As String = text.Substring(100, 160)
+        Dim fieldText As String = text.Substring(100, 160)
         Dim k As Integer = 0
         Do
             Try
-                HexFieldValues(k) = Integer.Parse(sf.Substring(8 * k, 8), Globalization.NumberStyles.HexNumber)
+                HexFieldValues(k) = Integer.Parse(fieldText.Substring(8 * k, 8), Globalization.NumberStyles.HexNumber)
             Catch
             End Try
             k = k + 1
@@ -262,10 +262,10 @@ Friend Module NorveRaFormat
         Return CheckHeaderLengths(HexFieldValues(0), HexFieldValues(1), text.Length)
     End Function
     '
-    Private Function CheckHeaderLengths(ByVal aq As Integer, ByVal gr As Integer, ByVal r As Integer) As Integer
-        If aq < 0 OrElse gr < 0 Then Return -1
-        If r < (aq + gr + 8) Then Return -2
-        Return aq + gr
+    Private Function CheckHeaderLengths(ByVal lengthA As Integer, ByVal lengthB As Integer, ByVal textLength As Integer) As Integer
+        If lengthA < 0 OrElse lengthB < 0 Then Return -1
+        If textLength < (lengthA + lengthB + 8) Then Return -2
+        Return lengthA + lengthB
     End Function
 
     '
@@ -506,9 +506,9 @@ Friend Module NorveRaFormat
     ''' error, RangeStartChar goes in front.
     ''' </summary>
     Public Sub PrependNodeToken(ByVal i As Integer, ByRef wd As String)
-        Dim uu, k, s As Integer
+        Dim nameLength, k, s As Integer
         Dim p As Integer = i
-        uu = wd.Length
+        nameLength = wd.Length
         Do
             If p >= DataLength Then
                 TreeExporter.ExportedCount = 3
@@ -523,12 +523,12 @@ Friend Module NorveRaFormat
             End If
             k = i - p - 2
             ' Records shorter than wd are skipped before their terminator is looked for.
-            If k >= uu Then
-                Dim ev As String = DataText.Substring(p, i - p)
-                s = ev.IndexOf(TerminatorChar)
+            If k >= nameLength Then
+                Dim record As String = DataText.Substring(p, i - p)
+                s = record.IndexOf(TerminatorChar)
                 If s <> -1 Then k = s - 2
-                If k = uu AndAlso ev.Substring(2, uu).ToUpper() = wd.ToUpper() Then
-                    wd = ev.Chars(1) & wd & ev.Substring(2 + uu)
+                If k = nameLength AndAlso record.Substring(2, nameLength).ToUpper() = wd.ToUpper() Then
+                    wd = record.Chars(1) & wd & record.Substring(2 + nameLength)
                     Exit Sub
                 End If
             End If
@@ -546,7 +546,7 @@ Friend Module NorveRaFormat
     ''' </summary>
     Public Function ReadClosedRun(ByRef i As Integer) As String
         Dim wd As String
-        Dim wg As Integer = i
+        Dim runStart As Integer = i
         Dim k As Integer = i
         Do
             If k >= DataLength Then
@@ -561,7 +561,7 @@ Friend Module NorveRaFormat
                 Return ""
             End If
             If DataText.Chars(k) <> OpenStartChar AndAlso DataText.Chars(k) <> OpenMarkerChar Then
-                wd = DataText.Substring(wg, i - wg + 1)
+                wd = DataText.Substring(runStart, i - runStart + 1)
                 Exit Do
             End If
             k = i + 1
@@ -577,29 +577,29 @@ Friend Module NorveRaFormat
         Dim result As Integer
         Dim n As Integer = 0
         Dim p As Integer = i
-        Dim uu As Integer = i
+        Dim recordPos As Integer = i
         Do
-            If uu >= DataLength Then
+            If recordPos >= DataLength Then
                 TreeExporter.ExportedCount = 3
                 i = 0
                 result = 0
                 Exit Do
             End If
-            i = DataText.IndexOf(SeparatorChar, uu)
-            If (i - uu) <= 2 Then
+            i = DataText.IndexOf(SeparatorChar, recordPos)
+            If (i - recordPos) <= 2 Then
                 i = 0
                 TreeExporter.ExportedCount = 2
                 result = 0
                 Exit Do
             End If
             n += 1
-            If DataText.Chars(uu) <> OpenStartChar AndAlso DataText.Chars(uu) <> OpenMarkerChar Then
+            If DataText.Chars(recordPos) <> OpenStartChar AndAlso DataText.Chars(recordPos) <> OpenMarkerChar Then
                 wd = DataText.Substring(p, i - p + 1)
-                k = uu - p
+                k = recordPos - p
                 result = n
                 Exit Do
             End If
-            uu = i + 1
+            recordPos = i + 1
         Loop
         Return result
     End Function
@@ -621,26 +621,26 @@ Friend Module NorveRaFormat
     ''' </summary>
     Public Function ExportNodeRange(ByVal nd As TreeNode, ByRef wd As String, ByRef i As Integer) As Integer
         ' 子ノードの数を求める
-        Dim ph As Integer
-        ph = nd.GetNodeCount(False)
-        If ph = 0 Then
+        Dim count As Integer
+        count = nd.GetNodeCount(False)
+        If count = 0 Then
             wd = ""
             i = -1
-            Return ph
+            Return count
         End If
-        If ph = 1 Then
+        If count = 1 Then
             wd = GetNodeText(nd.FirstNode)
             i = 0
-            Return ph
+            Return count
         End If
-        Dim bm As Integer = CType(nd.FirstNode.Tag, NodeTag).Index
-        Dim ue As Integer = CType(nd.LastNode.Tag, NodeTag).Index
+        Dim firstIndex As Integer = CType(nd.FirstNode.Tag, NodeTag).Index
+        Dim lastIndex As Integer = CType(nd.LastNode.Tag, NodeTag).Index
         Dim p As Integer
-        Dim s As Integer = ComputeNodeOffset(nd.LastNode, ue, p, -1)
+        Dim s As Integer = ComputeNodeOffset(nd.LastNode, lastIndex, p, -1)
         If s = -1 Then s = DataText.Length
-        i = ue - bm
-        wd = DataText.Substring(bm, s - bm)
-        Return ph
+        i = lastIndex - firstIndex
+        wd = DataText.Substring(firstIndex, s - firstIndex)
+        Return count
     End Function
 
     ''' <summary>
@@ -658,7 +658,7 @@ Friend Module NorveRaFormat
         i = -1
         If nd Is Nothing Then Return -2
         '
-        Dim nd_slf As TreeNode = nd
+        Dim ancestor As TreeNode = nd
         Do
             ptr = nd
             ' The root's siblings are not part of its data, so the search stops at the root.
@@ -699,22 +699,22 @@ Friend Module NorveRaFormat
         End If
         If p = -1 Then Return -1
         If i = 0 Then Return p
-        nd_slf = nd_slf.Parent
+        ancestor = ancestor.Parent
         ' An ancestor's file run comes after its subfolders, nd among them, so it moves; its own
         ' record lies before nd and does not.
-        While nd_slf IsNot Nothing
-            Dim br As NodeTag = CType(nd_slf.Tag, NodeTag)
-            If br.HitCount > 0 Then br.HitCount += i
-            br = Nothing
-            nd_slf = nd_slf.Parent
+        While ancestor IsNot Nothing
+            Dim ancestorTag As NodeTag = CType(ancestor.Tag, NodeTag)
+            If ancestorTag.HitCount > 0 Then ancestorTag.HitCount += i
+            ancestorTag = Nothing
+            ancestor = ancestor.Parent
         End While
         ' Every node from here on in preorder lies after the changed data. A HitCount of 0 means
         ' no file run and stays 0.
         While nd IsNot Nothing
-            Dim jo As NodeTag = CType(nd.Tag, NodeTag)
-            jo.Index += i
-            If jo.HitCount > 0 Then jo.HitCount += i
-            jo = Nothing
+            Dim laterTag As NodeTag = CType(nd.Tag, NodeTag)
+            laterTag.Index += i
+            If laterTag.HitCount > 0 Then laterTag.HitCount += i
+            laterTag = Nothing
             nd = GetNextPreorderNode(nd)
         End While
         Return p
@@ -909,32 +909,32 @@ Friend Module NorveRaFormat
     Public Sub CreateDirectoryNode(ByVal nd As TreeNode)
         Dim ptr As DirectoryInfo
         Dim uu As Integer
-        Dim wd As String = ReadFieldToken()
+        Dim folderPath As String = ReadFieldToken()
         If StatusCode = 0 Then
-            Dim wf As String = ReadFieldToken()
+            Dim record As String = ReadFieldToken()
             If StatusCode <> 0 Then Exit Sub
-            Dim ef As String = ExtractNodeName(wf)
+            Dim nodeName As String = ExtractNodeName(record)
             Try
-                ptr = New DirectoryInfo(wd)
+                ptr = New DirectoryInfo(folderPath)
             Catch
                 StatusCode = 100
                 CursorPos = 0
-                Utilities.CurrentFilePath = wd & " フォルダとして認識できません"
+                Utilities.CurrentFilePath = folderPath & " フォルダとして認識できません"
                 Exit Sub
             End Try
-            If wd = ptr.FullName AndAlso ef.ToUpper() = ptr.Name.ToUpper() Then
+            If folderPath = ptr.FullName AndAlso nodeName.ToUpper() = ptr.Name.ToUpper() Then
                 Dim nt As TreeNode = nd
-                nt.Text = ef
+                nt.Text = nodeName
                 ' CursorPos is one past the root record's separator, so this is the record's
                 ' start.
-                uu = CursorPos - wf.Length - 1
+                uu = CursorPos - record.Length - 1
                 nt.Tag = New NodeTag(uu)
                 If UseExtendedRanges Then
                     uu = AscW(DataText.Chars(uu + 1)) And LowNibbleMask
                 Else
                     uu = 0
                 End If
-                If (wf.Length - 2) > nt.Text.Length Then
+                If (record.Length - 2) > nt.Text.Length Then
                     ' Example: low nibble 3 with extra data gives images 4 + 42 = 46 and 9 + 42 =
                     ' 51.
                     nt.ImageIndex = 4 + (uu * ImageStride)
@@ -950,7 +950,7 @@ Friend Module NorveRaFormat
             Else
                 StatusCode = 101
                 CursorPos = 0
-                Utilities.CurrentFilePath = wd & "  " & ef & " ルートフォルダが整合していません"
+                Utilities.CurrentFilePath = folderPath & "  " & nodeName & " ルートフォルダが整合していません"
             End If
         End If
     End Sub
@@ -988,27 +988,27 @@ Friend Module NorveRaFormat
     ''' to 39, and for some errors ChangeCounter gets the offset just past the failing record.
     ''' </summary>
     Private Sub Translate(ByVal nd As TreeNode)
-        Dim br As Integer = -1
+        Dim fileSeen As Integer = -1
         Dim i As Integer
-        Dim sndt As TreeNode
-        Dim wp As Integer
+        Dim childNode As TreeNode
+        Dim sepPos As Integer
         Dim wd As String
         Dim k As Integer
         If CursorPos >= DataLength Then
             StatusCode = 31
         Else
-            wp = DataText.IndexOf(SeparatorChar, CursorPos)
-            If (wp - CursorPos) <= 2 Then
+            sepPos = DataText.IndexOf(SeparatorChar, CursorPos)
+            If (sepPos - CursorPos) <= 2 Then
                 StatusCode = 32
                 '       "データ数に異変があります";
             Else
                 '       タブコードまでのデータをwdに取得
-                wd = DataText.Substring(CursorPos, wp - CursorPos)
+                wd = DataText.Substring(CursorPos, sepPos - CursorPos)
                 ' The second character is the code: a branch code makes a folder, a code char
                 ' marks a file, and anything else is rejected with 33.
                 If IsBranchCode(wd.Chars(1)) Then
                     ' フォルダの場合
-                    Dim brra As New NodeTag(CursorPos)
+                    Dim childTag As New NodeTag(CursorPos)
                     ' フォルダタイトルの終わり
                     k = wd.IndexOf(TerminatorChar, 2)
                     If UseExtendedRanges Then
@@ -1020,21 +1020,21 @@ Friend Module NorveRaFormat
                     ' With one it carries extra data and gets 4 and 9. Each is offset by the
                     ' code's low nibble times ImageStride.
                     If k = -1 Then
-                        sndt = nd.Nodes.Add(wd.Substring(2))
-                        sndt.ImageIndex = 0 + (i * ImageStride)
-                        sndt.SelectedImageIndex = 8 + (i * ImageStride)
+                        childNode = nd.Nodes.Add(wd.Substring(2))
+                        childNode.ImageIndex = 0 + (i * ImageStride)
+                        childNode.SelectedImageIndex = 8 + (i * ImageStride)
                     Else
-                        sndt = nd.Nodes.Add(wd.Substring(2, k - 2))
-                        sndt.ImageIndex = 4 + (i * ImageStride)
-                        sndt.SelectedImageIndex = 9 + (i * ImageStride)
+                        childNode = nd.Nodes.Add(wd.Substring(2, k - 2))
+                        childNode.ImageIndex = 4 + (i * ImageStride)
+                        childNode.SelectedImageIndex = 9 + (i * ImageStride)
                     End If
                     ' フォルダノードにデータの位置を格納
-                    sndt.Tag = brra
-                    CursorPos = wp + 1
+                    childNode.Tag = childTag
+                    CursorPos = sepPos + 1
                     ' The child's group sits in the data right after the child's record, so it has
                     ' to be read before the next sibling.
                     If PeekOpenMarker() <> 0 Then
-                        Translate(sndt)
+                        Translate(childNode)
                         If StatusCode > 0 Then Exit Sub
                     End If
                 Else
@@ -1042,8 +1042,8 @@ Friend Module NorveRaFormat
                         With CType(nd.Tag, NodeTag)
                             .HitCount = CursorPos
                         End With
-                        br = 1
-                        CursorPos = wp + 1
+                        fileSeen = 1
+                        CursorPos = sepPos + 1
                     Else
                         Utilities.CurrentFilePath = "オブジェクト識別コードの不正"
                         StatusCode = 33
@@ -1054,30 +1054,30 @@ Friend Module NorveRaFormat
                 If wd.Chars(0) = DashMarkerChar Then Exit Sub
                 If Not (wd.Chars(0) = OpenMarkerChar AndAlso CursorPos < DataLength) Then
                     Utilities.CurrentFilePath = nd.Text & "は" & OpenMarkerChar & "で開かれていません"
-                    Utilities.ChangeCounter = wp + 1
+                    Utilities.ChangeCounter = sepPos + 1
                     StatusCode = 34
                 Else
-                    wp = DataText.IndexOf(SeparatorChar, CursorPos)
-                    If (wp - CursorPos) <= 2 Then
+                    sepPos = DataText.IndexOf(SeparatorChar, CursorPos)
+                    If (sepPos - CursorPos) <= 2 Then
                         StatusCode = 35
                         ' データ数に異変があります
                     Else
                         ' タブコードまでのデータをwdに取得
-                        wd = DataText.Substring(CursorPos, wp - CursorPos)
+                        wd = DataText.Substring(CursorPos, sepPos - CursorPos)
                         Do
                             If IsBranchCode(wd.Chars(1)) Then
                                 ' All folders must come before the first file record;
                                 ' ComputeNodeOffset relies on HitCount marking where the
                                 ' subfolders end.
-                                If br = 1 Then
+                                If fileSeen = 1 Then
                                     Utilities.CurrentFilePath = nd.Text & "はファイルとフォルダに分離されていません"
-                                    Utilities.ChangeCounter = wp + 1
+                                    Utilities.ChangeCounter = sepPos + 1
                                     StatusCode = 39
                                     Exit Do
                                 End If
                                 '        フォルダの場合
                                 '
-                                Dim brra As New NodeTag(CursorPos)
+                                Dim childTag As New NodeTag(CursorPos)
                                 '       フォルダタイトルの終わり
                                 k = wd.IndexOf(TerminatorChar, 2)
                                 If UseExtendedRanges Then
@@ -1086,32 +1086,32 @@ Friend Module NorveRaFormat
                                     i = 0
                                 End If
                                 If k = -1 Then
-                                    sndt = nd.Nodes.Add(wd.Substring(2))
-                                    sndt.ImageIndex = 0 + (i * ImageStride)
-                                    sndt.SelectedImageIndex = 8 + (i * ImageStride)
+                                    childNode = nd.Nodes.Add(wd.Substring(2))
+                                    childNode.ImageIndex = 0 + (i * ImageStride)
+                                    childNode.SelectedImageIndex = 8 + (i * ImageStride)
                                 Else
-                                    sndt = nd.Nodes.Add(wd.Substring(2, k - 2))
-                                    sndt.ImageIndex = 4 + (i * ImageStride)
-                                    sndt.SelectedImageIndex = 9 + (i * ImageStride)
+                                    childNode = nd.Nodes.Add(wd.Substring(2, k - 2))
+                                    childNode.ImageIndex = 4 + (i * ImageStride)
+                                    childNode.SelectedImageIndex = 9 + (i * ImageStride)
                                 End If
                                 '       フォルダノードにデータの位置を格納
-                                sndt.Tag = brra
-                                CursorPos = wp + 1
+                                childNode.Tag = childTag
+                                CursorPos = sepPos + 1
                                 If PeekOpenMarker() <> 0 Then
-                                    Translate(sndt)
+                                    Translate(childNode)
                                     If StatusCode > 0 Then Exit Do
                                 End If
                             Else
                                 If IsCodeChar(wd.Chars(1)) Then
                                     ' Only the first file record of the run is stored; later ones
                                     ' are found by walking the run.
-                                    If br = -1 Then
+                                    If fileSeen = -1 Then
                                         With CType(nd.Tag, NodeTag)
                                             .HitCount = CursorPos
                                         End With
-                                        br = 1
+                                        fileSeen = 1
                                     End If
-                                    CursorPos = wp + 1
+                                    CursorPos = sepPos + 1
                                 Else
                                     StatusCode = 36
                                     Utilities.ShowEscapedMessage(wd)
@@ -1125,17 +1125,17 @@ Friend Module NorveRaFormat
                             ' continuation.
                             If Not (wd.Chars(0) = OpenStartChar AndAlso CursorPos < DataLength) Then
                                 Utilities.CurrentFilePath = nd.Text & "は" & CloseMarkerChar & "で閉じられていません"
-                                Utilities.ChangeCounter = wp + 1
+                                Utilities.ChangeCounter = sepPos + 1
                                 StatusCode = 37
                                 Exit Do
                             End If
-                            wp = DataText.IndexOf(SeparatorChar, CursorPos)
-                            If (wp - CursorPos) <= 2 Then
+                            sepPos = DataText.IndexOf(SeparatorChar, CursorPos)
+                            If (sepPos - CursorPos) <= 2 Then
                                 StatusCode = 38
                                 Exit Do
                             End If
                             ' タブコードまでのデータをwdに取得
-                            wd = DataText.Substring(CursorPos, wp - CursorPos)
+                            wd = DataText.Substring(CursorPos, sepPos - CursorPos)
                         Loop
                     End If
                 End If
@@ -1155,7 +1155,7 @@ Friend Module NorveRaFormat
     ''' </summary>
     Public Sub ReplaceMarkersInTree(ByVal nd As TreeNode, ByRef uu As Integer)
         Dim Chr As Char
-        Dim Tup As Char
+        Dim codeChar As Char
         Dim k As Integer
         Dim i As Integer
         Dim n As Integer
@@ -1274,8 +1274,8 @@ Friend Module NorveRaFormat
                     TreeExporter.OutputBuilder(i - 2) = HeaderBuffer(k)
                 End If
                 If MatchFlags >= 2 Then
-                    Tup = TreeExporter.OutputBuilder(i - 1)
-                    If IsCodeChar(Tup) Then
+                    codeChar = TreeExporter.OutputBuilder(i - 1)
+                    If IsCodeChar(codeChar) Then
                         k = 17
                     Else
                         k = 18
@@ -1292,10 +1292,10 @@ Friend Module NorveRaFormat
     ''' </summary>
     Public Sub RestoreMarkersInTree(ByVal nd As TreeNode)
         Dim Chr As Char
-        Dim Tup As Char
+        Dim codeChar As Char
         Dim k As Integer
         Dim i As Integer
-        Dim wp As Integer
+        Dim sepPos As Integer
         i = CType(nd.Tag, NodeTag).Index + 2
         If MatchFlags >= 1 Then
             If (MatchFlags And 1) = 1 Then
@@ -1326,14 +1326,14 @@ Friend Module NorveRaFormat
             RestoreMarkersInTree(ptr)
             If TraversalStatus > 0 Then Exit Sub
         Next ptr
-        wp = CType(nd.Tag, NodeTag).HitCount
-        If wp <= 0 Then
+        sepPos = CType(nd.Tag, NodeTag).HitCount
+        If sepPos <= 0 Then
         Else
-            wp -= 1
+            sepPos -= 1
             Do
-                i = wp + 3
-                wp = DataText.IndexOf(SeparatorChar, i)
-                If wp = -1 Then
+                i = sepPos + 3
+                sepPos = DataText.IndexOf(SeparatorChar, i)
+                If sepPos = -1 Then
                     TraversalStatus = 1
                     Exit Do
                 End If
@@ -1351,8 +1351,8 @@ Friend Module NorveRaFormat
                     TreeExporter.OutputBuilder(i - 2) = HeaderBuffer(k)
                 End If
                 If MatchFlags >= 2 Then
-                    Tup = TreeExporter.OutputBuilder(i - 1)
-                    If IsCodeChar(Tup) Then
+                    codeChar = TreeExporter.OutputBuilder(i - 1)
+                    If IsCodeChar(codeChar) Then
                         k = 17
                     Else
                         k = 18
@@ -1384,15 +1384,15 @@ Friend Module NorveRaFormat
                     k = k + i
                     i = 2
                 End If
-                For rsq As Integer = k To k + i - 2
-                    chr = HeaderBuffer(rsq)
-                    For tbb As Integer = rsq + 1 To k + i - 1
-                        If chr = HeaderBuffer(tbb) Then
+                For slot As Integer = k To k + i - 2
+                    chr = HeaderBuffer(slot)
+                    For otherSlot As Integer = slot + 1 To k + i - 1
+                        If chr = HeaderBuffer(otherSlot) Then
                             rsn = -1
                             Exit Do
                         End If
-                    Next tbb
-                Next rsq
+                    Next otherSlot
+                Next slot
                 rsn = rsn + 1
             Loop While rsn <= 1
             If rsn = -1 Then
@@ -1437,14 +1437,14 @@ Friend Module NorveRaFormat
         ExtraFlags = 0
         Dim k As Integer = 1
         Do
-            Dim lnf As Boolean = HeaderBuffer(k) <> HeaderBuffer(10 + k)
-            If lnf = True Then DelimiterFlags += k
+            Dim changed As Boolean = HeaderBuffer(k) <> HeaderBuffer(10 + k)
+            If changed = True Then DelimiterFlags += k
             k = k + 1
         Loop While k <= 2
         k = 3
         Do
-            Dim lnf As Boolean = HeaderBuffer(k) <> HeaderBuffer(10 + k)
-            If lnf = True Then
+            Dim changed As Boolean = HeaderBuffer(k) <> HeaderBuffer(10 + k)
+            If changed = True Then
                 MatchFlags = 1
                 Exit Do
             End If
@@ -1452,8 +1452,8 @@ Friend Module NorveRaFormat
         Loop While k <= 6
         k = 7
         Do
-            Dim lnf As Boolean = HeaderBuffer(k) <> HeaderBuffer(10 + k)
-            If lnf = True Then
+            Dim changed As Boolean = HeaderBuffer(k) <> HeaderBuffer(10 + k)
+            If changed = True Then
                 MatchFlags += 2
                 Exit Do
             End If
@@ -1464,8 +1464,8 @@ Friend Module NorveRaFormat
         ' チェックマークとチェックレス
         '
         Do
-            Dim lnf As Boolean = HeaderBuffer(k) <> HeaderBuffer(10 + k)
-            If lnf = True Then
+            Dim changed As Boolean = HeaderBuffer(k) <> HeaderBuffer(10 + k)
+            If changed = True Then
                 ExtraFlags = 1
                 Exit Do
             End If
@@ -1550,19 +1550,19 @@ Friend Module NorveRaFormat
         '
         Dim af As Integer = 0
         Dim bo, p, np, q, br, hn, rn, cnt, found As Integer
-        Dim ent As String
+        Dim entryName As String
         Dim pn As String = qw
-        Dim pm As Integer = qw.Length
+        Dim pathLength As Integer = qw.Length
         qw = qw.ToUpper()
         Dim mh As Integer = ns.Length - 1
         p = ns.IndexOf(SeparatorChar)
         ' The first record must be at least three characters and no longer than the path, and ns
         ' must be at least ten characters long.
-        If p <= 2 OrElse p > pm OrElse mh <= 8 Then
+        If p <= 2 OrElse p > pathLength OrElse mh <= 8 Then
             uu = -1
         ElseIf ns.Substring(0, p).ToUpper() <> qw.Substring(0, p) Then
             uu = 0
-        ElseIf p = pm Then
+        ElseIf p = pathLength Then
             If sh = 1 Then ResultText = ns
             uu = p + 1
         Else
@@ -1572,7 +1572,7 @@ Friend Module NorveRaFormat
                 bo = p
             Else
                 bo = p + 1
-                If bo >= pm Then
+                If bo >= pathLength Then
                     ' 設定の途中でキーワードが終わってしまった
                     uu = (-2)
                     Return uu
@@ -1615,7 +1615,7 @@ Friend Module NorveRaFormat
                                     uu = (-5)
                                     Exit Do
                                 End If
-                                ent = ns.Substring(p + 2, mi).ToUpper()
+                                entryName = ns.Substring(p + 2, mi).ToUpper()
                                 q = 0
                                 found = 0
                                 cnt = 0
@@ -1624,7 +1624,7 @@ Friend Module NorveRaFormat
                                     ' component; br and i are their lengths.
                                     hn = qw.IndexOf(DirectorySeparator, bo)
                                     If hn = -1 Then
-                                        br = pm - bo
+                                        br = pathLength - bo
                                     Else
                                         br = hn - bo
                                         If br = 0 Then
@@ -1632,11 +1632,11 @@ Friend Module NorveRaFormat
                                             Return uu
                                         End If
                                     End If
-                                    rn = ent.IndexOf(DirectorySeparator, q)
+                                    rn = entryName.IndexOf(DirectorySeparator, q)
 
                                     If rn = -1 Then
                                         i = mi - q
-                                        If i = br AndAlso ent.Substring(q) = qw.Substring(bo, br) Then
+                                        If i = br AndAlso entryName.Substring(q) = qw.Substring(bo, br) Then
                                             ' hn = -1 means the path is used up, so this record is
                                             ' the match.
                                             If hn = -1 Then
@@ -1654,7 +1654,7 @@ Friend Module NorveRaFormat
                                         uu = (-7)
                                         Return uu
                                     End If
-                                    If i = br AndAlso ent.Substring(q, i) = qw.Substring(bo, br) Then
+                                    If i = br AndAlso entryName.Substring(q, i) = qw.Substring(bo, br) Then
                                         If hn = -1 Then
                                             If sh = 1 Then BuildReplacement(ns, pn, p, mi, bo, rn)
                                             uu = p
@@ -1666,7 +1666,7 @@ Friend Module NorveRaFormat
                                     End If
                                     bo = hn + 1
                                     q = rn + 1
-                                    If bo >= pm OrElse q >= mi Then
+                                    If bo >= pathLength OrElse q >= mi Then
                                         uu = (-8)
                                         Return uu
                                     End If
@@ -1675,7 +1675,7 @@ Friend Module NorveRaFormat
                                 ' this record's child group, which must come next.
                                 If found = 1 Then
                                     bo = hn + 1
-                                    If bo >= pm Then
+                                    If bo >= pathLength Then
                                         uu = (-9)
                                         Exit Do
                                     End If
@@ -1787,17 +1787,17 @@ Friend Module NorveRaFormat
         p += 1
         If p > ns.Length - 4 Then Return -301
 
-        Dim mj As Char = ns(p)
-        If mj = DashMarkerChar OrElse mj = OpenMarkerChar Then Return ParseNestedGroup(ns, p, mj)
+        Dim marker As Char = ns(p)
+        If marker = DashMarkerChar OrElse marker = OpenMarkerChar Then Return ParseNestedGroup(ns, p, marker)
         Return 302
     End Function
     Public Sub ShowTreeValidation(ByRef ns As String)
-        Dim crt As Integer = ValidateTreeString(ns)
+        Dim result As Integer = ValidateTreeString(ns)
 
-        If crt = 1 Then
-            MsgBox(crt & " ツリーは正常")
+        If result = 1 Then
+            MsgBox(result & " ツリーは正常")
         Else
-            MsgBox(crt & " ツリーは不正")
+            MsgBox(result & " ツリーは不正")
         End If
 
     End Sub
@@ -1810,22 +1810,22 @@ Friend Module NorveRaFormat
     Private Sub BuildReplacement(ByRef wd As String, ByVal brra As String, ByVal asi As Integer, ByVal rt As Integer, ByVal cyq As Integer, ByVal mt As Integer)
         Dim p As Integer
         p = asi
-        Dim crt As Integer = ParseEntryHeader(wd, p)
-        If crt < 0 Then
+        Dim result As Integer = ParseEntryHeader(wd, p)
+        If result < 0 Then
             ResultText = ""
         Else
             ' tgp is just past the name in the matched record, so its terminator, extra data and
             ' separator are kept.
             Dim tgp As Integer = asi + rt + 2
             If mt = -1 Then
-                Dim tqz() As String
-                ReDim tqz(4)
-                tqz(0) = brra
-                tqz(1) = SeparatorChar
-                tqz(2) = DashMarkerChar
-                tqz(3) = wd(asi + 1)
-                tqz(4) = brra.Substring(cyq)
-                ResultText = Join(tqz, "")
+                Dim parts() As String
+                ReDim parts(4)
+                parts(0) = brra
+                parts(1) = SeparatorChar
+                parts(2) = DashMarkerChar
+                parts(3) = wd(asi + 1)
+                parts(4) = brra.Substring(cyq)
+                ResultText = Join(parts, "")
             Else
 
                 ' When only leading components matched, the remaining components become a
@@ -1835,20 +1835,20 @@ Friend Module NorveRaFormat
                     ResultText = ""
                     Exit Sub
                 Else
-                    Dim wt As String = wd.Substring(asi + 2, rt)
+                    Dim matchedName As String = wd.Substring(asi + 2, rt)
                     ComputeRangeMarker()
-                    Dim rqd() As String
-                    ReDim rqd(8)
-                    rqd(0) = brra
-                    rqd(1) = SeparatorChar
-                    rqd(2) = DashMarkerChar
-                    rqd(3) = TreeExporter.WildcardChar
-                    rqd(4) = brra.Substring(cyq)
-                    rqd(5) = SeparatorChar
-                    rqd(6) = DashMarkerChar
-                    rqd(7) = wd(asi + 1)
-                    rqd(8) = wt.Substring(mt + 1)
-                    ResultText = Join(rqd, "")
+                    Dim wildcardParts() As String
+                    ReDim wildcardParts(8)
+                    wildcardParts(0) = brra
+                    wildcardParts(1) = SeparatorChar
+                    wildcardParts(2) = DashMarkerChar
+                    wildcardParts(3) = TreeExporter.WildcardChar
+                    wildcardParts(4) = brra.Substring(cyq)
+                    wildcardParts(5) = SeparatorChar
+                    wildcardParts(6) = DashMarkerChar
+                    wildcardParts(7) = wd(asi + 1)
+                    wildcardParts(8) = matchedName.Substring(mt + 1)
+                    ResultText = Join(wildcardParts, "")
                 End If
             End If
             ResultText &= wd.Substring(tgp, p - tgp)
@@ -1863,17 +1863,17 @@ Friend Module NorveRaFormat
     Public Function ReadClipboardData(ByRef wd As String, ByVal kwd As String) As Integer
         wd = ""
 
-        Dim dg As IDataObject
+        Dim data As IDataObject
 
         Try
 
-            dg = Clipboard.GetDataObject()
+            data = Clipboard.GetDataObject()
 
-            If dg.GetDataPresent(kwd) Then
-                wd = CStr(dg.GetData(kwd))
+            If data.GetDataPresent(kwd) Then
+                wd = CStr(data.GetData(kwd))
                 If wd.Length < 278 Then Return (-1)
-                Dim afs As Integer = Integer.Parse(wd.Substring(0, 8), Globalization.NumberStyles.HexNumber)
-                If afs + 8 <> wd.Length Then Return (-2)
+                Dim bodyLength As Integer = Integer.Parse(wd.Substring(0, 8), Globalization.NumberStyles.HexNumber)
+                If bodyLength + 8 <> wd.Length Then Return (-2)
                 ' 11 + 10 + 235 keeps HeaderBuffer at 256 characters.
                 HeaderBuffer = New StringBuilder(HeaderBuffer.ToString().Substring(0, 11) & wd.Substring(13, 10) & HeaderBuffer.ToString().Substring(21, 235))
                 wd = wd.Substring(268)
@@ -1889,11 +1889,11 @@ Friend Module NorveRaFormat
     End Function
 
     Public Function HasClipboardFormat(ByVal kwd As String) As Boolean
-		Dim dg As IDataObject
+		Dim data As IDataObject
 		Try
 
-            dg = Clipboard.GetDataObject()
-			If dg.GetDataPresent(kwd) Then
+            data = Clipboard.GetDataObject()
+			If data.GetDataPresent(kwd) Then
 				Return True
 			End If
 
