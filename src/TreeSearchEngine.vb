@@ -938,73 +938,73 @@ Lbl_Get_Cur_Page_Edt_Info:
 
     Public Sub ShowNotFoundMessage(ByVal f_idx As Integer)
 
-        Dim s_in1 As String = Nothing
-        Dim s_in3 As String
-        Dim s_in2 As String
+        Dim messageText As String = Nothing
+        Dim dialogCaption As String
+        Dim quotedPattern As String
 
         If (SearchTarget = 0) Then
 
-            s_in1 = "ツリー側フォルダ"
+            messageText = "ツリー側フォルダ"
         ElseIf (SearchTarget = 1) Then
 
-            s_in1 = "フォルダ"
+            messageText = "フォルダ"
         ElseIf (SearchTarget = 2) Then
 
-            s_in1 = "ファイル"
+            messageText = "ファイル"
         End If
 
         If (SearchTarget = 3) Then
 
-            s_in1 = "フォルダとファイル"
+            messageText = "フォルダとファイル"
         ElseIf (SearchTarget = 4) Then
 
-            s_in1 = "拡張子"
+            messageText = "拡張子"
         End If
 
         If SearchMethod = 0 Then
 
-            s_in2 = "'" & SearchPattern & "'"
+            quotedPattern = "'" & SearchPattern & "'"
 
             If (SearchTarget = 4) Then
 
-                s_in1 = s_in1 & s_in2 & "のファイル"
+                messageText = messageText & quotedPattern & "のファイル"
             ElseIf (ExactMatch = 0) Then
 
-                s_in1 = s_in2 & "を含む" & s_in1
+                messageText = quotedPattern & "を含む" & messageText
             Else
 
-                s_in1 = s_in2 & "と一致する" & s_in1
+                messageText = quotedPattern & "と一致する" & messageText
             End If
 
         ElseIf (SearchMethod = 1) Then
 
-            s_in1 = "'" & IconCodeChars & "'のアイコンを持つ" & s_in1
+            messageText = "'" & IconCodeChars & "'のアイコンを持つ" & messageText
         Else
 
-            s_in1 = "'" & SearchPattern & "'を引数にしたLike演算が真になる" & s_in1
+            messageText = "'" & SearchPattern & "'を引数にしたLike演算が真になる" & messageText
         End If
 
-        s_in1 &= "は" & ChrW(13) & ChrW(10)
+        messageText &= "は" & ChrW(13) & ChrW(10)
 
         If (f_idx = 1) Then
 
-            s_in1 &= "現在のノードより後のツリー"
-            s_in3 = "次を検索"
+            messageText &= "現在のノードより後のツリー"
+            dialogCaption = "次を検索"
         ElseIf (f_idx = 2) Then
 
-            s_in1 &= "現在のノードより前のツリー"
-            s_in3 = "前を検索"
+            messageText &= "現在のノードより前のツリー"
+            dialogCaption = "前を検索"
         ElseIf (f_idx = 3) Then
 
-            s_in1 &= "このページの全ツリー"
-            s_in3 = "先頭から検索"
+            messageText &= "このページの全ツリー"
+            dialogCaption = "先頭から検索"
         Else
 
-            s_in1 &= "現在のリスト"
-            s_in3 = "現在のリストを検索"
+            messageText &= "現在のリスト"
+            dialogCaption = "現在のリストを検索"
         End If
 
-        MsgBox(s_in1 & "内で検出されませんでした。", MsgBoxStyle.Information, s_in3)
+        MsgBox(messageText & "内で検出されませんでした。", MsgBoxStyle.Information, dialogCaption)
     End Sub
 
 
@@ -1535,7 +1535,7 @@ Lbl_Get_Cur_Page_Edt_Info:
         Dim del_cnt As Integer
         Dim i, j, s_idx, toggled As Integer
         Dim n0 As TreeNode
-        Dim txt_page_at As NodeTag
+        Dim nodeInfo As NodeTag
         Dim is_marked, has_hit As Boolean
         Dim flag_ch, s_ch As Char
 
@@ -1559,12 +1559,12 @@ Lbl_Get_Cur_Page_Edt_Info:
             j = -n.GetNodeCount(False)
         End If
 
-        txt_page_at = CType(n.Tag, NodeTag)
-        is_marked = (AscW(TreeExporter.OutputBuilder.Chars(txt_page_at.Index + 1)) > 256)
+        nodeInfo = CType(n.Tag, NodeTag)
+        is_marked = (AscW(TreeExporter.OutputBuilder.Chars(nodeInfo.Index + 1)) > 256)
 
         If InvertMatch = 0 Then
 
-            has_hit = (txt_page_at.HitCount > 0) AndAlso (AscW(TreeExporter.OutputBuilder.Chars(txt_page_at.HitCount + 1)) > 512)
+            has_hit = (nodeInfo.HitCount > 0) AndAlso (AscW(TreeExporter.OutputBuilder.Chars(nodeInfo.HitCount + 1)) > 512)
 
             If Not has_hit Then
 
@@ -1572,13 +1572,13 @@ Lbl_Get_Cur_Page_Edt_Info:
 
                 If (IconFilterMode = 1) AndAlso (KeepMatchesOnly = 0) Then
 
-                    TreeExporter.OutputBuilder.Chars(txt_page_at.Index + 1) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(txt_page_at.Index + 1)) + &H200)
+                    TreeExporter.OutputBuilder.Chars(nodeInfo.Index + 1) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(nodeInfo.Index + 1)) + &H200)
                     Return False
                 End If
 
                 If j = 0 Then Return True
 
-                txt_page_at.Index = -txt_page_at.Index
+                nodeInfo.Index = -nodeInfo.Index
                 Return False
             End If
         Else
@@ -1589,17 +1589,17 @@ Lbl_Get_Cur_Page_Edt_Info:
 
                     If j = 0 Then Return True
 
-                    txt_page_at.Index = -txt_page_at.Index
+                    nodeInfo.Index = -nodeInfo.Index
                     Return False
                 End If
 
-                TreeExporter.OutputBuilder.Chars(txt_page_at.Index + 1) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(txt_page_at.Index + 1)) + &H100)
+                TreeExporter.OutputBuilder.Chars(nodeInfo.Index + 1) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(nodeInfo.Index + 1)) + &H100)
 
             ElseIf (IconFilterMode = 1) Then
 
-                If txt_page_at.HitCount > 0 Then
+                If nodeInfo.HitCount > 0 Then
 
-                    s_idx = txt_page_at.HitCount
+                    s_idx = nodeInfo.HitCount
                     flag_ch = TreeExporter.OutputBuilder.Chars(s_idx + 1)
 
                     If AscW(TreeExporter.OutputBuilder.Chars(s_idx + 1)) > &H200 Then
@@ -1632,19 +1632,19 @@ Lbl_Get_Cur_Page_Edt_Info:
 
                             If (toggled = 1) Then
 
-                                TreeExporter.OutputBuilder.Chars(txt_page_at.HitCount + 1) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(txt_page_at.HitCount + 1)) + &H200)
+                                TreeExporter.OutputBuilder.Chars(nodeInfo.HitCount + 1) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(nodeInfo.HitCount + 1)) + &H200)
                                 Return False
 
                             End If
 
                         Else
 
-                            TreeExporter.OutputBuilder.Chars(txt_page_at.HitCount + 1) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(txt_page_at.HitCount + 1)) And &HFF)
+                            TreeExporter.OutputBuilder.Chars(nodeInfo.HitCount + 1) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(nodeInfo.HitCount + 1)) And &HFF)
 
                         End If
                     Else
 
-                        TreeExporter.OutputBuilder.Chars(txt_page_at.HitCount + 1) = ChrW(AscW(flag_ch) + &H400)
+                        TreeExporter.OutputBuilder.Chars(nodeInfo.HitCount + 1) = ChrW(AscW(flag_ch) + &H400)
                         Return False
 
                     End If
@@ -1655,11 +1655,11 @@ Lbl_Get_Cur_Page_Edt_Info:
 
                     If j = 0 Then Return True
 
-                    txt_page_at.Index = -txt_page_at.Index
+                    nodeInfo.Index = -nodeInfo.Index
                     Return False
                 End If
 
-                TreeExporter.OutputBuilder.Chars(txt_page_at.Index + 1) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(txt_page_at.Index + 1)) + &H200)
+                TreeExporter.OutputBuilder.Chars(nodeInfo.Index + 1) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(nodeInfo.Index + 1)) + &H200)
                 Return False
             Else
 
@@ -1717,12 +1717,12 @@ Lbl_Get_Cur_Page_Edt_Info:
     Public Sub RunExtractionForEachTerm()
 
         Dim i, i_in As Integer
-        Dim tmp_s_find As String
-        Dim tmp_s_find_case As Integer
-        Dim ss() As String = Nothing
+        Dim savedFilterSpec As String
+        Dim savedOptions As Integer
+        Dim terms() As String = Nothing
 
-        tmp_s_find = CurrentFilterSpec
-        tmp_s_find_case = ExtractOptions
+        savedFilterSpec = CurrentFilterSpec
+        savedOptions = ExtractOptions
 
         If (IconFilterMode = 2) Then
             ExtractOptions = (ExtractOptions And 3)
@@ -1730,7 +1730,7 @@ Lbl_Get_Cur_Page_Edt_Info:
             ExtractOptions = (ExtractOptions And 1)
         End If
 
-        i_in = SplitFilterList(ss, CurrentFilterSpec)
+        i_in = SplitFilterList(terms, CurrentFilterSpec)
 
         If i_in <= 0 Then
 
@@ -1743,7 +1743,7 @@ Lbl_Get_Cur_Page_Edt_Info:
 
             For i = 0 To i_in
 
-                CurrentFilterSpec = ss(i)
+                CurrentFilterSpec = terms(i)
 
                 If (i = i_in) Then ExtractStage = -2
 
@@ -1767,8 +1767,8 @@ Lbl_Get_Cur_Page_Edt_Info:
 
         ExtractStage = 1
 
-        CurrentFilterSpec = tmp_s_find
-        ExtractOptions = tmp_s_find_case
+        CurrentFilterSpec = savedFilterSpec
+        ExtractOptions = savedOptions
 
     End Sub
 
@@ -2491,42 +2491,42 @@ Lbl_Set_Info_Of_No_Find_Str:
         Return 0
     End Function
 
-    Public Sub MarkMatchFlag(ByVal sb As System.Text.StringBuilder, ByVal txt_str_idx As Integer)
+    Public Sub MarkMatchFlag(ByVal sb As System.Text.StringBuilder, ByVal entryPos As Integer)
 
-        Dim txt_str_idx2 As Integer
+        Dim prevEntryPos As Integer
 
-        If (AscW(sb.Chars(txt_str_idx + 1)) And &H100) = 0 Then
-            sb.Chars(txt_str_idx + 1) = ChrW(AscW(sb.Chars(txt_str_idx + 1)) Or &H100)
-            If (TreeExporter.OutputText.Chars(txt_str_idx) = NorveRaFormat.DashMarkerChar) OrElse (TreeExporter.OutputText.Chars(txt_str_idx) = NorveRaFormat.OpenMarkerChar) Then
+        If (AscW(sb.Chars(entryPos + 1)) And &H100) = 0 Then
+            sb.Chars(entryPos + 1) = ChrW(AscW(sb.Chars(entryPos + 1)) Or &H100)
+            If (TreeExporter.OutputText.Chars(entryPos) = NorveRaFormat.DashMarkerChar) OrElse (TreeExporter.OutputText.Chars(entryPos) = NorveRaFormat.OpenMarkerChar) Then
 
-                sb.Chars(txt_str_idx + 1) = ChrW(AscW(sb.Chars(txt_str_idx + 1)) Or &H200)
+                sb.Chars(entryPos + 1) = ChrW(AscW(sb.Chars(entryPos + 1)) Or &H200)
 
             Else
                 Do
 
-                    txt_str_idx2 = TreeExporter.OutputText.LastIndexOf(NorveRaFormat.SeparatorChar, txt_str_idx - 2) + 1
-                    If NorveRaFormat.IsBranchCode(TreeExporter.OutputText.Chars(txt_str_idx2 + 1)) Then Exit Do
+                    prevEntryPos = TreeExporter.OutputText.LastIndexOf(NorveRaFormat.SeparatorChar, entryPos - 2) + 1
+                    If NorveRaFormat.IsBranchCode(TreeExporter.OutputText.Chars(prevEntryPos + 1)) Then Exit Do
 
-                    If (TreeExporter.OutputText.Chars(txt_str_idx2) = NorveRaFormat.DashMarkerChar) OrElse (TreeExporter.OutputText.Chars(txt_str_idx2) = NorveRaFormat.CloseMarkerChar) Then Exit Do
+                    If (TreeExporter.OutputText.Chars(prevEntryPos) = NorveRaFormat.DashMarkerChar) OrElse (TreeExporter.OutputText.Chars(prevEntryPos) = NorveRaFormat.CloseMarkerChar) Then Exit Do
 
-                    txt_str_idx = txt_str_idx2
+                    entryPos = prevEntryPos
 
-                    If (TreeExporter.OutputText.Chars(txt_str_idx + 1) = NorveRaFormat.OpenMarkerChar) Then Exit Do
+                    If (TreeExporter.OutputText.Chars(entryPos + 1) = NorveRaFormat.OpenMarkerChar) Then Exit Do
 
-                    If (AscW(sb.Chars(txt_str_idx + 1)) And &H100) <> 0 Then
+                    If (AscW(sb.Chars(entryPos + 1)) And &H100) <> 0 Then
 
-                        txt_str_idx = 0
+                        entryPos = 0
                         Exit Do
                     End If
 
                 Loop
 
-                If txt_str_idx > 0 Then sb.Chars(txt_str_idx + 1) = ChrW(AscW(sb.Chars(txt_str_idx + 1)) Or &H200)
+                If entryPos > 0 Then sb.Chars(entryPos + 1) = ChrW(AscW(sb.Chars(entryPos + 1)) Or &H200)
             End If
         End If
     End Sub
 
-    Public Sub AppendNodeText(ByVal n As TreeNode, ByVal line_no_Poss As Integer)
+    Public Sub AppendNodeText(ByVal n As TreeNode, ByVal nodeMode As Integer)
 
         Dim n0 As TreeNode
         Dim start_pos As Integer = TreeExporter.OutputBuilder.Length()
@@ -2612,7 +2612,7 @@ Lbl_Set_Info_Of_No_Find_Str:
 
         Next
 
-        If line_no_Poss = 4 Then
+        If nodeMode = 4 Then
 
             line_no = CType(n.Tag, NodeTag).HitCount
             saved_pos1 = TreeExporter.OutputBuilder.Length()
@@ -2630,7 +2630,7 @@ Lbl_Set_Info_Of_No_Find_Str:
                 TreeExporter.OutputBuilder.Append(TreeExporter.OutputText.Substring(line_no, n_line_no1 - line_no))
                 saved_pos1 = TreeExporter.OutputBuilder.Length() - (n_line_no1 - line_no_Poss0)
             End If
-        ElseIf (line_no_Poss = 1) Then
+        ElseIf (nodeMode = 1) Then
 
             line_no = CType(n.Tag, NodeTag).HitCount
 
@@ -2667,7 +2667,7 @@ Lbl_Set_Info_Of_No_Find_Str:
     Public Sub ApplyExtractMode()
 
         Dim next_pos, line_no, next_pos_1 As Integer
-        Dim s_find_range_save As Integer
+        Dim markTarget As Integer
 
         System.Windows.Forms.Application.DoEvents()
 
@@ -2761,11 +2761,11 @@ Lbl_Set_Info_Of_No_Find_Str:
         Else
 
             If ExtractMode = 0 Then
-                s_find_range_save = 1
+                markTarget = 1
             ElseIf ExtractMode = 1 Then
-                s_find_range_save = 2
+                markTarget = 2
             Else
-                s_find_range_save = 3
+                markTarget = 3
             End If
 
 
@@ -2777,9 +2777,9 @@ Lbl_Set_Info_Of_No_Find_Str:
                 next_pos = TreeExporter.OutputText.LastIndexOf(NorveRaFormat.SeparatorChar, line_no) + 1
 
                 If NorveRaFormat.IsBranchCode(TreeExporter.OutputText.Chars(next_pos + 1)) Then
-                    If s_find_range_save >= 2 Then TreeExporter.OutputBuilder.Chars(next_pos + 1) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(next_pos + 1)) Or &H100)
+                    If markTarget >= 2 Then TreeExporter.OutputBuilder.Chars(next_pos + 1) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(next_pos + 1)) Or &H100)
                 Else
-                    If (s_find_range_save And 1) = 1 Then MarkMatchFlag(TreeExporter.OutputBuilder, next_pos)
+                    If (markTarget And 1) = 1 Then MarkMatchFlag(TreeExporter.OutputBuilder, next_pos)
                 End If
 
                 line_no += 1
@@ -2792,10 +2792,10 @@ Lbl_Set_Info_Of_No_Find_Str:
             ExtractStage = 9
             ExtractPhase = 2
 
-            If s_find_range_save = 3 Then
+            If markTarget = 3 Then
                 IconFilterMode = 0
             Else
-                IconFilterMode = s_find_range_save
+                IconFilterMode = markTarget
             End If
 
             ExtractMatchingLines()
@@ -2807,12 +2807,12 @@ Lbl_Set_Info_Of_No_Find_Str:
 
     Public Sub ExtractByLikePattern()
 
-        Dim next_pos, i_1, line_no1, line_no2, name_end, j As Integer
+        Dim next_pos, lastIndex, nextTermPos, nextSepPos, name_end, j As Integer
         Dim saved_stage, saved_phase, saved_mode As Integer
-        Dim s, str1 As String
+        Dim pattern, entryName As String
         Dim case_sensitive, strip_ext As Boolean
         Dim match_files, match_folders As Boolean
-        Dim flag1 As Boolean
+        Dim isMatch As Boolean
 
         System.Windows.Forms.Application.DoEvents()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
@@ -2827,13 +2827,13 @@ Lbl_Set_Info_Of_No_Find_Str:
         If ((LikeKind = 2) OrElse (LikeKind = 0)) Then match_folders = True
 
         If (case_sensitive) Then
-            s = LikeInput
+            pattern = LikeInput
         Else
-            s = LikeInput.ToUpper
+            pattern = LikeInput.ToUpper
         End If
 
         Try
-            flag1 = "abc" Like s
+            isMatch = "abc" Like pattern
         Catch ex As Exception
 
             Utilities.ShowWarning("入力した文字列はLike演算の正しいパターンでありません。", "Like演算の引数")
@@ -2845,49 +2845,49 @@ Lbl_Set_Info_Of_No_Find_Str:
         TreeExporter.OutputBuilder.Append(TreeExporter.OutputText)
         NorveRaFormat.ComputeRangeMarker()
 
-        i_1 = TreeExporter.OutputText.Length - 1
+        lastIndex = TreeExporter.OutputText.Length - 1
 
-        line_no1 = TreeExporter.OutputText.IndexOf(NorveRaFormat.TerminatorChar, next_pos + 1)
-        If (line_no1 = -1) Then line_no1 = i_1 + 1
+        nextTermPos = TreeExporter.OutputText.IndexOf(NorveRaFormat.TerminatorChar, next_pos + 1)
+        If (nextTermPos = -1) Then nextTermPos = lastIndex + 1
 
-        Do While next_pos < i_1
+        Do While next_pos < lastIndex
 
-            line_no2 = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar, next_pos + 1)
+            nextSepPos = TreeExporter.OutputText.IndexOf(NorveRaFormat.SeparatorChar, next_pos + 1)
 
-            If line_no1 < line_no2 Then
+            If nextTermPos < nextSepPos Then
 
-                name_end = line_no1
+                name_end = nextTermPos
 
-                line_no1 = TreeExporter.OutputText.IndexOf(NorveRaFormat.TerminatorChar, line_no2 + 1)
+                nextTermPos = TreeExporter.OutputText.IndexOf(NorveRaFormat.TerminatorChar, nextSepPos + 1)
 
-                If line_no1 = -1 Then line_no1 = i_1 + 1
+                If nextTermPos = -1 Then nextTermPos = lastIndex + 1
 
             Else
-                name_end = line_no2
+                name_end = nextSepPos
             End If
 
-            str1 = TreeExporter.OutputText.Substring(next_pos + 3, name_end - next_pos - 3)
+            entryName = TreeExporter.OutputText.Substring(next_pos + 3, name_end - next_pos - 3)
 
             If NorveRaFormat.IsBranchCode(TreeExporter.OutputText.Chars(next_pos + 2)) Then
 
                 If (match_folders) Then
 
-                    j = str1.LastIndexOf(NorveRaFormat.DirectorySeparator)
+                    j = entryName.LastIndexOf(NorveRaFormat.DirectorySeparator)
 
-                    If (j >= 0) AndAlso (j < str1.Length - 1) Then str1 = str1.Substring(j + 1)
+                    If (j >= 0) AndAlso (j < entryName.Length - 1) Then entryName = entryName.Substring(j + 1)
 
                     Try
                         If (case_sensitive) Then
-                            flag1 = (str1 Like s)
+                            isMatch = (entryName Like pattern)
                         Else
-                            flag1 = (str1.ToUpper Like s)
+                            isMatch = (entryName.ToUpper Like pattern)
                         End If
                     Catch ex As Exception
 
-                        flag1 = False
+                        isMatch = False
                     End Try
 
-                    If (flag1) Then
+                    If (isMatch) Then
 
                         TreeExporter.OutputBuilder.Chars(next_pos + 2) = ChrW(AscW(TreeExporter.OutputBuilder.Chars(next_pos + 2)) Or &H100)
                     End If
@@ -2897,26 +2897,26 @@ Lbl_Set_Info_Of_No_Find_Str:
 
                     If strip_ext Then
 
-                        j = str1.LastIndexOf("."c)
-                        If j > 0 Then str1 = str1.Substring(0, j)
+                        j = entryName.LastIndexOf("."c)
+                        If j > 0 Then entryName = entryName.Substring(0, j)
                     End If
 
                     Try
                         If (case_sensitive) Then
-                            flag1 = (str1 Like s)
+                            isMatch = (entryName Like pattern)
                         Else
-                            flag1 = (str1.ToUpper Like s)
+                            isMatch = (entryName.ToUpper Like pattern)
                         End If
                     Catch ex As Exception
 
-                        flag1 = False
+                        isMatch = False
                     End Try
 
-                    If (flag1) Then MarkMatchFlag(TreeExporter.OutputBuilder, next_pos + 1)
+                    If (isMatch) Then MarkMatchFlag(TreeExporter.OutputBuilder, next_pos + 1)
                 End If
             End If
 
-            next_pos = line_no2
+            next_pos = nextSepPos
         Loop
         saved_stage = ExtractStage
         saved_phase = ExtractPhase
@@ -2936,10 +2936,10 @@ Lbl_Set_Info_Of_No_Find_Str:
         Dim mode, i, str_len As Integer
         Dim s1 As String = ""
         Dim s_args As String
-        Dim t_s As String = ""
-        Dim s_args2 As String = ""
+        Dim historyEntry As String = ""
+        Dim jumpText As String = ""
         Dim ss() As String
-        Dim t_s1 As String
+        Dim commandKey As String
         Dim tbc As TabControl = Nothing
         Dim i_2, i_3 As Integer
         Dim flag As Boolean
@@ -2959,11 +2959,11 @@ Lbl_Set_Info_Of_No_Find_Str:
                 i_in = 2
             Else
 
-                t_s1 = s.Substring(1, i_2 - 1).ToUpper
+                commandKey = s.Substring(1, i_2 - 1).ToUpper
                 s = s.Substring(i_2 + 1)
                 str_len = s.Length
 
-                If t_s1 = "" Then t_s1 = "T"
+                If commandKey = "" Then commandKey = "T"
 
                 flag = ((str_len >= 3) AndAlso (s.Chars(0) = "="c))
 
@@ -2991,26 +2991,26 @@ Lbl_Set_Info_Of_No_Find_Str:
                     flag = (str_len = 2)
                     If flag Then
 
-                        s_args2 = ss(1)
+                        jumpText = ss(1)
                     Else
 
-                        s_args2 = ""
+                        jumpText = ""
                     End If
 
                     flag = (s1.Length = 0)
                     If flag Then s1 = "?"
 
-                    s_args2 = s_args2.ToUpper()
-                    str_len = s_args2.Length
-                    t_s = ""
+                    jumpText = jumpText.ToUpper()
+                    str_len = jumpText.Length
+                    historyEntry = ""
 
-                    key_name = t_s1
+                    key_name = commandKey
 
                     If (key_name = "T") Then
 
                         i_3 = 0
                         s1 = s1.ToUpper
-                        t_s = CurrentHistoryEntry()
+                        historyEntry = CurrentHistoryEntry()
 
                         tbc = Utilities.Workspace.MainTabs
 
@@ -3086,7 +3086,7 @@ Lbl_Set_Info_Of_No_Find_Str:
                                     ctlOnFocus = CType(tbc.TabPages(i_3).Controls.Item(0), TextBox)
 
                                     s_args = ctlOnFocus.Text.ToUpper()
-                                    i_2 = FindLineStartMatch(s_args, s_args2)
+                                    i_2 = FindLineStartMatch(s_args, jumpText)
 
                                     If i_2 <> -1 Then Exit For
 
@@ -3110,7 +3110,7 @@ Lbl_Set_Info_Of_No_Find_Str:
 
                         s_args = ctlOnFocus.Text.ToUpper
 
-                        i_2 = FindLineStartMatch(s_args, s_args2)
+                        i_2 = FindLineStartMatch(s_args, jumpText)
 
                         flag = (i_2 = -1)
 
@@ -3196,7 +3196,7 @@ Lbl_Set_Info_Of_No_Find_Str:
                         End If
 
                         s_args = ctlOnFocus.Text.ToUpper()
-                        i_2 = FindLineStartMatch(s_args, s_args2)
+                        i_2 = FindLineStartMatch(s_args, jumpText)
 
                         flag = (i_2 = -1)
 
@@ -3230,26 +3230,26 @@ Lbl_Param_Set_Of_Txt_Keyword_Is_Bad:
 Lbl_Next:
         SelectTextRange(ctlOnFocus, i_2, str_len)
 Lbl_next2:
-        If (t_s.Length >= 1) Then PushHistory(t_s)
+        If (historyEntry.Length >= 1) Then PushHistory(historyEntry)
         PushHistory(CurrentHistoryEntry())
     End Sub
 
-    Public Sub SelectTextRange(ByVal ctlOnFocus As TextBox, ByVal sel_pos As Integer, ByVal d_idx As Integer)
+    Public Sub SelectTextRange(ByVal ctlOnFocus As TextBox, ByVal sel_pos As Integer, ByVal rangeLength As Integer)
 
-        Dim txt_page_check_point As Integer = ctlOnFocus.Text.Length
+        Dim textLength As Integer = ctlOnFocus.Text.Length
 
         ctlOnFocus.SelectionLength = 0
-        ctlOnFocus.SelectionStart = txt_page_check_point
+        ctlOnFocus.SelectionStart = textLength
         ctlOnFocus.ScrollToCaret()
 
-        If (txt_page_check_point = 0) OrElse ((sel_pos + d_idx) > txt_page_check_point) Then
+        If (textLength = 0) OrElse ((sel_pos + rangeLength) > textLength) Then
 
             sel_pos = 0
-            d_idx = 0
+            rangeLength = 0
         End If
 
         ctlOnFocus.SelectionStart = sel_pos
-        ctlOnFocus.SelectionLength = d_idx
+        ctlOnFocus.SelectionLength = rangeLength
         ctlOnFocus.ScrollToCaret()
 
         ctlOnFocus.Select()
@@ -3264,11 +3264,11 @@ Lbl_next2:
             Return -1
         End If
 
-        Dim str_find_len, next_pos_1, cur_pos, next_pos As Integer
+        Dim textLength, findLength, cur_pos, next_pos As Integer
         Dim flag As Boolean
 
-        str_find_len = s.Length
-        next_pos_1 = s_find.Length
+        textLength = s.Length
+        findLength = s_find.Length
 
         cur_pos = 0
         next_pos = 0
@@ -3306,8 +3306,8 @@ Lbl_next2:
                     Return next_pos
                 Else
 
-                    next_pos += next_pos_1
-                    flag = (next_pos >= str_find_len)
+                    next_pos += findLength
+                    flag = (next_pos >= textLength)
 
                     If flag Then
 
@@ -3322,9 +3322,9 @@ Lbl_next2:
     Public Sub OpenObjectOrRun(ByVal s_in As String, ByVal t_s As String, ByVal source_box As TextBox, ByVal txt_page_check_point As Integer)
 
         Dim i_in As Integer
-        Dim t_rt As Char
-        Dim i_1, line_no, trc, ret As Integer
-        Dim s, ss, ss2, s2name, s2 As String
+        Dim commandChar As Char
+        Dim i_1, line_no, sourceKind, ret As Integer
+        Dim s, ss, ss2, dialogTitle, dashErrorText As String
 
         Dim flag As Boolean
         Dim flag1, flag2 As Boolean
@@ -3342,10 +3342,10 @@ Lbl_next2:
                 i_in = 2
             Else
 
-                t_rt = Char.ToUpper(s_in.Chars(1))
+                commandChar = Char.ToUpper(s_in.Chars(1))
                 s = s_in.Substring(3).Trim
-                s2name = "オブジェクトを開くまたは実行する"
-                flag = (t_rt = "U"c)
+                dialogTitle = "オブジェクトを開くまたは実行する"
+                flag = (commandChar = "U"c)
 
                 If flag Then
 
@@ -3372,7 +3372,7 @@ Lbl_next2:
                     Utilities.Workspace.StartPolling()
                     If line_no <= 32 Then
                         PendingActivation = 0
-                        Utilities.ShowErrorTitled(s & ChrW(13) & ChrW(10) & "を開くまたは実行することができませんでした。", s2name)
+                        Utilities.ShowErrorTitled(s & ChrW(13) & ChrW(10) & "を開くまたは実行することができませんでした。", dialogTitle)
                     End If
 
                     Exit Sub
@@ -3384,37 +3384,37 @@ Lbl_next2:
                         flag2 = (ActivePageIndex >= 3)
                         If flag2 Then
 
-                            trc = 1
+                            sourceKind = 1
                         Else
-                            trc = 0
+                            sourceKind = 0
                         End If
                     Else
 
                         flag1 = (Utilities.Workspace.ViewMode = 1)
                         If flag1 Then
 
-                            trc = 2
+                            sourceKind = 2
                             line_no = FolderTree.SelectedNode.ImageIndex
                         Else
 
                             flag2 = (ItemList.SelectedIndices(0) < CInt(ItemList.Tag))
 
                             If flag2 Then
-                                trc = 2
+                                sourceKind = 2
                             Else
-                                trc = 3
+                                sourceKind = 3
                             End If
 
                             line_no = ItemList.SelectedItems(0).ImageIndex
                         End If
                     End If
 
-                    i_1 = HexDigitChars.IndexOf(t_rt)
+                    i_1 = HexDigitChars.IndexOf(commandChar)
 
-                    s2 = "[-]の指定は実在しているオブジェクトの説明の中でのみ有効です。"
+                    dashErrorText = "[-]の指定は実在しているオブジェクトの説明の中でのみ有効です。"
                     ss = ""
 
-                    flag2 = (trc = 0)
+                    flag2 = (sourceKind = 0)
 
                     If (flag2) Then
                         ss = "*||指定による実行" & ChrW(13) & ChrW(10)
@@ -3432,10 +3432,10 @@ Lbl_next2:
 
                         If (flag1) Then
 
-                            flag = (t_rt = "-"c)
+                            flag = (commandChar = "-"c)
                             If (flag) Then
 
-                                flag1 = (trc = 0)
+                                flag1 = (sourceKind = 0)
                                 If (flag1) Then
 
                                     flag2 = (Utilities.Workspace.GetActiveControl() Is ItemList)
@@ -3447,11 +3447,11 @@ Lbl_next2:
                                     End If
                                 Else
 
-                                    flag2 = (trc = 1)
+                                    flag2 = (sourceKind = 1)
 
                                     If (flag2) Then
 
-                                        Utilities.ShowErrorTitled(s2, s2name)
+                                        Utilities.ShowErrorTitled(dashErrorText, dialogTitle)
                                         Exit Sub
                                     Else
 
@@ -3460,14 +3460,14 @@ Lbl_next2:
                                 End If
                             Else
 
-                                flag2 = (t_rt = ">"c)
+                                flag2 = (commandChar = ">"c)
 
                                 If (flag2) Then
 
                                     i_1 = 16
                                 Else
 
-                                    flag2 = (t_rt = "/"c)
+                                    flag2 = (commandChar = "/"c)
 
                                     If flag2 Then
 
@@ -3489,25 +3489,25 @@ Lbl_next2:
                     flag2 = (s.Length = 0)
                     If (flag2) Then
 
-                        ss2 = "[" & t_rt & "]の後に実在するオブジェクトへのパスの指定が必要です。"
+                        ss2 = "[" & commandChar & "]の後に実在するオブジェクトへのパスの指定が必要です。"
 
-                        flag2 = (trc = 1)
+                        flag2 = (sourceKind = 1)
                         If (flag2) Then
 
-                            Utilities.ShowErrorTitled("テキストページでは" & ss2, s2name)
+                            Utilities.ShowErrorTitled("テキストページでは" & ss2, dialogTitle)
                             Exit Sub
                         End If
 
                         Dim target As String
 
-                        flag2 = (trc = 0)
+                        flag2 = (sourceKind = 0)
 
                         If (flag2) Then
 
                             flag1 = (t_s.Length = 0)
                             If (flag1) Then
 
-                                Utilities.ShowErrorTitled(ss & "実在しないオブジェクトの説明では*||" & ss2, s2name)
+                                Utilities.ShowErrorTitled(ss & "実在しないオブジェクトの説明では*||" & ss2, dialogTitle)
                                 Exit Sub
                             End If
 
@@ -3536,15 +3536,15 @@ Lbl_next2:
 
                             If (flag2) Then
 
-                                flag1 = (trc = 0)
+                                flag1 = (sourceKind = 0)
 
                                 If (flag1) Then
 
-                                    Utilities.ShowErrorTitled(ss & "実在しないオブジェクトの説明では*||" & ss2, s2name)
+                                    Utilities.ShowErrorTitled(ss & "実在しないオブジェクトの説明では*||" & ss2, dialogTitle)
                                     Exit Sub
                                 End If
 
-                                Utilities.ShowErrorTitled("実在しないオブジェクトの説明では" & ss2, s2name)
+                                Utilities.ShowErrorTitled("実在しないオブジェクトの説明では" & ss2, dialogTitle)
                                 Exit Sub
                             End If
 
@@ -3576,7 +3576,7 @@ Lbl_next2:
 
                                 PendingActivation = 0
 
-                                Utilities.ShowErrorTitled(ss & target & ChrW(13) & ChrW(10) & "を開くまたは実行することができませんでした。", s2name)
+                                Utilities.ShowErrorTitled(ss & target & ChrW(13) & ChrW(10) & "を開くまたは実行することができませんでした。", dialogTitle)
                                 Exit Sub
                             End If
                         Else
@@ -3636,10 +3636,10 @@ LblS_55:
 
         Dim txt_page_idx As String = GetCurrentPath(box)
         Dim s2 As String
-        Dim t_rtss As String
+        Dim combinedText As String
         Dim flag As Boolean
-        Dim t_rt, i, line_no As Integer
-        Dim ssb As System.Text.StringBuilder
+        Dim referenceKind, i, delimiterIndex As Integer
+        Dim delimiters As System.Text.StringBuilder
 
         flag = (txt_page_idx.Length = 0)
 
@@ -3649,11 +3649,11 @@ LblS_55:
 
             flag = (txt_page_idx = "?")
             If flag Then
-                t_rt = 0
+                referenceKind = 0
                 txt_page_idx = Utilities.Workspace.MainTabs.TabPages(ActivePageIndex).Text
                 txt_page_idx = txt_page_idx.Substring(txt_page_idx.IndexOf(":") + 1)
             Else
-                t_rt = 1
+                referenceKind = 1
                 ' "?" stands for the drive letter; a rooted path of a system without drive letters has none.
                 If Not Utilities.IsRootedWithoutDrive(txt_page_idx) Then txt_page_idx = ("?"c & txt_page_idx.Substring(1))
             End If
@@ -3712,7 +3712,7 @@ LblS_55:
 
             tb = Nothing
 
-            flag = ((s2.Length <> 0) OrElse (t_rt = 0))
+            flag = ((s2.Length <> 0) OrElse (referenceKind = 0))
 
             If (flag) Then
 
@@ -3721,52 +3721,52 @@ LblS_55:
                     s2 = s2.Substring(0, 80)
                 End If
 
-                t_rtss = txt_page_idx & s2
+                combinedText = txt_page_idx & s2
 
-                flag = (t_rt = 0)
+                flag = (referenceKind = 0)
                 If (flag) Then
 
-                    ssb = New System.Text.StringBuilder("""%!@&$/:;,~^+-_")
+                    delimiters = New System.Text.StringBuilder("""%!@&$/:;,~^+-_")
 
                     For i = 40 To 126
 
                         flag = Not ((i = &H2A) OrElse (i = &H3F))
-                        If (flag) Then ssb.Append(ChrW(i).ToString.ToUpper)
+                        If (flag) Then delimiters.Append(ChrW(i).ToString.ToUpper)
 
                     Next
 
                 Else
 
-                    ssb = New System.Text.StringBuilder("""</*\")
+                    delimiters = New System.Text.StringBuilder("""</*\")
 
                     For i = &H21 To 126
 
-                        ssb.Append(ChrW(i).ToString.ToUpper)
+                        delimiters.Append(ChrW(i).ToString.ToUpper)
 
                     Next
 
                 End If
 
-                line_no = -1
+                delimiterIndex = -1
 
-                For i = 0 To ssb.Length - 1
+                For i = 0 To delimiters.Length - 1
 
-                    flag = (t_rtss.IndexOf(ssb.Chars(i)) = -1)
+                    flag = (combinedText.IndexOf(delimiters.Chars(i)) = -1)
 
                     If (flag) Then
 
-                        line_no = i
+                        delimiterIndex = i
                         Exit For
                     End If
                 Next
 
-                flag = (line_no = -1)
+                flag = (delimiterIndex = -1)
                 If (flag) Then
 
                     Return
                 End If
 
-                flag = (t_rt = 0)
+                flag = (referenceKind = 0)
 
                 If (flag) Then
 
@@ -3774,15 +3774,15 @@ LblS_55:
 
                     If (flag) Then
 
-                        txt_page_idx = ">T>=" & ssb.Chars(line_no) & txt_page_idx & ssb.Chars(line_no)
+                        txt_page_idx = ">T>=" & delimiters.Chars(delimiterIndex) & txt_page_idx & delimiters.Chars(delimiterIndex)
                     Else
 
-                        txt_page_idx = ">T>=" & ssb.Chars(line_no) & txt_page_idx & ssb.Chars(line_no) & s2
+                        txt_page_idx = ">T>=" & delimiters.Chars(delimiterIndex) & txt_page_idx & delimiters.Chars(delimiterIndex) & s2
                     End If
 
                 Else
 
-                    txt_page_idx = ">P>=" & ssb.Chars(line_no) & txt_page_idx & ssb.Chars(line_no) & s2
+                    txt_page_idx = ">P>=" & delimiters.Chars(delimiterIndex) & txt_page_idx & delimiters.Chars(delimiterIndex) & s2
                 End If
 
             Else
@@ -3796,7 +3796,7 @@ LblS_55:
 
     Public Function GetCurrentPath(ByVal ctlOnFocus As TextBox) As String
 
-        Dim txt_page_idx_temp As String
+        Dim resultPath As String
 
         If (ctlOnFocus Is Nothing) Then
 
@@ -3807,20 +3807,20 @@ LblS_55:
             Return "?"
         Else
 
-            txt_page_idx_temp = Utilities.Workspace.GetCurrentPath()
-            If (txt_page_idx_temp.Length = 0) Then
+            resultPath = Utilities.Workspace.GetCurrentPath()
+            If (resultPath.Length = 0) Then
 
                 Return ""
             Else
                 If Utilities.Workspace.ViewMode = 2 Then
 
-                    If txt_page_idx_temp.Chars(txt_page_idx_temp.Length - 1) <> NorveRaFormat.DirectorySeparator Then txt_page_idx_temp &= NorveRaFormat.DirectorySeparator
+                    If resultPath.Chars(resultPath.Length - 1) <> NorveRaFormat.DirectorySeparator Then resultPath &= NorveRaFormat.DirectorySeparator
 
-                    txt_page_idx_temp &= ItemList.SelectedItems(0).Text
+                    resultPath &= ItemList.SelectedItems(0).Text
 
                 End If
 
-                Return txt_page_idx_temp
+                Return resultPath
 
             End If
         End If
@@ -3850,29 +3850,29 @@ LblS_55:
     End Function
 
 
-    Public Function OpenFileObject(ByVal s_name_AL_cur As String, ByVal idx As Integer) As Integer
+    Public Function OpenFileObject(ByVal filePath As String, ByVal idx As Integer) As Integer
 
         Dim s_in As String = Nothing
 
-        If (Utilities.GetParentDirectory(s_name_AL_cur, s_in) <> 2) Then
+        If (Utilities.GetParentDirectory(filePath, s_in) <> 2) Then
 
-            Utilities.ShowErrorTitled(s_name_AL_cur & ChrW(13) & ChrW(10) & "上のファイルは実在していません。", "ファイルを実行する")
+            Utilities.ShowErrorTitled(filePath & ChrW(13) & ChrW(10) & "上のファイルは実在していません。", "ファイルを実行する")
             Return -1
         End If
 
         Dim flag As Boolean
 
-        flag = (Utilities.LoadState = 1) AndAlso (Utilities.DefaultNewPath.ToUpper = (s_name_AL_cur.ToUpper))
+        flag = (Utilities.LoadState = 1) AndAlso (Utilities.DefaultNewPath.ToUpper = (filePath.ToUpper))
 
         If (flag) Then
 
-            Utilities.ShowErrorTitled(s_name_AL_cur & ChrW(13) & ChrW(10) & "自分自身は開けません。", "オブジェクトを開くまたは実行する")
+            Utilities.ShowErrorTitled(filePath & ChrW(13) & ChrW(10) & "自分自身は開けません。", "オブジェクトを開くまたは実行する")
             Return -1
         End If
 
         Dim ret As Integer
 
-        ret = RunMappedCommand(s_name_AL_cur, idx, s_in)
+        ret = RunMappedCommand(filePath, idx, s_in)
 
         If (ret <= -1) Then
 
@@ -3881,7 +3881,7 @@ LblS_55:
 
         PrepareWindowFocus(2)
 
-        ret = WindowApi.StartProcess(s_name_AL_cur, "", s_in)
+        ret = WindowApi.StartProcess(filePath, "", s_in)
 
         Utilities.Workspace.StartPolling()
 
@@ -3891,7 +3891,7 @@ LblS_55:
 
             PendingActivation = 0
 
-            Utilities.ShowErrorTitled(s_name_AL_cur & ChrW(13) & ChrW(10) & "を開くまたは実行することができませんでした。", "オブジェクトを開くまたは実行する")
+            Utilities.ShowErrorTitled(filePath & ChrW(13) & ChrW(10) & "を開くまたは実行することができませんでした。", "オブジェクトを開くまたは実行する")
             Return -1
         End If
 
@@ -3903,7 +3903,7 @@ LblS_55:
 
         Dim s_name_def As String = Nothing
         Dim t_s As String = Nothing
-        Dim t_rts2, tmp_s, tmp_s1, marker, base_dir, emsg As String
+        Dim upperExecText, tmp_s, tmp_s1, marker, base_dir, emsg As String
         Dim entry_text As String = Nothing
         Dim idx1 As Integer
         Dim file_safe_pos As Integer = 0
@@ -3951,7 +3951,7 @@ LblS_55:
             If t_s_idx0 <= 0 Then Return 0
 
             tp = Utilities.Workspace.MainTabs.TabPages(3)
-            t_rts2 = t_s.ToUpper
+            upperExecText = t_s.ToUpper
 
             idx1 = s_name.LastIndexOf("."c)
 
@@ -3982,12 +3982,12 @@ Label_Call_Next_Pos:
                     Return 0
                 End If
 
-                If (t_s_idx0 >= marker.Length) AndAlso (marker = t_rts2.Substring(0, marker.Length)) Then
+                If (t_s_idx0 >= marker.Length) AndAlso (marker = upperExecText.Substring(0, marker.Length)) Then
 
                     idx1 = marker.Length
                 Else
 
-                    idx1 = t_rts2.IndexOf(vbCrLf & marker)
+                    idx1 = upperExecText.IndexOf(vbCrLf & marker)
 
                     If (idx1 <> -1) Then idx1 += (marker.Length + 2)
                 End If
@@ -4056,7 +4056,7 @@ Label_Call_Next_Pos:
 
                             If (idx1 > file_safe_pos) Then
 
-                                entry_text = t_rts2.Substring(file_safe_pos, idx1 - file_safe_pos).Trim
+                                entry_text = upperExecText.Substring(file_safe_pos, idx1 - file_safe_pos).Trim
 
                                 If (entry_text.Length >= 1) Then
 
@@ -4465,19 +4465,19 @@ Lbl_Next_Pos_Not_Found:
 
     Public Sub GoBackInHistory()
 
-        Dim s_line, search_pos, prev_entry As String
-        Dim s_ls_ln, next_pos As Integer
+        Dim s_line, targetEntry, prev_entry As String
+        Dim historyLength, next_pos As Integer
         Dim flag As Boolean
 
-        s_ls_ln = NavigationHistory.Length
+        historyLength = NavigationHistory.Length
 
-        flag = (s_ls_ln = 0)
+        flag = (historyLength = 0)
         If flag Then
 
             Exit Sub
         End If
 
-        flag = (HistoryPosition >= s_ls_ln)
+        flag = (HistoryPosition >= historyLength)
 
         If flag Then
 
@@ -4486,7 +4486,7 @@ Lbl_Next_Pos_Not_Found:
         End If
 
         next_pos = NavigationHistory.IndexOf(vbCrLf, HistoryPosition) + 2
-        search_pos = NavigationHistory.Substring(HistoryPosition, next_pos - HistoryPosition - 2)
+        targetEntry = NavigationHistory.Substring(HistoryPosition, next_pos - HistoryPosition - 2)
 
         s_line = CurrentHistoryEntry()
 
@@ -4494,7 +4494,7 @@ Lbl_Next_Pos_Not_Found:
 
         If flag Then
 
-            flag = (s_line <> search_pos)
+            flag = (s_line <> targetEntry)
 
             If flag Then
 
@@ -4519,7 +4519,7 @@ Lbl_Next_Pos_Not_Found:
             End If
         Else
 
-            flag = (search_pos = s_line)
+            flag = (targetEntry = s_line)
 
             If flag Then
 
@@ -4544,18 +4544,18 @@ Lbl_Next_Pos_Not_Found:
             End If
         End If
 
-        NavigateToHistory(search_pos, 1)
+        NavigateToHistory(targetEntry, 1)
     End Sub
 
     Public Sub GoForwardInHistory()
 
         Dim flag As Boolean
-        Dim s_line, s_save, next_entry As String
-        Dim s_ls_ln, s_ls_ln_temp As Integer
+        Dim s_line, targetEntry, next_entry As String
+        Dim historyLength, entryStart As Integer
 
-        s_ls_ln = NavigationHistory.Length
+        historyLength = NavigationHistory.Length
 
-        flag = (s_ls_ln = 0)
+        flag = (historyLength = 0)
         If flag Then
 
             Exit Sub
@@ -4574,9 +4574,9 @@ Lbl_Next_Pos_Not_Found:
                 Exit Sub
             End If
 
-            s_save = NavigationHistory.Substring(0, NavigationHistory.IndexOf(vbCrLf))
+            targetEntry = NavigationHistory.Substring(0, NavigationHistory.IndexOf(vbCrLf))
 
-            flag = (s_save = s_line)
+            flag = (targetEntry = s_line)
 
             If (flag) Then
 
@@ -4595,23 +4595,23 @@ Lbl_Next_Pos_Not_Found:
 
                 End If
 
-                NavigateToHistory(s_save, 2)
+                NavigateToHistory(targetEntry, 2)
             End If
         Else
 
-            s_ls_ln_temp = NavigationHistory.LastIndexOf(vbCrLf, HistoryOffset - 3)
+            entryStart = NavigationHistory.LastIndexOf(vbCrLf, HistoryOffset - 3)
 
-            flag = (s_ls_ln_temp = -1)
+            flag = (entryStart = -1)
 
             If flag Then
-                s_ls_ln_temp = 0
+                entryStart = 0
             Else
-                s_ls_ln_temp += 2
+                entryStart += 2
             End If
 
-            s_save = NavigationHistory.Substring(s_ls_ln_temp, HistoryOffset - s_ls_ln_temp - 2)
+            targetEntry = NavigationHistory.Substring(entryStart, HistoryOffset - entryStart - 2)
 
-            flag = (s_save <> s_line)
+            flag = (targetEntry <> s_line)
 
             If flag Then
 
@@ -4624,14 +4624,14 @@ Lbl_Next_Pos_Not_Found:
                 End If
             End If
             HistoryPosition = HistoryOffset
-            HistoryOffset = s_ls_ln_temp
+            HistoryOffset = entryStart
 
             flag = (HistoryOffset = 0)
             If flag Then
 
                 HistoryPosition = 0
             End If
-            NavigateToHistory(s_save, 2)
+            NavigateToHistory(targetEntry, 2)
         End If
     End Sub
 
