@@ -757,22 +757,18 @@ Partial Public Class MainForm
                     ' this check.
                     If entryDescription.Length >= 2 AndAlso _
                         entryDescription(0) = "<"c AndAlso entryDescription(1) = "0"c Then
-                        markChar = entryDescription(1)
-                        If markChar = "0"c Then
-
-                            Dim lastIndex As Integer = entryDescription.Length - 1
-                            If lastIndex > 100 Then
-                                lastIndex = 100
-                            End If
-                            Dim ix As Integer
-                            For ix = 1 To lastIndex
-                                If entryDescription(ix) = "0"c Then
-                                    TreeExporter.OutputBuilder.Append("<br>" + vbCrLf)
-                                Else
-                                    Exit For
-                                End If
-                            Next
+                        Dim lastIndex As Integer = entryDescription.Length - 1
+                        If lastIndex > 100 Then
+                            lastIndex = 100
                         End If
+                        Dim ix As Integer
+                        For ix = 1 To lastIndex
+                            If entryDescription(ix) = "0"c Then
+                                TreeExporter.OutputBuilder.Append("<br>" + vbCrLf)
+                            Else
+                                Exit For
+                            End If
+                        Next
                     Else
                         If NorveRaFormat.UseExtendedRanges _
                         AndAlso (AscW(NorveRaFormat.DataText(prev_dnum + 1)) And NorveRaFormat.LowNibbleMask) = 4 Then
