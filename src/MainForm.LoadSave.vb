@@ -219,6 +219,8 @@ Partial Public Class MainForm
                         If kind = 2 OrElse kind = 3 Then
                             If Utilities.ComposeStatus(kind, path, 0) <> 3 Then
                                 If TreeExporter.OutputText.Length = 1 Then
+                                    NorveRaFormat.DataText = savedData
+                                    NorveRaFormat.SaveTemplateToBackup(2, True)
                                     NorveRaFormat.HeaderBuffer(0) = savedMarker
                                     Return -10
                                 End If

@@ -367,6 +367,16 @@ Public Class ExchangeJobsTests
             form.ListContextMenu.Close()
             WaitForWorker()
             Assert.Equal(root & "|1`" & name & "|2`B|0`A|1@a.txt~note a|3@b.txt|", Data())
+            ' A file whose root follows its own folder (kind 3) but whose stored root is too short to
+            ' rebuild is refused, and the tree keeps its own data.
+            Dim header As String = "3" & Sep & Term & "0123@`  " & New String(" "c, 82) & "  A" & New String("0"c, 160)
+            Dim sections As String() = {"0".PadRight(32) & "00000000", "DirBasic".PadRight(32) & "00000000", "", "", "", "Dir3" & header & "/" & Sep & "1`/" & Sep & "1@readme.txt" & Sep}
+            IO.File.WriteAllText(drb, "00000006" & String.Concat(sections.Select(Function(x) x.Length.ToString("X8"))) & String.Concat(sections), New Text.UTF8Encoding(True))
+            Dim before As String = Data()
+            Drop(form, drb)
+            Assert.Equal("追加ファイルのデータが不正です。", MessageOf(Sub() form.ViewRefreshMenuItem.PerformClick()))
+            form.ListContextMenu.Close()
+            Assert.Equal(before, Data())
         Finally
             Finish(form, root)
             Utilities.LoadState = oldState : Utilities.DefaultNewPath = oldPath
