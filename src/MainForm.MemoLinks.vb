@@ -41,6 +41,7 @@ Partial Public Class MainForm
                     If basePath.Length > 0 AndAlso _
                      (Me.ViewMode = 2 OrElse _
                      TreeSearchEngine.ItemList Is GetActiveControl()) AndAlso _
+                     TreeSearchEngine.ItemList.SelectedIndices.Count > 0 AndAlso _
                      TreeSearchEngine.ItemList.SelectedIndices.Item(0) < DirectCast(TreeSearchEngine.ItemList.Tag, Integer) Then
                         If basePath.Length >= 4 Then basePath += "\"
                         basePath += TreeSearchEngine.ItemList.SelectedItems.Item(0).Text
