@@ -144,7 +144,7 @@ Public Class WindowApi
 		sei = New ShellExecuteInfo()
 		sei.Size = Marshal.SizeOf(sei)
 		sei.Mask = 1100
-		sei.Hwnd = owner.Handle.ToInt32()
+		sei.Hwnd = owner.Handle
 		sei.Verb = "properties"
 		sei.File = path
 		sei.Parameters = Nothing
@@ -750,19 +750,19 @@ Public Class WindowApi
 	Public Structure ShellExecuteInfo
 		Public Size As Integer
 		Public Mask As Integer
-		Public Hwnd As Integer
+		Public Hwnd As IntPtr
 		Public Verb As String
 		Public File As String
 		Public Parameters As String
 		Public Directory As String
 		Public Show As Integer
-		Public InstApp As Integer
+		Public InstApp As IntPtr
 		Public IdList As IntPtr
 		Public ClassName As String
-		Public ClassKey As Integer
+		Public ClassKey As IntPtr
 		Public HotKey As Integer
-		Public Icon As Integer
-		Public Process As Integer
+		Public Icon As IntPtr
+		Public Process As IntPtr
 	End Structure
 
 End Class
