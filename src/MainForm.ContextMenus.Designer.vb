@@ -5,7 +5,7 @@ Partial Class MainForm
     Friend WithEvents NameColumnHeader As System.Windows.Forms.ColumnHeader
     Friend WithEvents SizeColumnHeader As System.Windows.Forms.ColumnHeader
     Friend WithEvents ImportFileDialog As System.Windows.Forms.OpenFileDialog
-    Friend WithEvents ExportFileDialog As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents ExportFileDialog As System.Windows.Forms.SaveFileDialog
     Friend WithEvents ListContextMenu As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents FileNewMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FileOpenMenuItem As System.Windows.Forms.ToolStripMenuItem

@@ -368,7 +368,7 @@ Partial Class MainForm
         Me.ToolButton17 = New System.Windows.Forms.ToolStripButton
         Me.ToolButton18 = New System.Windows.Forms.ToolStripButton
         Me.ImportFileDialog = New System.Windows.Forms.OpenFileDialog
-        Me.ExportFileDialog = New System.Windows.Forms.OpenFileDialog
+        Me.ExportFileDialog = New System.Windows.Forms.SaveFileDialog
         Me.ListContextMenu = New System.Windows.Forms.ContextMenuStrip(Me._components)
         Me.FileNewMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.FileOpenMenuItem = New System.Windows.Forms.ToolStripMenuItem
